@@ -80,6 +80,8 @@ Partial Public Class Container1
         ' Only the active group button is colored. Every other group button goes back to its
         ' visual-style background, so exactly one looks selected.
         Button5.BackColor = Color.LightSkyBlue
+        ' The group is read back from this flag, which only Windows clears when BackColor is set.
+        Button5.UseVisualStyleBackColor = False
         Button1.UseVisualStyleBackColor = True
         Button2.UseVisualStyleBackColor = True
         Button3.UseVisualStyleBackColor = True
@@ -149,6 +151,7 @@ Partial Public Class Container1
         ' is rebuilt.
         SetFocus(Bricscad.ApplicationServices.Application.MainWindow.Handle)
         Button1.BackColor = Color.LightSkyBlue
+        Button1.UseVisualStyleBackColor = False
         Button2.UseVisualStyleBackColor = True
         Button3.UseVisualStyleBackColor = True
         Button4.UseVisualStyleBackColor = True
@@ -199,6 +202,63 @@ Partial Public Class Container1
         RadioButton6.Enabled = False
         RadioButton7.Enabled = False
         ispitaj_boju()
+    End Sub
+
+    ''' <summary>
+    ''' Switches the panel to the group of Button2 to Button6 as Button1_Click does for its own: the
+    ''' group's button is marked, ListView1 takes the group's icons and types (in the order of the
+    ''' group's image lists and of ubaci's names), and the first type is opened as a click on it
+    ''' opens it: pictures, sizes, BROJ_LW1/BROJ_LW2 and the radio buttons.
+    ''' </summary>
+    Private Sub prikazi_grupu(ByVal gumb As Button, ByVal ikone As ImageList, ByVal ParamArray vrste() As String)
+        SetFocus(Bricscad.ApplicationServices.Application.MainWindow.Handle)
+        For Each b As Button In New Button() {Button1, Button2, Button3, Button4, Button5, Button6}
+            b.UseVisualStyleBackColor = True
+        Next
+        gumb.BackColor = Color.LightSkyBlue
+        gumb.UseVisualStyleBackColor = False
+        ListView1.SmallImageList = ikone
+        ListView1.Items.Clear()
+        For i As Integer = 0 To vrste.Length - 1
+            ListView1.Items.Add(vrste(i), i)
+        Next
+        ListView1.Focus()
+        ListView1.Items(0).Focused = True
+        ListView1.Items(0).Selected = True
+        ListView1_MouseClick(ListView1, Nothing)
+    End Sub
+
+    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
+        prikazi_grupu(Button2, ImageShema6, "Leptirasti zatvarac", "Nepovratni ventil", "Povratni ventil")
+    End Sub
+
+    Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
+        prikazi_grupu(Button3, ImageShema5, "Elektrospojnica", "PE Luk 45", "PE Luk 90", "PE Redukcija", "PE T komad",
+                      "PE Tuljak", "PE Tuljak s prirubnicom", "Prirubnica")
+    End Sub
+
+    Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
+        prikazi_grupu(Button4, ImageShema4, "Nadzemni hidrant", "Podzemni hidrant")
+    End Sub
+
+    Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
+        prikazi_grupu(Button5, ImageShema1, "ALK", "F komad", "FF komad", "FFK 11 komad", "FFK 22 komad", "FFK 30 komad",
+                      "FFK 45 komad", "FFR komad", "N komad", "Q komad", "T komad", "TT komad")
+    End Sub
+
+    Private Sub Button6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button6.Click
+        prikazi_grupu(Button6, ImageShema2, "ALK", "Cijev", "E komad", "MMA komad", "MMB komad", "MMK 11 komad",
+                      "MMK 22 komad", "MMK 30 komad", "MMK 45 komad", "MMQ komad", "MMR komad", "U komad", "UEM komad")
+    End Sub
+
+    ''' <summary>
+    ''' The size picked in ListView2, by mouse or keys, is the profile ubaci writes: its row goes
+    ''' into BROJ_LW2.
+    ''' </summary>
+    Private Sub ListView2_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ListView2.SelectedIndexChanged, ListView2.MouseClick, ListView2.MouseDoubleClick
+        If ListView2.SelectedItems.Count > 0 Then
+            BROJ_LW2 = ListView2.SelectedItems(0).Index
+        End If
     End Sub
 
 End Class

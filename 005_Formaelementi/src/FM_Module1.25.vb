@@ -38,11 +38,6 @@ Module FM_Module1
     Public RADNI_TLAK As String
 #End Region
 #Region " define uglove "
-    Public KUT90 As Double
-    Public KUT180 As Double
-    Public KUT270 As Double
-    Public KUT22 As Double
-    Public KUT30 As Double
 #End Region
 #Region " Define proceduru MMK_22_KOMAD "
     ''' <summary>
@@ -115,8 +110,7 @@ Module FM_Module1
                 Dim arc_end_2 As Point3d = PolarPoint(start, KUT180, 0.15)
                 ' Arc angles are radians and run counterclockwise, so 270 to 90 draws the half
                 ' facing the origin; swapping them draws the far half. KUT90, KUT180, KUT270 and
-                ' KUT22 must hold radian values before this runs, since as Doubles they start at
-                ' 0.
+                ' KUT22 hold radian values (FM_Module1.vb).
                 crtaj_arc_1 = New Arc(arc_centar_1, 0.15, KUT270, KUT90)
                 crtaj_arc_1.SetDatabaseDefaults(acCurDb)
                 acBlkTblRec.AppendEntity(crtaj_arc_1)

@@ -46,7 +46,7 @@ Partial Module FM_Module1
         dulj_ek = ""
 
         Dim thisDrawing As Document = Application.DocumentManager.MdiActiveDocument
-        Dim db As Database = thisDrawing.Database
+        Dim acCurDb As Database = thisDrawing.Database
         Dim pPtRes As Bricscad.EditorInput.PromptEntityResult
         Dim peo As New Bricscad.EditorInput.PromptEntityOptions(vbLf & "Oznacite objekat sheme:")
         Dim ed As Editor = thisDrawing.Editor
@@ -56,14 +56,14 @@ Partial Module FM_Module1
         pPtRes = thisDrawing.Editor.GetEntity(peo)
         Select Case pPtRes.Status
             Case PromptStatus.OK
-                Using tr As Transaction = db.TransactionManager.StartTransaction()
+                Using tr As Transaction = acCurDb.TransactionManager.StartTransaction()
                     Dim ent As Entity = pPtRes.ObjectId.GetObject(DB.OpenMode.ForRead)
                     If TypeOf (ent) Is BlockReference Then
                         Dim br As DB.BlockReference = ent
                         '
                         Dim pozicija_bloka As Point3d = br.Position
                         Dim rat As DB.RegAppTable
-                        rat = tr.GetObject(db.RegAppTableId, DB.OpenMode.ForRead)
+                        rat = tr.GetObject(acCurDb.RegAppTableId, DB.OpenMode.ForRead)
                         ' Adds the VcadShema application name to the drawing when it is not
                         ' registered yet.
                         If Not rat.Has("VcadShema") Then
@@ -87,7 +87,9 @@ Partial Module FM_Module1
                         Dim tv As DB.TypedValue
                         ' In an XData buffer the first value is the application name, and
                         ' positions 1 to 10 hold the fields in a fixed order. Fields past position
-                        ' 10 are ignored. Fields that are absent keep their empty defaults.
+                        ' 10 are ignored. Fields that are absent keep their empty defaults. The
+                        ' label's name, profile and pressure are positions 1 to 3, where the
+                        ' element routines write them.
                         For Each tv In rb_______
                             If (brow = 0) Then
                                 kontola1 = tv.Value.ToString
@@ -104,13 +106,13 @@ Partial Module FM_Module1
                             If (brow = 4) Then
                                 postav_priklj = tv.Value.ToString
                             End If
-                            If (brow = 5) Then
+                            If (brow = 1) Then
                                 priklj1 = tv.Value.ToString
                             End If
-                            If (brow = 6) Then
+                            If (brow = 2) Then
                                 visina_hd = tv.Value.ToString
                             End If
-                            If (brow = 7) Then
+                            If (brow = 3) Then
                                 puni_pr = tv.Value.ToString
                             End If
                             If (brow = 8) Then
@@ -155,11 +157,11 @@ Partial Module FM_Module1
 
                         If Not postav_priklj = "NOVI" Then
                             Dim btbl As DB.BlockTable
-                            btbl = tr.GetObject(db.BlockTableId, DB.OpenMode.ForWrite)
+                            btbl = tr.GetObject(acCurDb.BlockTableId, DB.OpenMode.ForWrite)
                             Dim btbtr As DB.BlockTableRecord
                             btbtr = tr.GetObject(btbl(DB.BlockTableRecord.ModelSpace), DB.OpenMode.ForWrite)
                             Dim ten_linija As New DB.Line(pozicija_bloka, p1_)
-                            ten_linija.SetDatabaseDefaults(db)
+                            ten_linija.SetDatabaseDefaults(acCurDb)
                             ten_linija.Visible = True
                             btbtr.AppendEntity(ten_linija)
                             tr.AddNewlyCreatedDBObject(ten_linija, True)
@@ -177,10 +179,10 @@ Partial Module FM_Module1
         ' Cancelling the second point therefore leaves the first leader line in the drawing
         ' without any text.
         If (idx = 1) Then
-            Using tr As Transaction = db.TransactionManager.StartTransaction()
+            Using tr As Transaction = acCurDb.TransactionManager.StartTransaction()
                 '
                 Dim btbl As DB.BlockTable
-                btbl = tr.GetObject(db.BlockTableId, DB.OpenMode.ForWrite)
+                btbl = tr.GetObject(acCurDb.BlockTableId, DB.OpenMode.ForWrite)
                 Dim btbtr As DB.BlockTableRecord
                 btbtr = tr.GetObject(btbl(DB.BlockTableRecord.ModelSpace), DB.OpenMode.ForWrite)
                 Dim ppr_2 As New Bricscad.EditorInput.PromptPointOptions("")
@@ -199,7 +201,7 @@ Partial Module FM_Module1
                 End If
                 If Not postav_priklj = "NOVI" Then
                     Dim ten_linija As New DB.Line(p1_, p2_2)
-                    ten_linija.SetDatabaseDefaults(db)
+                    ten_linija.SetDatabaseDefaults(acCurDb)
                     ten_linija.Visible = True
                     btbtr.AppendEntity(ten_linija)
                     tr.AddNewlyCreatedDBObject(ten_linija, True)
@@ -252,7 +254,7 @@ Partial Module FM_Module1
                     str_textOznake = priklj1 & " " & visina_hd & ", " & puni_pr & " bara"
                 End If
                 Dim tekst_ As DBText = New DBText
-                tekst_.SetDatabaseDefaults(db)
+                tekst_.SetDatabaseDefaults(acCurDb)
 
 
                 If st_Tocka = "lijeva" Then
@@ -335,7 +337,7 @@ Partial Module FM_Module1
         frm_zbroj.DataGridView1.Rows.Clear()
 
         Dim thisDrawing As Document = Application.DocumentManager.MdiActiveDocument
-        Dim db As Database = thisDrawing.Database
+        Dim acCurDb As Database = thisDrawing.Database
 
         'prihvat predmeta
         Dim filterCAO_preds(1) As DB.TypedValue
@@ -351,7 +353,7 @@ Partial Module FM_Module1
             Exit Sub
         End If
         '
-        Using tr As Transaction = db.TransactionManager.StartTransaction()
+        Using tr As Transaction = acCurDb.TransactionManager.StartTransaction()
 
             Dim acSSet As SelectionSet = selectionk.Value
             Dim array_elementa(acSSet.Count) As String
@@ -370,7 +372,7 @@ Partial Module FM_Module1
                     Dim br As DB.BlockReference = ent
                     '
                     Dim rat As DB.RegAppTable
-                    rat = tr.GetObject(db.RegAppTableId, DB.OpenMode.ForRead)
+                    rat = tr.GetObject(acCurDb.RegAppTableId, DB.OpenMode.ForRead)
                     ' Adds the VcadShema application name to the drawing when it is not registered
                     ' yet.
                     If Not rat.Has("VcadShema") Then

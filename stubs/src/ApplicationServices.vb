@@ -23,8 +23,15 @@ Namespace Bricscad.ApplicationServices
             End Get
         End Property
 
+        ''' <summary>Shows the form modally; the windows it disabled are enabled again however it ends (a
+        ''' dialog that only hides itself leaves them disabled on Mono).</summary>
         Public Shared Function ShowModalDialog(formToShow As System.Windows.Forms.Form) As System.Windows.Forms.DialogResult
-            Return formToShow.ShowDialog()
+            Dim enabled = System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form)().Where(Function(f) f.Enabled).ToList()
+            Try
+                Return formToShow.ShowDialog()
+            Finally
+                enabled.ForEach(Sub(f) f.Enabled = True)
+            End Try
         End Function
 
         Public Shared Sub ShowModelessDialog(formToShow As System.Windows.Forms.Form)

@@ -82,6 +82,7 @@ Namespace Bricscad.Host
         ''' <summary>Registers the plug-in's CommandMethods and lets CALL / SHOW / SET find its types.</summary>
         Public Sub Load(asm As Reflection.Assembly)
             If Plugins.Contains(asm) Then Return
+            If Plugins.Count = 0 Then AddHandler AppDomain.CurrentDomain.AssemblyResolve, AddressOf BesidePlugins
             Plugins.Add(asm)
             For Each t In Types(asm)
                 For Each m In t.GetMethods(AnyMember Or Reflection.BindingFlags.Instance Or Reflection.BindingFlags.DeclaredOnly)
@@ -91,6 +92,16 @@ Namespace Bricscad.Host
                 Next
             Next
         End Sub
+
+        ''' <summary>A library a plug-in needs is found beside the plug-in, as the CAD program finds it.</summary>
+        Private Function BesidePlugins(sender As Object, e As ResolveEventArgs) As Reflection.Assembly
+            Dim file = New Reflection.AssemblyName(e.Name).Name & ".dll"
+            For Each p In Plugins
+                Dim path = IO.Path.Combine(IO.Path.GetDirectoryName(p.Location), file)
+                If IO.File.Exists(path) Then Return Reflection.Assembly.LoadFrom(path)
+            Next
+            Return Nothing
+        End Function
 
         ''' <summary>Runs one line as if typed, then what it queued with SendStringToExecute.</summary>
         Public Sub Execute(line As String)

@@ -1,0 +1,65 @@
+' Stand-in of the CAD program's managed API (Windows), the part that 005's node palette needs beyond the
+' core: a palette set, here a real tool window on the X display holding the plug-in's control. Docked
+' to a side, it stands at that side of the screen; closed by the user, it is hidden, as the CAD's are.
+#If ACAD Then
+Namespace Autodesk.AutoCAD.Windows
+#Else
+Namespace Bricscad.Windows
+#End If
+
+    Public Enum DockSides
+        None = 0
+        Left = 1
+        Right = 2
+        Top = 4
+        Bottom = 8
+    End Enum
+
+    Partial Public Class PaletteSet
+        Private ReadOnly form As New System.Windows.Forms.Form
+
+        Public Sub New(name As String)
+            form.Text = name
+            form.FormBorderStyle = System.Windows.Forms.FormBorderStyle.SizableToolWindow
+            form.ShowInTaskbar = False
+            form.StartPosition = System.Windows.Forms.FormStartPosition.Manual
+            AddHandler form.FormClosing, Sub(s, e)
+                                             If e.CloseReason = System.Windows.Forms.CloseReason.UserClosing Then e.Cancel = True : form.Hide()
+                                         End Sub
+        End Sub
+
+        Public Property Dock As DockSides
+
+        Public Property Size As System.Drawing.Size
+            Get
+                Return form.Size
+            End Get
+            Set(value As System.Drawing.Size)
+                form.Size = value
+            End Set
+        End Property
+
+        ''' <summary>The palette's control fills the window.</summary>
+        Public Sub Add(name As String, control As System.Windows.Forms.Control)
+            control.Dock = System.Windows.Forms.DockStyle.Fill
+            form.Controls.Add(control)
+        End Sub
+
+        Public Property Visible As Boolean
+            Get
+                Return form.Visible
+            End Get
+            Set(value As Boolean)
+                If Not value Then form.Hide() : Return
+                Dim area = System.Windows.Forms.Screen.PrimaryScreen.WorkingArea
+                Select Case Dock
+                    Case DockSides.Left, DockSides.Top : form.Location = area.Location
+                    Case DockSides.Right : form.Location = New System.Drawing.Point(area.Right - form.Width, area.Top)
+                    Case DockSides.Bottom : form.Location = New System.Drawing.Point(area.Left, area.Bottom - form.Height)
+                End Select
+                form.Show()
+            End Set
+        End Property
+    End Class
+
+End Namespace
