@@ -464,8 +464,8 @@ Partial Module Module1_h
                 Dim acTypValue(1) As TypedValue
                 acTypValue.SetValue(New TypedValue(DxfCode.Start, "Circle,"), 0)
                 ' The application name includes broj_s. For example, broj_s "3" selects circles
-                ' carrying XData for "ElneVo_KANAL3".
-                acTypValue.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo_KANAL" & broj_s), 1)
+                ' carrying XData for "ESScad_KANAL3".
+                acTypValue.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad_KANAL" & broj_s), 1)
 
                 Dim selFilter As SelectionFilter
                 selFilter = New SelectionFilter(acTypValue)
@@ -494,7 +494,7 @@ Partial Module Module1_h
                         Dim count As Integer = 0
 
                         ' get an XData container and attempt to read data
-                        Dim acResultBuf As ResultBuffer = ent.GetXDataForApplication("ElneVo_KANAL" & broj_s)
+                        Dim acResultBuf As ResultBuffer = ent.GetXDataForApplication("ESScad_KANAL" & broj_s)
                         If (acResultBuf Is Nothing) Then
                             acTrans.Dispose()
                             'this following return (and all Return statements) will not comit the transaction.
