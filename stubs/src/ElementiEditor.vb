@@ -17,6 +17,8 @@ Namespace Bricscad.EditorInput
 
     <Flags>
     Public Enum UserInputControls
+        GovernedByOrthoMode = 1
+        NullResponseAccepted = 8
         Accept3dCoordinates = 128
     End Enum
 
@@ -108,7 +110,8 @@ Namespace Bricscad.EditorInput
 
         ''' <summary>Without Accept3dCoordinates a typed Z is dropped (the point lies in the XY plane).</summary>
         Public Function AcquirePoint(options As JigPromptPointOptions) As PromptPointResult
-            Dim r = ed.AskPoint(options.Message)
+            Dim r = ed.AskPoint(options.Message, (options.UserInputControls And UserInputControls.NullResponseAccepted) <> 0)
+            LastStatus = r.Status
             If r.Status = PromptStatus.OK AndAlso (options.UserInputControls And UserInputControls.Accept3dCoordinates) = 0 Then
                 Return New PromptPointResult(PromptStatus.OK, New Point3d(r.Value.X, r.Value.Y, 0))
             End If
@@ -147,12 +150,17 @@ Namespace Bricscad.EditorInput
         End Function
 
         ''' <summary>Asks until a point is typed; ESC or the end of input cancels.</summary>
-        Friend Function AskPoint(message As String) As PromptPointResult
+        ''' <summary>With allowNone, an empty line (Enter) gives None. The point taken is also the cursor's
+        ''' point: the point monitor's handlers run with it.</summary>
+        Friend Function AskPoint(message As String, Optional allowNone As Boolean = False) As PromptPointResult
             Do
                 Dim answer = Host.HostProgram.Ask(message.Trim())
                 If answer Is Nothing Then Return New PromptPointResult(PromptStatus.Cancel, Point3d.Origin)
+                If allowNone AndAlso answer.Trim() = "" Then Return New PromptPointResult(PromptStatus.None, Point3d.Origin)
                 Try
-                    Return New PromptPointResult(PromptStatus.OK, DwgFields.ParsePoint(answer.Trim()))
+                    Dim pt = DwgFields.ParsePoint(answer.Trim())
+                    MonitorPoint(pt)
+                    Return New PromptPointResult(PromptStatus.OK, pt)
                 Catch ex As FormatException
                     WriteMessage("Invalid point." & vbLf)
                 End Try
