@@ -302,6 +302,14 @@ Public Class AU_DrawJig
 
     End Function
 
+    Protected Overrides Function Sampler(prompts As JigPrompts) As SamplerStatus
+        Dim res As PromptPointResult = prompts.AcquirePoint(New JigPromptPointOptions("Nova pozicija :"))
+        If res.Value.IsEqualTo(BasePt, New Tolerance(0.01, 0.01)) Then Return SamplerStatus.NoChange
+        BasePt = res.Value
+        vrati_tocku_move = BasePt
+        Return SamplerStatus.OK
+    End Function
+
     Protected Overrides Function WorldDraw(draw As WorldDraw) As Boolean
 
 
@@ -536,6 +544,14 @@ Public Class ISkop_DrawJig
 
     End Function
 
+    Protected Overrides Function Sampler(prompts As JigPrompts) As SamplerStatus
+        Dim res As PromptPointResult = prompts.AcquirePoint(New JigPromptPointOptions("Tocka ubacaja :"))
+        If res.Value.IsEqualTo(BasePt, New Tolerance(0.01, 0.01)) Then Return SamplerStatus.NoChange
+        BasePt = res.Value
+        VRATI_TOCKU_ISKOPA = BasePt
+        Return SamplerStatus.OK
+    End Function
+
     Protected Overrides Function WorldDraw(draw As WorldDraw) As Boolean
         ' Pravokutni okvir
         Dim ZP As New Point3d(BasePt.X, BasePt.Y, 0)
@@ -591,6 +607,14 @@ Public Class Tablica_ro_DrawJig
 
         Return myPR
 
+    End Function
+
+    Protected Overrides Function Sampler(prompts As JigPrompts) As SamplerStatus
+        Dim res As PromptPointResult = prompts.AcquirePoint(New JigPromptPointOptions("Tocka ubacaja :"))
+        If res.Value.IsEqualTo(BasePt, New Tolerance(0.01, 0.01)) Then Return SamplerStatus.NoChange
+        BasePt = res.Value
+        VRATI_TOCKU_ISKOPA = BasePt
+        Return SamplerStatus.OK
     End Function
 
     Protected Overrides Function WorldDraw(draw As WorldDraw) As Boolean

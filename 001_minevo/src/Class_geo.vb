@@ -26,6 +26,14 @@ Partial Public Class Class_geo
         Return myPR
     End Function
 
+    Protected Overrides Function Sampler(prompts As JigPrompts) As SamplerStatus
+        Dim res As PromptPointResult = prompts.AcquirePoint(New JigPromptPointOptions("Druga tocka :"))
+        If res.Value.IsEqualTo(BasePt, New Tolerance(0.01, 0.01)) Then Return SamplerStatus.NoChange
+        BasePt = res.Value
+        vrati_tocku_kvadrat = BasePt
+        Return SamplerStatus.OK
+    End Function
+
     Protected Overrides Function WorldDraw(ByVal draw As WorldDraw) As Boolean 
 
         Dim ax As Double = posalji_tocku_kvadrat.X

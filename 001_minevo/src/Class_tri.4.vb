@@ -8,12 +8,12 @@ Imports Newtonsoft.Json
 
 Partial Public Class Class_tri
     ''' <summary>
-    ''' Builds a terrain surface on layer CP_UREDENI_TEREN from selected text labels. Each label's
+    ''' Builds a terrain surface on layer lejer (CP_UREDENI_TEREN unless given) from selected text labels. Each label's
     ''' insertion point gives X and Y, and its text is parsed as the elevation Z. Points are
     ''' triangulated incrementally with circumcircle tests inside a surrounding triangle, then
     ''' written out as 3D faces.
     ''' </summary>
-    Public Shared Sub TELVILIOTriangulate_uredeni_teren_tekst()
+    Public Shared Sub ESSTriangulate_uredeni_teren_tekst(Optional ByVal lejer As String = "CP_UREDENI_TEREN", Optional ByVal boja As Short = 2)
         Dim dokument As Document = Application.DocumentManager.MdiActiveDocument
         Dim baza As Database = dokument.Database
         Dim edita As Editor = dokument.Editor
@@ -241,13 +241,13 @@ Partial Public Class Class_tri
                 Dim acBlkTblRec As BlockTableRecord
                 acBlkTblRec = TRansACC.GetObject(acBlkTbl(BlockTableRecord.ModelSpace), OpenMode.ForWrite, False)
                 ' The layer is prepared before any entity is assigned to it below.
-                kreiraj_lejer_sa_zadanom_bojom("CP_UREDENI_TEREN", 2)
-                Module1.provjera_SP_lejera("CP_UREDENI_TEREN")
+                kreiraj_lejer_sa_zadanom_bojom(lejer, boja)
+                Module1.provjera_SP_lejera(lejer)
                 'create the mesh
                 Dim acPolyFaceMesh As New PolyFaceMesh()
                 'define the properties of the polyface mesh
                 acPolyFaceMesh.SetDatabaseDefaults(baza)
-                acPolyFaceMesh.Layer = "CP_UREDENI_TEREN"
+                acPolyFaceMesh.Layer = lejer
                 'add the new object to Model space and the transaction
                 acBlkTblRec.AppendEntity(acPolyFaceMesh)
                 TRansACC.AddNewlyCreatedDBObject(acPolyFaceMesh, True)
@@ -263,7 +263,7 @@ Partial Public Class Class_tri
                     ' makes the face a triangle.
                     Dim acfacerec As New FaceRecord((PomTokaPoc(k) + 1), (PomTokaSled(k) + 1), (FlCentarx(k) + 1), 0)
                     acfacerec.SetDatabaseDefaults(baza)
-                    acfacerec.Layer = "CP_UREDENI_TEREN"
+                    acfacerec.Layer = lejer
                     acPolyFaceMesh.AppendFaceRecord(acfacerec)
                     TRansACC.AddNewlyCreatedDBObject(acfacerec, True)
                 Next
@@ -278,7 +278,7 @@ Partial Public Class Class_tri
                     Dim acEntity As Entity
                     acEntity = acDbObj
                     acEntity.SetDatabaseDefaults(baza)
-                    acEntity.Layer = "CP_UREDENI_TEREN"
+                    acEntity.Layer = lejer
                     acBlkTblRec.AppendEntity(acEntity)
                     TRansACC.AddNewlyCreatedDBObject(acEntity, True)
                 Next
@@ -293,11 +293,11 @@ Partial Public Class Class_tri
         End If
     End Sub
     ''' <summary>
-    ''' Builds a surface on layer CP_POSTOJECI_TEREN from selected block references. X, Y and Z all
+    ''' Builds a surface on layer lejer (CP_POSTOJECI_TEREN unless given) from selected block references. X, Y and Z all
     ''' come from each block's insertion point, and the triangulation is the same as in the
     ''' text-label routine.
     ''' </summary>
-    Public Shared Sub TELVILIOTriangulate_postojeci_teren_blok()
+    Public Shared Sub ESSTriangulate_postojeci_teren_blok(Optional ByVal lejer As String = "CP_POSTOJECI_TEREN", Optional ByVal boja As Short = 3)
         Dim dokument As Document = Application.DocumentManager.MdiActiveDocument
         Dim baza As Database = dokument.Database
         Dim edita As Editor = dokument.Editor
@@ -486,13 +486,13 @@ Partial Public Class Class_tri
                 acBlkTbl = TRansACC.GetObject(baza.BlockTableId, OpenMode.ForRead, False)
                 Dim acBlkTblRec As BlockTableRecord
                 acBlkTblRec = TRansACC.GetObject(acBlkTbl(BlockTableRecord.ModelSpace), OpenMode.ForWrite, False)
-                kreiraj_lejer_sa_zadanom_bojom("CP_POSTOJECI_TEREN", 3)
-                Module1.provjera_SP_lejera("CP_POSTOJECI_TEREN")
+                kreiraj_lejer_sa_zadanom_bojom(lejer, boja)
+                Module1.provjera_SP_lejera(lejer)
                 'create the mesh
                 Dim acPolyFaceMesh As New PolyFaceMesh()
                 'define the properties of the polyface mesh
                 acPolyFaceMesh.SetDatabaseDefaults(baza)
-                acPolyFaceMesh.Layer = "CP_POSTOJECI_TEREN"
+                acPolyFaceMesh.Layer = lejer
                 'add the new object to Model space and the transaction
                 acBlkTblRec.AppendEntity(acPolyFaceMesh)
                 TRansACC.AddNewlyCreatedDBObject(acPolyFaceMesh, True)
@@ -508,7 +508,7 @@ Partial Public Class Class_tri
                     ' triangle.
                     Dim acfacerec As New FaceRecord((PomTokaPoc(k) + 1), (PomTokaSled(k) + 1), (FlCentarx(k) + 1), 0)
                     acfacerec.SetDatabaseDefaults(baza)
-                    acfacerec.Layer = "CP_POSTOJECI_TEREN"
+                    acfacerec.Layer = lejer
                     acPolyFaceMesh.AppendFaceRecord(acfacerec)
                     TRansACC.AddNewlyCreatedDBObject(acfacerec, True)
                 Next
@@ -522,7 +522,7 @@ Partial Public Class Class_tri
                     Dim acEntity As Entity
                     acEntity = acDbObj
                     acEntity.SetDatabaseDefaults(baza)
-                    acEntity.Layer = "CP_POSTOJECI_TEREN"
+                    acEntity.Layer = lejer
                     acBlkTblRec.AppendEntity(acEntity)
                     TRansACC.AddNewlyCreatedDBObject(acEntity, True)
                 Next
