@@ -234,7 +234,7 @@ Class EditorSample
                     If myIds.Length > 0 Then
                         ' Only the first id of each path is opened; paths whose first object is
                         ' not a block reference are skipped.
-                        Dim myBlockReference As BlockReference = TryCast(tr.GetObject(myIds(myIds.GetLowerBound(0)), OpenMode.ForRead), BlockReference)
+                        Dim myBlockReference As BlockReference = TryCast(tr.GetObject(myIds(myIds.GetLowerBound(0)), Teigha.DatabaseServices.OpenMode.ForRead), BlockReference)
 
                         If Not myBlockReference Is Nothing Then
 
@@ -450,7 +450,7 @@ Class EditorSample_LIN
                     Dim myIds As ObjectId() = myEntityPath.GetObjectIds()
 
                     If myIds.Length > 0 Then
-                        Dim myLine As Line = TryCast(tr.GetObject(myIds(myIds.GetLowerBound(0)), OpenMode.ForRead), Line)
+                        Dim myLine As Line = TryCast(tr.GetObject(myIds(myIds.GetLowerBound(0)), Teigha.DatabaseServices.OpenMode.ForRead), Line)
 
 
                         If Not myLine Is Nothing Then

@@ -17,7 +17,7 @@ Imports System.Data.Common
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
-    Private Sub Button3_Click(sender As Object, e As EventArgs)
+    Private Sub Button3_Click(sender As Object, e As EventArgs) Handles Button3.Click
 
 
         ' The diameter is written into XData slot 5 and into the labels as typed. Only text that

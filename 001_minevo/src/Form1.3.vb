@@ -16,7 +16,7 @@ Partial Public Class Form1
     ''' Fills the HEPLAST material and diameter lists for the checked network type. Each branch
     ''' clears the lists before adding, so repeated clicks never duplicate entries.
     ''' </summary>
-    Private Sub RadioButton4_CheckedChanged_1(sender As System.Object, e As System.EventArgs)
+    Private Sub RadioButton4_CheckedChanged_1(sender As System.Object, e As System.EventArgs) Handles RadioButton4.CheckedChanged
 
 
         If RadioButton1.Checked Then
@@ -101,7 +101,7 @@ Partial Public Class Form1
     ''' separate If blocks, so if more than one button were checked, the later block would overwrite
     ''' the lists.
     ''' </summary>
-    Private Sub RadioButton5_CheckedChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub RadioButton5_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles RadioButton5.CheckedChanged
         If RadioButton1.Checked Then
             ComboBox1.Items.Clear()
             ComboBox1.Enabled = False

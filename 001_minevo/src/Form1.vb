@@ -35,7 +35,7 @@ Partial Public Class Form1
     Friend WithEvents RadioButton4 As System.Windows.Forms.RadioButton
     Friend WithEvents RadioButton5 As System.Windows.Forms.RadioButton
 
-    Private Sub Form1_Load(sender As Object, e As EventArgs)
+    Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
         ' b_crtanje_cijevi True means a new pipe is being drawn. False means an existing pipe is
         ' being edited, with its settings taken from the podatak*_c and G_PODATAK_* values.
@@ -139,7 +139,7 @@ Partial Public Class Form1
     ''' CheckedChanged also fires when the button is cleared, so this reload happens on deselection
     ''' too.
     ''' </summary>
-    Private Sub RadioButton2_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub RadioButton2_CheckedChanged(sender As Object, e As EventArgs) Handles RadioButton2.CheckedChanged
         'PEHD --------------------------------------------------------------------------------------------------------
 
         RadioButton5.Checked = True
@@ -186,7 +186,7 @@ Partial Public Class Form1
     ''' Corrugated pipe: the lists depend on whether DN/OD (RadioButton5) or DN/ID (RadioButton4) is
     ''' active. With neither checked, nothing changes.
     ''' </summary>
-    Private Sub RadioButton3_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub RadioButton3_CheckedChanged(sender As Object, e As EventArgs) Handles RadioButton3.CheckedChanged
         'PEHD KORUGIRANA--------------------------------------------------------------------------------------------------------
 
         If RadioButton5.Checked = True Then
@@ -252,7 +252,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub CheckBox1_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub CheckBox1_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBox1.CheckedChanged
         If b_crtanje_cijevi = True Then
 
             ' Unchecking also clears CheckBox2 and CheckBox3, so neither option stays on while it
@@ -279,7 +279,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub ComboBox2_SelectedIndexChanged(sender As Object, e As EventArgs)
+    Private Sub ComboBox2_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ComboBox2.SelectedIndexChanged
         Dim i As Integer = ComboBox2.SelectedIndex
         Dim o As Object = ComboBox2.SelectedItem
 

@@ -78,7 +78,7 @@ Partial Public Class Form2
     ''' INSERTIRANJE_ro = 0 sets it up for editing an object's settings, and podatak30_c selects
     ''' which options apply.
     ''' </summary>
-    Private Sub Form2_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Form2_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         ' Reset on every load so a count from an earlier use of the dialog is not carried over.
         iden_promjena_koljeno_broj = 0

@@ -473,7 +473,7 @@ Partial Public Class Form2
     ''' locked. CheckBox5 is cleared as well as disabled, so no tick left over from another mode
     ''' remains.
     ''' </summary>
-    Private Sub RadioButton12_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub RadioButton12_CheckedChanged(sender As Object, e As EventArgs) Handles RadioButton12.CheckedChanged
         'primjena
         CheckBox5.Enabled = False
         CheckBox5.Checked = False
@@ -507,7 +507,7 @@ Partial Public Class Form2
     ''' CheckBox5 is offered only while INSERTIRANJE_ro is 0; otherwise it keeps whatever tick it
     ''' had.
     ''' </summary>
-    Private Sub RadioButton11_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub RadioButton11_CheckedChanged(sender As Object, e As EventArgs) Handles RadioButton11.CheckedChanged
         'primjena
         If CheckBox5.Checked = False Then
             Label10.Text = "Naziv RO-a:"
@@ -548,7 +548,7 @@ Partial Public Class Form2
     ''' This is like RadioButton12, except that only RadioButton15 is offered and CheckBox3 is
     ''' forced on and locked, so this mode always runs with it ticked.
     ''' </summary>
-    Private Sub RadioButton13_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub RadioButton13_CheckedChanged(sender As Object, e As EventArgs) Handles RadioButton13.CheckedChanged
         'primjena
         CheckBox5.Enabled = False
         CheckBox5.Checked = False

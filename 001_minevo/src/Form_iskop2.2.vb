@@ -6,7 +6,7 @@ Partial Public Class Form_iskop2
     ''' it fills cells 7 to 16 of its row and of the shaft rows beside it, then rewrites the
     ''' SUMA row.
     ''' </summary>
-    Private Sub RadioButton2_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub RadioButton2_CheckedChanged(sender As Object, e As EventArgs) Handles RadioButton2.CheckedChanged
         ' Any failing statement, such as a cell that will not convert to a number or a list
         ' index out of range, is skipped and the next one runs. A bad input leaves the
         ' affected cells with their earlier contents and does not stop the fill.

@@ -1,7 +1,7 @@
 Partial Class Form_iskop2
     Inherits System.Windows.Forms.Form
 
-    Private Sub RadioButton1_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub RadioButton1_CheckedChanged(sender As Object, e As EventArgs) Handles RadioButton1.CheckedChanged
         ' Any failing statement is skipped and the next one runs. A cell that cannot be read or
         ' converted therefore never stops the table; the value that statement would have set is
         ' just not written.

@@ -6,7 +6,7 @@ Partial Public Class Form_iskop2
     ''' rows 1, 3, 5 and so on. The even row just before or after a section holds its manhole,
     ''' so a section at row i also writes into rows i - 1 and i + 1.
     ''' </summary>
-    Private Sub Button4_Click(sender As Object, e As EventArgs)
+    Private Sub Button4_Click(sender As Object, e As EventArgs) Handles Button4.Click
         ' Any statement that throws is skipped and execution continues with the next one. An
         ' empty or non-numeric cell therefore leaves that output as it was, and the rest of
         ' the run carries on.

@@ -1,7 +1,7 @@
 Partial Class Form_iskop2
     Inherits System.Windows.Forms.Form
 
-    Private Sub Button3_Click(sender As Object, e As EventArgs)
+    Private Sub Button3_Click(sender As Object, e As EventArgs) Handles Button3.Click
 
         ' Any failing statement, such as cell text that will not convert or an index past the end
         ' of a list or the grid, is skipped and execution continues with the next one. The cells

@@ -13,7 +13,7 @@ Partial Public Class Form_iskop2
 
     Friend WithEvents DataGridView1 As System.Windows.Forms.DataGridView
 
-    Private Sub Button2_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub Button2_Click(sender As System.Object, e As System.EventArgs) Handles Button2.Click
         PROMJENA_CELIJE = 0
 
         ' From here on any runtime error skips the failing statement and drawing goes on, so a bad

@@ -702,7 +702,7 @@ Partial Module Module1
                     Dim novi_podaci_d_sa_podatcima_lijevo As String = ""
                     Dim novi_podaci_lijevo_samo_oib_okna As String = ""
 
-                    For ro = podatak_cijev To UBound(vektor1)
+                    For ro As Integer = podatak_cijev To UBound(vektor1)
 
                         If ro = podatak_cijev Then
                             novi_podaci_lijevo_samo_oib_okna = vektor1(ro)
@@ -739,7 +739,7 @@ Partial Module Module1
                     Dim novi_podaci_d_sa_podatcima_lijevo1 As String = ""
                     Dim novi_podaci_lijevo_samo_oib_okna1 As String = ""
 
-                    For ro = podatak_cijev To UBound(vektor1)
+                    For ro As Integer = podatak_cijev To UBound(vektor1)
 
                         If ro = podatak_cijev Then
                             novi_podaci_lijevo_samo_oib_okna1 = vektor1(ro)
@@ -763,7 +763,7 @@ Partial Module Module1
                     Dim novi_podaci_d_sa_podatcima_lijevo As String = ""
                     Dim novi_podaci_lijevo_samo_oib_okna As String = ""
 
-                    For ro = 0 To podatak_cijev - 1
+                    For ro As Integer = 0 To podatak_cijev - 1
 
                         If ro = 0 Then
                             novi_podaci_lijevo_samo_oib_okna = vektor1(ro)

@@ -576,4 +576,809 @@ Partial Public Class UserControl1
         alat_int = 1
         Label1.Visible = False
     End Sub
+
+    Private Sub Button21_Click(sender As System.Object, e As System.EventArgs) Handles Button21.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("ESSCOPY ", True, False, False)
+    End Sub
+
+    Private Sub Button21_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Button21.MouseMove
+        If alat_int = 1 Then
+            If public_show_alat = 0 Then Label1.Visible = True
+            Label1.Text = "Alat: Kopiraj kanal"
+            alat_int = 0
+        End If
+    End Sub
+
+    Private Sub Button22_Click(sender As System.Object, e As System.EventArgs) Handles Button22.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("ESSKORIGIRAJTROKUT ", True, False, False)
+    End Sub
+
+    Private Sub Button22_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Button22.MouseMove
+        If alat_int = 1 Then
+            If public_show_alat = 0 Then Label1.Visible = True
+            Label1.Text = "Alat: Korigiraj trokut"
+            alat_int = 0
+        End If
+    End Sub
+
+    Private Sub Button23_Click(sender As System.Object, e As System.EventArgs) Handles Button23.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("ESSUVOZ ", True, False, False)
+    End Sub
+
+    Private Sub Button23_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Button23.MouseMove
+        If alat_int = 1 Then
+            If public_show_alat = 0 Then Label1.Visible = True
+            Label1.Text = "Alat: Uvezi kanale iz crteza"
+            alat_int = 0
+        End If
+    End Sub
+
+    Private Sub Button24_Click(sender As System.Object, e As System.EventArgs) Handles Button24.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("ESSREGO ", True, False, False)
+    End Sub
+
+    Private Sub Button24_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Button24.MouseMove
+        If alat_int = 1 Then
+            If public_show_alat = 0 Then Label1.Visible = True
+            Label1.Text = "Alat: Registracija"
+            alat_int = 0
+        End If
+    End Sub
+
+    Private Sub Button33_Click(sender As System.Object, e As System.EventArgs) Handles Button33.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("ESSTRIANGU ", True, False, False)
+    End Sub
+
+    Private Sub Button33_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Button33.MouseMove
+        If alat_int = 1 Then
+            If public_show_alat = 0 Then Label1.Visible = True
+            Label1.Text = "Alat: Triangulacija uredenog terena iz tocaka"
+            alat_int = 0
+        End If
+    End Sub
+
+    Private Sub Button34_Click(sender As System.Object, e As System.EventArgs) Handles Button34.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("ESSTRIANGUTEKST ", True, False, False)
+    End Sub
+
+    Private Sub Button34_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Button34.MouseMove
+        If alat_int = 1 Then
+            If public_show_alat = 0 Then Label1.Visible = True
+            Label1.Text = "Alat: Triangulacija uredenog terena iz teksta"
+            alat_int = 0
+        End If
+    End Sub
+
+    Private Sub Button35_Click(sender As System.Object, e As System.EventArgs) Handles Button35.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("ESSTRIANGUBLOK ", True, False, False)
+    End Sub
+
+    Private Sub Button35_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Button35.MouseMove
+        If alat_int = 1 Then
+            If public_show_alat = 0 Then Label1.Visible = True
+            Label1.Text = "Alat: Triangulacija uredenog terena iz blokova"
+            alat_int = 0
+        End If
+    End Sub
+
+    Private Sub Button36_Click(sender As System.Object, e As System.EventArgs) Handles Button36.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("ESSTRIANGUPFM ", True, False, False)
+    End Sub
+
+    Private Sub Button36_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Button36.MouseMove
+        If alat_int = 1 Then
+            If public_show_alat = 0 Then Label1.Visible = True
+            Label1.Text = "Alat: Triangulacija uredenog terena iz polyface mesha"
+            alat_int = 0
+        End If
+    End Sub
+
+    Private Sub Button37_Click(sender As System.Object, e As System.EventArgs) Handles Button37.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("ESSTRIANGP ", True, False, False)
+    End Sub
+
+    Private Sub Button37_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Button37.MouseMove
+        If alat_int = 1 Then
+            If public_show_alat = 0 Then Label1.Visible = True
+            Label1.Text = "Alat: Triangulacija postojeceg terena iz tocaka"
+            alat_int = 0
+        End If
+    End Sub
+
+    Private Sub Button38_Click(sender As System.Object, e As System.EventArgs) Handles Button38.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("ESSTRIANGPTEKST ", True, False, False)
+    End Sub
+
+    Private Sub Button38_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Button38.MouseMove
+        If alat_int = 1 Then
+            If public_show_alat = 0 Then Label1.Visible = True
+            Label1.Text = "Alat: Triangulacija postojeceg terena iz teksta"
+            alat_int = 0
+        End If
+    End Sub
+
+    Private Sub Button39_Click(sender As System.Object, e As System.EventArgs) Handles Button39.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("ESSTRIANGPBLOK ", True, False, False)
+    End Sub
+
+    Private Sub Button39_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Button39.MouseMove
+        If alat_int = 1 Then
+            If public_show_alat = 0 Then Label1.Visible = True
+            Label1.Text = "Alat: Triangulacija postojeceg terena iz blokova"
+            alat_int = 0
+        End If
+    End Sub
+
+    Private Sub Button40_Click(sender As System.Object, e As System.EventArgs) Handles Button40.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("ESSTRIANGPPFM ", True, False, False)
+    End Sub
+
+    Private Sub Button40_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Button40.MouseMove
+        If alat_int = 1 Then
+            If public_show_alat = 0 Then Label1.Visible = True
+            Label1.Text = "Alat: Triangulacija postojeceg terena iz polyface mesha"
+            alat_int = 0
+        End If
+    End Sub
+
+    Private Sub Button41_Click(sender As System.Object, e As System.EventArgs) Handles Button41.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        ' No command carries this routine, so it runs here, outside a command: the drawing is
+        ' locked for the blocks it moves.
+        Using lock As DocumentLock = adoc.LockDocument()
+            Class_tri.geoESS()
+        End Using
+    End Sub
+
+    Private Sub Button41_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Button41.MouseMove
+        If alat_int = 1 Then
+            If public_show_alat = 0 Then Label1.Visible = True
+            Label1.Text = "Alat: Visina bloka iz atributa"
+            alat_int = 0
+        End If
+    End Sub
+
+    Private Sub Button42_Click(sender As System.Object, e As System.EventArgs) Handles Button42.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("ESSPRIKAZIDTM ", True, False, False)
+    End Sub
+
+    Private Sub Button42_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Button42.MouseMove
+        If alat_int = 1 Then
+            If public_show_alat = 0 Then Label1.Visible = True
+            Label1.Text = "Alat: Prikazi digitalni model terena"
+            alat_int = 0
+        End If
+    End Sub
+
+    Private Sub Button43_Click(sender As System.Object, e As System.EventArgs) Handles Button43.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("ESSSAKRIJDTM ", True, False, False)
+    End Sub
+
+    Private Sub Button43_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Button43.MouseMove
+        If alat_int = 1 Then
+            If public_show_alat = 0 Then Label1.Visible = True
+            Label1.Text = "Alat: Sakrij digitalni model terena"
+            alat_int = 0
+        End If
+    End Sub
+
+    Private Sub Button44_Click(sender As System.Object, e As System.EventArgs) Handles Button44.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("ESSOBRISIDTM ", True, False, False)
+    End Sub
+
+    Private Sub Button44_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Button44.MouseMove
+        If alat_int = 1 Then
+            If public_show_alat = 0 Then Label1.Visible = True
+            Label1.Text = "Alat: Obrisi digitalni model terena"
+            alat_int = 0
+        End If
+    End Sub
+
+    Private Sub Button45_Click(sender As System.Object, e As System.EventArgs) Handles Button45.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("ESSGEOWMS ", True, False, False)
+    End Sub
+
+    Private Sub Button45_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Button45.MouseMove
+        If alat_int = 1 Then
+            If public_show_alat = 0 Then Label1.Visible = True
+            Label1.Text = "Alat: WMS podloga"
+            alat_int = 0
+        End If
+    End Sub
+
+    Private Sub Button46_Click(sender As System.Object, e As System.EventArgs) Handles Button46.Click
+        SetFocus(Application.MainWindow.Handle)
+        essgt_sub()
+    End Sub
+
+    Private Sub Button46_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Button46.MouseMove
+        If alat_int = 1 Then
+            If public_show_alat = 0 Then Label1.Visible = True
+            Label1.Text = "Alat: ESSGT"
+            alat_int = 0
+        End If
+    End Sub
+
+    Private Sub Button47_Click(sender As System.Object, e As System.EventArgs) Handles Button47.Click
+        SetFocus(Application.MainWindow.Handle)
+        essgetatt_sub()
+    End Sub
+
+    Private Sub Button47_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Button47.MouseMove
+        If alat_int = 1 Then
+            If public_show_alat = 0 Then Label1.Visible = True
+            Label1.Text = "Alat: ESSGETATT"
+            alat_int = 0
+        End If
+    End Sub
+
+    Private Sub Button48_Click(sender As System.Object, e As System.EventArgs) Handles Button48.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("T7D ", True, False, False)
+    End Sub
+
+    Private Sub Button48_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Button48.MouseMove
+        If alat_int = 1 Then
+            If public_show_alat = 0 Then Label1.Visible = True
+            Label1.Text = "Alat: T7D"
+            alat_int = 0
+        End If
+    End Sub
+
+    Private Sub Button49_Click(sender As System.Object, e As System.EventArgs) Handles Button49.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("ESSZOOMK ", True, False, False)
+    End Sub
+
+    Private Sub Button49_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Button49.MouseMove
+        If alat_int = 1 Then
+            If public_show_alat = 0 Then Label1.Visible = True
+            Label1.Text = "Alat: Zumiraj na kanal"
+            alat_int = 0
+        End If
+    End Sub
+
+    Private Sub Button50_Click(sender As System.Object, e As System.EventArgs) Handles Button50.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("ESSILK ", True, False, False)
+    End Sub
+
+    Private Sub Button50_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Button50.MouseMove
+        If alat_int = 1 Then
+            If public_show_alat = 0 Then Label1.Visible = True
+            Label1.Text = "Alat: Osvjezi popis kanala"
+            alat_int = 0
+        End If
+    End Sub
+
+    Private Sub Button51_Click(sender As System.Object, e As System.EventArgs) Handles Button51.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("GUMB ", True, False, False)
+    End Sub
+
+    Private Sub Button51_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Button51.MouseMove
+        If alat_int = 1 Then
+            If public_show_alat = 0 Then Label1.Visible = True
+            Label1.Text = "Alat: GUMB"
+            alat_int = 0
+        End If
+    End Sub
+
+    Private Sub Button52_Click(sender As System.Object, e As System.EventArgs) Handles Button52.Click
+        SetFocus(Application.MainWindow.Handle)
+        UPISterena_sub()
+    End Sub
+
+    Private Sub Button52_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Button52.MouseMove
+        If alat_int = 1 Then
+            If public_show_alat = 0 Then Label1.Visible = True
+            Label1.Text = "Alat: Upis tocaka terena"
+            alat_int = 0
+        End If
+    End Sub
+
+    Private Sub Button53_Click(sender As System.Object, e As System.EventArgs) Handles Button53.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("ESSTEKSTOIC2 ", True, False, False)
+    End Sub
+
+    Private Sub Button53_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Button53.MouseMove
+        If alat_int = 1 Then
+            If public_show_alat = 0 Then Label1.Visible = True
+            Label1.Text = "Alat: Ispisi tekst vise cijevi"
+            alat_int = 0
+        End If
+    End Sub
+
+    Private Sub Button54_Click(sender As System.Object, e As System.EventArgs) Handles Button54.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("ESSROTKANAL ", True, False, False)
+    End Sub
+
+    Private Sub Button54_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Button54.MouseMove
+        If alat_int = 1 Then
+            If public_show_alat = 0 Then Label1.Visible = True
+            Label1.Text = "Alat: Rotiraj kanal"
+            alat_int = 0
+        End If
+    End Sub
+
+    Private Sub Button55_Click(sender As System.Object, e As System.EventArgs) Handles Button55.Click
+        SetFocus(Application.MainWindow.Handle)
+        ispisterena_sub()
+    End Sub
+
+    Private Sub Button55_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Button55.MouseMove
+        If alat_int = 1 Then
+            If public_show_alat = 0 Then Label1.Visible = True
+            Label1.Text = "Alat: Ispis tocaka terena"
+            alat_int = 0
+        End If
+    End Sub
+
+    Private Sub Button56_Click(sender As System.Object, e As System.EventArgs) Handles Button56.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("ESSTABLICARO ", True, False, False)
+    End Sub
+
+    Private Sub Button56_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Button56.MouseMove
+        If alat_int = 1 Then
+            If public_show_alat = 0 Then Label1.Visible = True
+            Label1.Text = "Alat: Ispisi tabelarni prikaz okna"
+            alat_int = 0
+        End If
+    End Sub
+
+    Private Sub Button57_Click(sender As System.Object, e As System.EventArgs) Handles Button57.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("ESSZOOMU ", True, False, False)
+    End Sub
+
+    Private Sub Button57_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Button57.MouseMove
+        If alat_int = 1 Then
+            If public_show_alat = 0 Then Label1.Visible = True
+            Label1.Text = "Alat: Zumiraj na uzduzni profil"
+            alat_int = 0
+        End If
+    End Sub
+
+    Private Sub Button58_Click(sender As System.Object, e As System.EventArgs) Handles Button58.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("ESSPOP1 ", True, False, False)
+    End Sub
+
+    Private Sub Button58_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Button58.MouseMove
+        If alat_int = 1 Then
+            If public_show_alat = 0 Then Label1.Visible = True
+            Label1.Text = "Alat: Crtaj instalaciju ili objekt kao polyliniju"
+            alat_int = 0
+        End If
+    End Sub
+
+    Private Sub Button59_Click(sender As System.Object, e As System.EventArgs) Handles Button59.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("ESSPOP2 ", True, False, False)
+    End Sub
+
+    Private Sub Button59_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Button59.MouseMove
+        If alat_int = 1 Then
+            If public_show_alat = 0 Then Label1.Visible = True
+            Label1.Text = "Alat: Crtaj instalaciju ili objekt kao liniju"
+            alat_int = 0
+        End If
+    End Sub
+
+    Private Sub Button60_Click(sender As System.Object, e As System.EventArgs) Handles Button60.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("ESSPOP3 ", True, False, False)
+    End Sub
+
+    Private Sub Button60_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Button60.MouseMove
+        If alat_int = 1 Then
+            If public_show_alat = 0 Then Label1.Visible = True
+            Label1.Text = "Alat: Konvertiraj instalaciju ili objekt u polyliniju"
+            alat_int = 0
+        End If
+    End Sub
+
+    Private Sub Button61_Click(sender As System.Object, e As System.EventArgs) Handles Button61.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("ESSPOP4 ", True, False, False)
+    End Sub
+
+    Private Sub Button61_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Button61.MouseMove
+        If alat_int = 1 Then
+            If public_show_alat = 0 Then Label1.Visible = True
+            Label1.Text = "Alat: Crtaj poprecni presjek"
+            alat_int = 0
+        End If
+    End Sub
+
+    Private Sub Button62_Click(sender As System.Object, e As System.EventArgs) Handles Button62.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("ESSPOP5 ", True, False, False)
+    End Sub
+
+    Private Sub Button62_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Button62.MouseMove
+        If alat_int = 1 Then
+            If public_show_alat = 0 Then Label1.Visible = True
+            Label1.Text = "Alat: Ispisi tekst poprecnog presjeka"
+            alat_int = 0
+        End If
+    End Sub
+
+    Private Sub Button63_Click(sender As System.Object, e As System.EventArgs) Handles Button63.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("ESSPOP6 ", True, False, False)
+    End Sub
+
+    Private Sub Button63_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Button63.MouseMove
+        If alat_int = 1 Then
+            If public_show_alat = 0 Then Label1.Visible = True
+            Label1.Text = "Alat: Ispisi oznaku poprecnog presjeka"
+            alat_int = 0
+        End If
+    End Sub
+
+    Private Sub Button64_Click(sender As System.Object, e As System.EventArgs) Handles Button64.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("ESSINSTU1 ", True, False, False)
+    End Sub
+
+    Private Sub Button64_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Button64.MouseMove
+        If alat_int = 1 Then
+            If public_show_alat = 0 Then Label1.Visible = True
+            Label1.Text = "Alat: Ucrtaj instalaciju u uzduzni profil"
+            alat_int = 0
+        End If
+    End Sub
+
+    Private Sub Button65_Click(sender As System.Object, e As System.EventArgs) Handles Button65.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("ESSINSTU2 ", True, False, False)
+    End Sub
+
+    Private Sub Button65_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Button65.MouseMove
+        If alat_int = 1 Then
+            If public_show_alat = 0 Then Label1.Visible = True
+            Label1.Text = "Alat: Ucrtaj krizanje cijevi u uzduzne profile"
+            alat_int = 0
+        End If
+    End Sub
+
+    Private Sub Button66_Click(sender As System.Object, e As System.EventArgs) Handles Button66.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("ESSPOLY ", True, False, False)
+    End Sub
+
+    Private Sub Button66_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Button66.MouseMove
+        If alat_int = 1 Then
+            If public_show_alat = 0 Then Label1.Visible = True
+            Label1.Text = "Alat: Crtaj zone"
+            alat_int = 0
+        End If
+    End Sub
+
+    Private Sub Button67_Click(sender As System.Object, e As System.EventArgs) Handles Button67.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("ESSBRISIPOLY ", True, False, False)
+    End Sub
+
+    Private Sub Button67_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Button67.MouseMove
+        If alat_int = 1 Then
+            If public_show_alat = 0 Then Label1.Visible = True
+            Label1.Text = "Alat: Obrisi zone"
+            alat_int = 0
+        End If
+    End Sub
+
+    Private Sub Button68_Click(sender As System.Object, e As System.EventArgs) Handles Button68.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("POVRSINE ", True, False, False)
+    End Sub
+
+    Private Sub Button68_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Button68.MouseMove
+        If alat_int = 1 Then
+            If public_show_alat = 0 Then Label1.Visible = True
+            Label1.Text = "Alat: Povrsine"
+            alat_int = 0
+        End If
+    End Sub
+
+    Private Sub Button69_Click(sender As System.Object, e As System.EventArgs) Handles Button69.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("H_OB_SAN ", True, False, False)
+    End Sub
+
+    Private Sub Button69_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Button69.MouseMove
+        If alat_int = 1 Then
+            If public_show_alat = 0 Then Label1.Visible = True
+            Label1.Text = "Alat: Hidraulicki proracun mjesovite kanalizacije"
+            alat_int = 0
+        End If
+    End Sub
+
+    Private Sub Button70_Click(sender As System.Object, e As System.EventArgs) Handles Button70.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("H_OB ", True, False, False)
+    End Sub
+
+    Private Sub Button70_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Button70.MouseMove
+        If alat_int = 1 Then
+            If public_show_alat = 0 Then Label1.Visible = True
+            Label1.Text = "Alat: Hidraulicki proracun oborinske kanalizacije"
+            alat_int = 0
+        End If
+    End Sub
+
+    Private Sub Button71_Click(sender As System.Object, e As System.EventArgs) Handles Button71.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("H_SAN ", True, False, False)
+    End Sub
+
+    Private Sub Button71_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Button71.MouseMove
+        If alat_int = 1 Then
+            If public_show_alat = 0 Then Label1.Visible = True
+            Label1.Text = "Alat: Hidraulicki proracun sanitarne kanalizacije"
+            alat_int = 0
+        End If
+    End Sub
+
+    Private Sub Button72_Click(sender As System.Object, e As System.EventArgs) Handles Button72.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("ESSVODA ", True, False, False)
+    End Sub
+
+    Private Sub Button72_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Button72.MouseMove
+        If alat_int = 1 Then
+            If public_show_alat = 0 Then Label1.Visible = True
+            Label1.Text = "Alat: Vodovod"
+            alat_int = 0
+        End If
+    End Sub
+
+    Private Sub Button73_Click(sender As System.Object, e As System.EventArgs) Handles Button73.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("ESSEPANET ", True, False, False)
+    End Sub
+
+    Private Sub Button73_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Button73.MouseMove
+        If alat_int = 1 Then
+            If public_show_alat = 0 Then Label1.Visible = True
+            Label1.Text = "Alat: Izvoz u EPANET"
+            alat_int = 0
+        End If
+    End Sub
+
+    Private Sub Button74_Click(sender As System.Object, e As System.EventArgs) Handles Button74.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("S ", True, False, False)
+    End Sub
+
+    Private Sub Button74_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Button74.MouseMove
+        If alat_int = 1 Then
+            If public_show_alat = 0 Then Label1.Visible = True
+            Label1.Text = "Alat: S"
+            alat_int = 0
+        End If
+    End Sub
+
+    Private Sub Button75_Click(sender As System.Object, e As System.EventArgs) Handles Button75.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("PO2 ", True, False, False)
+    End Sub
+
+    Private Sub Button75_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Button75.MouseMove
+        If alat_int = 1 Then
+            If public_show_alat = 0 Then Label1.Visible = True
+            Label1.Text = "Alat: PO2"
+            alat_int = 0
+        End If
+    End Sub
+
+    Private Sub Button76_Click(sender As System.Object, e As System.EventArgs) Handles Button76.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("ESSGT3D ", True, False, False)
+    End Sub
+
+    Private Sub Button76_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Button76.MouseMove
+        If alat_int = 1 Then
+            If public_show_alat = 0 Then Label1.Visible = True
+            Label1.Text = "Alat: ESSGT3D"
+            alat_int = 0
+        End If
+    End Sub
+
+    Private Sub Button77_Click(sender As System.Object, e As System.EventArgs) Handles Button77.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("PO1 ", True, False, False)
+    End Sub
+
+    Private Sub Button77_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Button77.MouseMove
+        If alat_int = 1 Then
+            If public_show_alat = 0 Then Label1.Visible = True
+            Label1.Text = "Alat: PO1"
+            alat_int = 0
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The channel picked in the list is the one ESSZOOMK, ESSZOOMU, ESSGASIK and ESSPALIK work on
+    ''' when no USERS1 marker came with them. Picking a channel also shows its two zoom buttons.
+    ''' </summary>
+    Private Sub ListView1_SelectedIndexChanged(sender As Object, e As System.EventArgs) Handles ListView1.SelectedIndexChanged
+        If ListView1.SelectedItems.Count > 0 Then
+            SELEKTIRANI_BR_KANALA_PUBLIC = ListView1.SelectedItems(0).Text
+            Button49.Visible = True
+            Button57.Visible = True
+        End If
+    End Sub
+
+    Private Sub IzradiKanalToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles IzradiKanalToolStripMenuItem.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("ESSKANAL ", True, False, False)
+    End Sub
+
+    Private Sub IzradiProfilToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles IzradiProfilToolStripMenuItem.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("ESSUZDUZNI ", True, False, False)
+    End Sub
+
+    Private Sub ZumirajKanalToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles ZumirajKanalToolStripMenuItem.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("ESSZOOMK ", True, False, False)
+    End Sub
+
+    Private Sub ZumirajProfilToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles ZumirajProfilToolStripMenuItem.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("ESSZOOMU ", True, False, False)
+    End Sub
+
+    Private Sub ObrisiKanalToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles ObrisiKanalToolStripMenuItem.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("ESSKANALBRIS ", True, False, False)
+    End Sub
+
+    Private Sub ObrisiProfilToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles ObrisiProfilToolStripMenuItem.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("ESSBRISPROF ", True, False, False)
+    End Sub
+
+    Private Sub PostavkeKanalaToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles PostavkeKanalaToolStripMenuItem.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("ESSOPKAN ", True, False, False)
+    End Sub
+
+    Private Sub PaligasiKanalToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles PaligasiKanalToolStripMenuItem.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("ESSGASIK ", True, False, False)
+    End Sub
+
+    Private Sub PrikaziKanalToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles PrikaziKanalToolStripMenuItem.Click
+        SetFocus(Application.MainWindow.Handle)
+        Dim adoc As Document = Application.DocumentManager.MdiActiveDocument
+        adoc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        adoc.SendStringToExecute("ESSPALIK ", True, False, False)
+    End Sub
 End Class

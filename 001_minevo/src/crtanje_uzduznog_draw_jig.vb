@@ -30,6 +30,14 @@ Public Class crtanje_uzduznog_draw_jig
 
     End Function
 
+    Protected Overrides Function Sampler(prompts As JigPrompts) As SamplerStatus
+        Dim res As PromptPointResult = prompts.AcquirePoint(New JigPromptPointOptions("Tocka ubacaja uzduznog profila :"))
+        If res.Value.IsEqualTo(BasePt, New Tolerance(0.01, 0.01)) Then Return SamplerStatus.NoChange
+        BasePt = res.Value
+        Base.vrati_tocku_uzduzni = BasePt
+        Return SamplerStatus.OK
+    End Function
+
     ''' <summary>
     ''' Returns True without drawing anything, so no preview geometry appears while dragging.
     ''' </summary>

@@ -45,6 +45,14 @@ Public Class micanje_kota_draw_jig
         Return myPR
     End Function
 
+    Protected Overrides Function Sampler(prompts As JigPrompts) As SamplerStatus
+        Dim res As PromptPointResult = prompts.AcquirePoint(New JigPromptPointOptions("Nova pozicija kote :"))
+        If res.Value.IsEqualTo(BasePt, New Tolerance(0.01, 0.01)) Then Return SamplerStatus.NoChange
+        BasePt = res.Value
+        vrati_tocku_micanje_kota = BasePt
+        Return SamplerStatus.OK
+    End Function
+
     ''' <summary>
     ''' Any other marker type draws nothing. The shared height and slope then keep their last
     ''' values.

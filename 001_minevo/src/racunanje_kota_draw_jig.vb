@@ -31,6 +31,14 @@ Public Class racunanje_kota_draw_jig
    End Function
 
 
+   Protected Overrides Function Sampler(prompts As JigPrompts) As SamplerStatus
+       Dim res As PromptPointResult = prompts.AcquirePoint(New JigPromptPointOptions("Druga kota :"))
+       If res.Value.IsEqualTo(BasePt, New Tolerance(0.01, 0.01)) Then Return SamplerStatus.NoChange
+       BasePt = res.Value
+       vrati_tocku_racunanje_kota = BasePt
+       Return SamplerStatus.OK
+   End Function
+
    Protected Overrides Function WorldDraw(ByVal draw As WorldDraw) As Boolean
 
        draw.Geometry.WorldLine(pozicija_prvog, vrati_tocku_racunanje_kota)

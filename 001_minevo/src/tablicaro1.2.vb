@@ -23,7 +23,7 @@ Partial Public Class tablicaro1
     ''' every eight rows of ListView1: header, rows, flow scheme with pipe arrows, frame and footer,
     ''' with pages side by side 42 units apart.
     ''' </summary>
-    Private Sub Button2_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub Button2_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button2.Click
 
         ' With On Error Resume Next, a statement that raises an error is skipped and the next one
         ' runs. Drawing therefore continues past a field CDbl cannot read, a block or layer name

@@ -16,7 +16,7 @@ Partial Public Class tablicaro1
     Friend WithEvents ListBox8 As System.Windows.Forms.ListBox
     Friend WithEvents ListView1 As System.Windows.Forms.ListView
 
-    Private Sub Button5_Click(sender As Object, e As EventArgs)
+    Private Sub Button5_Click(sender As Object, e As EventArgs) Handles Button5.Click
         ' Any statement that throws is skipped and the next one still runs, so one failing
         ' RemoveAt does not stop the other lists.
         On Error Resume Next

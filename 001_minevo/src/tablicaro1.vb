@@ -5,7 +5,7 @@ Partial Class tablicaro1
     ''' <summary>
     ''' Load handler with an empty body, so opening runs no setup here.
     ''' </summary>
-    Private Sub tablicaro1_Load(sender As Object, e As EventArgs)
+    Private Sub tablicaro1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
     End Sub
 End Class

@@ -62,7 +62,9 @@ Namespace Bricscad.ApplicationServices
             End Get
             Set(value As Document)
                 If Not Docs.Contains(value) Then Docs.Add(value)
+                If value Is active Then Return
                 active = value
+                OnBecameCurrent(value)
             End Set
         End Property
     End Class

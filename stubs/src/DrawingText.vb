@@ -7,12 +7,16 @@
 ' - handle: hexadecimal, as the CAD shows it. OPEN keeps it; without one the next free handle is given
 '   (give all handles or none: a handle already in use is an error). Handles below 20 are the tables'.
 ' - TYPE: the DXF type name: LINE, CIRCLE, POINT, TEXT, INSERT, LWPOLYLINE (and what other files add).
-' - common keys: layer= (default 0), color= (ACI, default 256 = by layer), visible=0 for a hidden entity.
+' - common keys: layer= (default 0), color= (ACI, default 256 = by layer), visible=0 for a hidden entity,
+'   ltype= (linetype, default ByLayer), ltscale= (linetype scale, default 1), lweight= (lineweight in
+'   1/100 mm, default -1 = by layer).
 ' - geometry keys, points as x,y,z (or x,y):
 '     LINE start= end=    CIRCLE center= radius=    POINT pos=
 '     TEXT pos= text= height= rot= [width=] [hmode= vmode= align=]  (rotation in radians)
 '     INSERT block= pos= rot= scale=   (a block not yet in the drawing is defined, empty, on the fly)
 '     LWPOLYLINE closed=0/1 elev= v=x,y[,bulge,startwidth,endwidth] (one v= per vertex)
+'     INSERT may carry its attributes, att=TAG:value each (MinevoDatabase.vb); 3DFACE, POLYLINE (3D),
+'     PFACE and 3DSOLID are in MinevoEntities.vb, IMAGE in MinevoImages.vb.
 ' - XData: items in order as group code=value, each application group starting with 1001=AppName
 '   (OPEN registers the application): 1000-1009 text, 1010-1013 points, 1040-1042 reals, 1070/1071
 '   integers.
@@ -147,6 +151,9 @@ Namespace Teigha.DatabaseServices
             Dim f As New DwgFields(e.Db)
             f.Add("layer", e.Layer) : f.Add("color", e.ColorIndex)
             If Not e.Visible Then f.Add("visible", False)
+            If e.Linetype <> "ByLayer" Then f.Add("ltype", e.Linetype)
+            If e.LinetypeScale <> 1 Then f.Add("ltscale", e.LinetypeScale)
+            If e.LineWeight <> LineWeight.ByLayer Then f.Add("lweight", CInt(e.LineWeight))
             e.WriteTo(f)
             For Each tv In e.XItems
                 f.Add(tv.TypeCode.ToString(), tv.Value)
@@ -198,6 +205,7 @@ Namespace Teigha.DatabaseServices
                 f.Items.Add(New KeyValuePair(Of String, String)(t.Substring(0, eq), t.Substring(eq + 1)))
             Next
             e.Layer = If(f.Take("layer"), "0") : e.ColorIndex = CInt(f.TakeNum("color", 256)) : e.Visible = f.TakeNum("visible", 1) <> 0
+            e.Linetype = If(f.Take("ltype"), "ByLayer") : e.LinetypeScale = f.TakeNum("ltscale", 1) : e.LineWeight = CType(CInt(f.TakeNum("lweight", -1)), LineWeight)
             e.ReadFrom(f)
             For Each kv In f.Items
                 Dim code As Integer

@@ -36,7 +36,13 @@ Namespace Bricscad.EditorInput
         ''' <summary>Prompt "Select objects:", answered by ALL or by handles separated by spaces. Entities not
         ''' visible can't be picked. Nothing selected (or all filtered out) gives Error, ESC gives Cancel.</summary>
         Public Function GetSelection(Optional filter As SelectionFilter = Nothing) As PromptSelectionResult
-            Dim answer = Host.HostProgram.Ask("Select objects:")
+            Return Pick("Select objects:", filter, False)
+        End Function
+
+        ''' <summary>The selection prompt with its message; an entity named twice is taken twice only when
+        ''' duplicates are allowed.</summary>
+        Private Function Pick(message As String, filter As SelectionFilter, allowDuplicates As Boolean) As PromptSelectionResult
+            Dim answer = Host.HostProgram.Ask(message)
             If answer Is Nothing Then Return New PromptSelectionResult(PromptStatus.Cancel, Nothing)
             Dim db = doc.Database
             Dim picked As New List(Of Entity)
@@ -47,7 +53,7 @@ Namespace Bricscad.EditorInput
                     Dim e = TryCast(db.FromHandle(word), Entity)
                     If e Is Nothing OrElse e.IsErased OrElse e.Owner <> db.CurrentSpaceId Then
                         WriteMessage("*Invalid selection* " & word & vbLf)
-                    ElseIf Not picked.Contains(e) Then
+                    ElseIf allowDuplicates OrElse Not picked.Contains(e) Then
                         picked.Add(e)
                     End If
                 Next

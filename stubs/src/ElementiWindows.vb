@@ -52,12 +52,13 @@ Namespace Bricscad.Windows
             Set(value As Boolean)
                 If Not value Then form.Hide() : Return
                 Dim area = System.Windows.Forms.Screen.PrimaryScreen.WorkingArea
-                Select Case Dock
+                Select Case Dock And DockEnabled
                     Case DockSides.Left, DockSides.Top : form.Location = area.Location
                     Case DockSides.Right : form.Location = New System.Drawing.Point(area.Right - form.Width, area.Top)
                     Case DockSides.Bottom : form.Location = New System.Drawing.Point(area.Left, area.Bottom - form.Height)
                 End Select
                 form.Show()
+                If KeepFocus Then form.Activate()
             End Set
         End Property
     End Class

@@ -51,7 +51,7 @@ Namespace Teigha.DatabaseServices
 
     Partial Public Class Line
         Inherits Curve
-        Public Property StartPoint As Point3d
+        Public Shadows Property StartPoint As Point3d
         Public Property EndPoint As Point3d
 
         Public Sub New()
@@ -183,6 +183,7 @@ Namespace Teigha.DatabaseServices
 
         Friend Overrides Sub WriteTo(f As DwgFields)
             f.Add("block", BlockName) : f.Add("pos", Position) : f.Add("rot", Rotation) : f.Add("scale", Scale)
+            WriteAttributes(f)
         End Sub
 
         ''' <summary>A block not yet defined in the drawing is defined (empty) on the fly.</summary>
@@ -192,6 +193,7 @@ Namespace Teigha.DatabaseServices
             If Not f.Db.Blocks.Has(name) Then f.Db.Blocks.Add(New BlockTableRecord With {.Name = name})
             btrId = f.Db.Blocks(name)
             Position = f.TakePoint("pos") : Rotation = f.TakeNum("rot", 0) : Scale = f.TakeNum("scale", 1)
+            ReadAttributes(f)
         End Sub
     End Class
 

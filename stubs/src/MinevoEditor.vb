@@ -39,7 +39,7 @@ Namespace Teigha.DatabaseServices
 #End If
 
     Public Structure SubentityId
-        Public ReadOnly Property Index As IntPtr
+        Public ReadOnly Property Index As Long
     End Structure
 
     ''' <summary>The path to one picked entity of the model space (no nesting here: one id).</summary>

@@ -1,0 +1,3 @@
+Public Class Form_PICK_INST_U
+
+End Class

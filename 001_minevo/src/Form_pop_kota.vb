@@ -1,0 +1,3 @@
+Public Class Form_pop_kota
+
+End Class

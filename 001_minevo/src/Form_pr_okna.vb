@@ -1,0 +1,3 @@
+Public Class Form_pr_okna
+
+End Class

@@ -1,0 +1,3 @@
+Public Class Forma_spec1
+
+End Class
