@@ -1,0 +1,45 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports Bricscad.Host
+Imports minevo
+Imports Xunit
+
+' The sewer palette: ESScad shows it with the drawing's channels; its buttons queue their commands.
+Public Class PaletaTests
+    Private ReadOnly dir As String = Path.Combine(Path.GetTempPath(), "paleta" & Guid.NewGuid().ToString("N"))
+
+    Public Sub New()
+        HostProgram.Load(GetType(UserControl1).Assembly)
+        HostProgram.Load(GetType(Formaelementi.Container1).Assembly)
+        Directory.CreateDirectory(dir)
+        File.WriteAllLines(Path.Combine(dir, "kanali.txt"), {
+            "CIRCLE layer=0 center=0,0,0 radius=0.1 1001=ElneVo_KANAL 1000=1",
+            "CIRCLE layer=0 center=0,0,0 radius=0.1 1001=ElneVo_KANAL 1000=2;3"})
+        HostProgram.Open(Path.Combine(dir, "kanali.txt"))
+    End Sub
+
+    Private Shared Function Kanali() As String()
+        Return mypalleteWD.ListView1.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text & " " & i.SubItems(1).Text).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub ESScadListsTheDrawingsChannelsAndGivesEachItsSettings()
+        HostProgram.Execute("ESScad")
+        Assert.True(mypalleteWD.Visible)
+        Assert.Equal({"1 Kanal_1", "2 Kanal_2", "3 Kanal_3"}, Kanali())
+        Assert.Contains("1001=ElneVo_KANAL_POSTAVKE_3 1000=Kanal_3", HostProgram.DumpText())
+    End Sub
+
+    ' Vikona (Button72) hides the palette for part 005's; a palette command then does nothing.
+    <Fact>
+    Public Sub ButtonsRunTheirCommandsAndCommandsNeedThePalette()
+        HostProgram.Execute("ESScad")
+        mypalleteWD.Button72.PerformClick()
+        HostProgram.Execute("")
+        Assert.False(mypalleteWD.Visible)
+        Assert.True(Formaelementi.FM_Module1.myPalette.Visible)
+        Dim prije = HostProgram.DumpText()
+        HostProgram.Execute("ESScopy")
+        Assert.Equal(prije, HostProgram.DumpText())
+    End Sub
+End Class
