@@ -144,7 +144,7 @@ Namespace Bricscad.EditorInput
         Private Shared Function Test(e As Entity, tv As TypedValue) As Boolean
             Dim v = Convert.ToString(tv.Value, Globalization.CultureInfo.InvariantCulture)
             Select Case tv.TypeCode
-                Case 0 : Return WcMatch(e.DxfName, v)
+                Case 0 : Return WcMatch(If(TypeOf e Is PolyFaceMesh, "POLYLINE", e.DxfName), v) ' as in DXF, a polyface mesh is a POLYLINE
                 Case 8 : Return WcMatch(e.Layer, v)
                 Case 2 : Return TypeOf e Is BlockReference AndAlso WcMatch(DirectCast(e, BlockReference).BlockName, v)
                 Case 1 : Return TypeOf e Is DBText AndAlso WcMatch(DirectCast(e, DBText).TextString, v)

@@ -85,6 +85,7 @@ Namespace Bricscad.EditorInput
     Partial Public Class JigPrompts
         ''' <summary>The status of the last AcquirePoint (None for an accepted Enter).</summary>
         Friend Property LastStatus As PromptStatus = PromptStatus.OK
+        Friend Property LastPoint As Point3d
     End Class
 
     Public Class InputPointContext
@@ -124,8 +125,11 @@ Namespace Bricscad.EditorInput
         ''' <summary>The pick box: entities whose geometry passes within this distance of the point.</summary>
         Friend Const PickBox = 0.5
 
+        ''' <summary>The result is a PromptPointResult with the point the jig took, as the jigs read it.</summary>
         Public Function Drag(jig As DrawJig) As PromptResult
-            Return New PromptResult(jig.Run(New JigPrompts(Me)))
+            Dim prompts As New JigPrompts(Me)
+            Dim status = jig.Run(prompts)
+            Return New PromptPointResult(status, prompts.LastPoint)
         End Function
 
         ''' <summary>Runs the point monitor's handlers for the cursor at pt and echoes their tool tip.</summary>
