@@ -26,7 +26,7 @@ Partial Public Class Class_tri
 
                 ' Group code 1001 keeps only entities that carry extended data registered under
                 ' this exact application name, so each broj_s picks out its own channel.
-                ptrArrayFilter.SetValue(New TypedValue(1001, "ElneVo_KANAL" & broj_s), 1)
+                ptrArrayFilter.SetValue(New TypedValue(1001, "ESScad_KANAL" & broj_s), 1)
 
                 Dim SelFil As New SelectionFilter(ptrArrayFilter)
 
@@ -50,10 +50,10 @@ Partial Public Class Class_tri
 
                         ' The application name is registered if missing, before its extended data
                         ' is read from the entity.
-                        If acRegAppTbl.Has("ElneVo_KANAL" & broj_s) = False Then
+                        If acRegAppTbl.Has("ESScad_KANAL" & broj_s) = False Then
                             acRegAppTbl.UpgradeOpen()
                             Dim acRegAppTblRec As New RegAppTableRecord
-                            acRegAppTblRec.Name = "ElneVo_KANAL" & broj_s
+                            acRegAppTblRec.Name = "ESScad_KANAL" & broj_s
                             acRegAppTbl.Add(acRegAppTblRec)
                             tran.AddNewlyCreatedDBObject(acRegAppTblRec, True)
                         End If
@@ -63,7 +63,7 @@ Partial Public Class Class_tri
                         x = 0
 
                         Dim rb1 As ResultBuffer
-                        rb1 = acEnt.GetXDataForApplication("ElneVo_KANAL" & broj_s)
+                        rb1 = acEnt.GetXDataForApplication("ESScad_KANAL" & broj_s)
 
                         ' No data for this application means the default "0" is returned.
                         If rb1 Is Nothing Then

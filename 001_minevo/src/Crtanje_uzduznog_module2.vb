@@ -52,7 +52,7 @@ Partial Module crtanje_uzduznog_module
         Dim ObjIdCol As New ObjectIdCollection
         Dim sfTv(1) As TypedValue
         sfTv.SetValue(New TypedValue(DxfCode.Start, "INSERT"), 0)
-        sfTv.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo"), 1)
+        sfTv.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad"), 1)
         Dim sf As SelectionFilter = New SelectionFilter(sfTv)
         Dim edd As Editor = Application.DocumentManager.MdiActiveDocument.Editor
         Dim prSr As PromptSelectionResult = edd.SelectAll(sf)
@@ -105,14 +105,14 @@ Partial Module crtanje_uzduznog_module
             Dim ObjIdCol_EV As New ObjectIdCollection
             Dim sfTv_EV(1) As TypedValue
             sfTv_EV.SetValue(New TypedValue(DxfCode.Start, "Circle,"), 0)
-            sfTv_EV.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo_U" & br_kanala & ""), 1)
+            sfTv_EV.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad_U" & br_kanala & ""), 1)
             Dim sf_EV As SelectionFilter = New SelectionFilter(sfTv_EV)
             Dim edd_EV As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             Dim prSr_EV As PromptSelectionResult = edd_EV.SelectAll(sf_EV)
             Dim ObjIdCol_KAN As New ObjectIdCollection
             Dim sfTv_KAN(1) As TypedValue
             sfTv_KAN.SetValue(New TypedValue(DxfCode.Start, "Circle,"), 0)
-            sfTv_KAN.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo_KANAL" & br_kanala & ""), 1)
+            sfTv_KAN.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad_KANAL" & br_kanala & ""), 1)
             Dim sf_KAN As SelectionFilter = New SelectionFilter(sfTv_KAN)
             Dim edd_KAN As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             Dim prSr_KAN As PromptSelectionResult = edd_KAN.SelectAll(sf_KAN)
@@ -125,7 +125,7 @@ Partial Module crtanje_uzduznog_module
                     Dim psu As Entity = tr.GetObject(psuID, OpenMode.ForRead)
                     Dim xxx As Integer = 0
                     ' PronaÄ‘i XData filter
-                    Dim psu_rb As ResultBuffer = psu.GetXDataForApplication("ElneVo_KANAL" & br_kanala & "")
+                    Dim psu_rb As ResultBuffer = psu.GetXDataForApplication("ESScad_KANAL" & br_kanala & "")
                     ' A channel circle without its own XData ends the run with False, before any
                     ' row is built.
                     If psu_rb Is Nothing Then
@@ -152,7 +152,7 @@ Partial Module crtanje_uzduznog_module
                             For i_akan = 0 To UBound(akan)
                                 Dim ObjIdCol1 As New ObjectIdCollection
                                 Dim sfTv1(1) As TypedValue
-                                sfTv1.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo"), 0)
+                                sfTv1.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad"), 0)
                                 ' Both application names sit in the filter, so only entities
                                 ' carrying ElneVo XData and XData named after this list element
                                 ' are selected.
@@ -167,7 +167,7 @@ Partial Module crtanje_uzduznog_module
                                         Dim psu1 As Entity = tr.GetObject(psuID1, OpenMode.ForRead)
                                         Dim b As Integer = 0
                                         ' Pronać XData filter;
-                                        Dim psu_rb1 As ResultBuffer = psu1.GetXDataForApplication("ElneVo")
+                                        Dim psu_rb1 As ResultBuffer = psu1.GetXDataForApplication("ESScad")
                                         ' An element without ElneVo XData also ends the run with
                                         ' False. The lists filled so far are dropped.
                                         If psu_rb1 Is Nothing Then
@@ -1027,7 +1027,7 @@ meta_meta8:
                 Dim ObjIdCol_EV1 As New ObjectIdCollection
                 Dim sfTv_EV1(1) As TypedValue
                 sfTv_EV1.SetValue(New TypedValue(DxfCode.Start, "Circle,"), 0)
-                sfTv_EV1.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo_KANAL_POSTAVKE_" & br_kanala & ""), 1)
+                sfTv_EV1.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad_KANAL_POSTAVKE_" & br_kanala & ""), 1)
 
                 Dim sf_EV1 As SelectionFilter = New SelectionFilter(sfTv_EV1)
                 Dim edd_EV1 As Editor = Application.DocumentManager.MdiActiveDocument.Editor
@@ -1039,7 +1039,7 @@ meta_meta8:
                         Dim psu As Entity = tr.GetObject(psuID, OpenMode.ForRead)
                         Dim c As Integer = 0
                         ' PronaÄ‘i XData filter
-                        Dim psu_rb As ResultBuffer = psu.GetXDataForApplication("ElneVo_KANAL_POSTAVKE_" & br_kanala & "")
+                        Dim psu_rb As ResultBuffer = psu.GetXDataForApplication("ESScad_KANAL_POSTAVKE_" & br_kanala & "")
                         ' A settings circle without its XData ends the function here.
                         ' izracun_iskopa is left unset and the report is never shown.
                         If psu_rb Is Nothing Then

@@ -136,7 +136,7 @@ Partial Public Class Form1
             args_menu.SetValue(New Teigha.DatabaseServices.TypedValue(CInt(0), "Line,"), 0)
             ' Only Line entities carrying XData under ElneVo can be picked. Other entities are
             ' left out of the selection rather than rejected later.
-            args_menu.SetValue(New Teigha.DatabaseServices.TypedValue(CInt(1001), "ElneVo"), 1)
+            args_menu.SetValue(New Teigha.DatabaseServices.TypedValue(CInt(1001), "ESScad"), 1)
             'define the selection with filter
             Dim selres As Bricscad.EditorInput.SelectionFilter = New Bricscad.EditorInput.SelectionFilter(args_menu)
             'define the editor
@@ -160,13 +160,13 @@ Partial Public Class Form1
 
                     ' Add new application name if necessary
 
-                    If Not regAppTable.Has("ElneVo") Then
+                    If Not regAppTable.Has("ESScad") Then
 
                         ' The table was opened for read; UpgradeOpen is needed before a record can
                         ' be added.
                         regAppTable.UpgradeOpen()
                         Dim regAppTableRecord As New Teigha.DatabaseServices.RegAppTableRecord
-                        regAppTableRecord.Name = "ElneVo"
+                        regAppTableRecord.Name = "ESScad"
                         regAppTable.Add(regAppTableRecord)
                         acTransV.AddNewlyCreatedDBObject(regAppTableRecord, True)
 
@@ -179,9 +179,9 @@ Partial Public Class Form1
 
                         Dim z As Integer = 0
 
-                        ' Get the XData for the application "ElneVo"
+                        ' Get the XData for the application "ESScad"
 
-                        Dim resBuf As Teigha.DatabaseServices.ResultBuffer = objLn.GetXDataForApplication("ElneVo")
+                        Dim resBuf As Teigha.DatabaseServices.ResultBuffer = objLn.GetXDataForApplication("ESScad")
 
                         ' Disposing the transaction without Commit aborts it. Every line already
                         ' rewritten in this pass is rolled back, the label pass never runs, and
@@ -379,7 +379,7 @@ Partial Public Class Form1
 
                             lista_kotiranih_cijevi.Add(id)
 
-                            Dim regAppName As String = "ElneVo"
+                            Dim regAppName As String = "ESScad"
                             Dim customerID As String = id
 
                             Dim cijev As String = "CIJEV"
@@ -576,11 +576,11 @@ Partial Public Class Form1
 
             ' Add new application name if necessary
 
-            If Not regAppTable.Has("ElneVo") Then
+            If Not regAppTable.Has("ESScad") Then
 
                 regAppTable.UpgradeOpen()
                 Dim regAppTableRecord As New Teigha.DatabaseServices.RegAppTableRecord
-                regAppTableRecord.Name = "ElneVo"
+                regAppTableRecord.Name = "ESScad"
                 regAppTable.Add(regAppTableRecord)
                 acTransV1.AddNewlyCreatedDBObject(regAppTableRecord, True)
 
@@ -594,7 +594,7 @@ Partial Public Class Form1
             args_menu.SetValue(New Teigha.DatabaseServices.TypedValue(CInt(0), "Line,"), 1)
             args_menu.SetValue(New Teigha.DatabaseServices.TypedValue(CInt(0), "Text,"), 2)
             args_menu.SetValue(New Teigha.DatabaseServices.TypedValue(CInt(-4), "or>"), 3)
-            args_menu.SetValue(New Teigha.DatabaseServices.TypedValue(CInt(1001), "ElneVo"), 4)
+            args_menu.SetValue(New Teigha.DatabaseServices.TypedValue(CInt(1001), "ESScad"), 4)
             args_menu.SetValue(New Teigha.DatabaseServices.TypedValue(CInt(8), Module1.LEJER_GL_OBJEKTA & "_T_CIJEVI"), 5)
             'define the selection with filter
             Dim selres As Bricscad.EditorInput.SelectionFilter = New Bricscad.EditorInput.SelectionFilter(args_menu)
@@ -614,9 +614,9 @@ Partial Public Class Form1
                     Dim objLn As Teigha.DatabaseServices.Entity
                     objLn = acTransV1.GetObject(obj, Teigha.DatabaseServices.OpenMode.ForWrite)
 
-                    ' Get the XData for the application "ElneVo"
+                    ' Get the XData for the application "ESScad"
 
-                    Dim resBuf As Teigha.DatabaseServices.ResultBuffer = objLn.GetXDataForApplication("ElneVo")
+                    Dim resBuf As Teigha.DatabaseServices.ResultBuffer = objLn.GetXDataForApplication("ESScad")
 
                     ' Same early exit as in the first pass. Label texts already changed in this
                     ' transaction are rolled back by the uncommitted Dispose.

@@ -29,21 +29,17 @@ Public Class Form_zakreni_kan
 
         Dim doc As Document = Application.DocumentManager.MdiActiveDocument
         Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
-            Dim ima_postavke As Boolean = False
-            For Each app As String In {"ESScad_KANAL_POSTAVKE_" & broj_s, "ElneVo_KANAL_POSTAVKE_" & broj_s}
-                Dim filList(1) As TypedValue
-                filList(0) = New TypedValue(DxfCode.Start, "Circle,")
-                filList(1) = New TypedValue(DxfCode.ExtendedDataRegAppName, app)
-                Dim psr As PromptSelectionResult = doc.Editor.SelectAll(New SelectionFilter(filList))
-                If psr.Status = PromptStatus.OK Then
-                    For Each id As ObjectId In psr.Value.GetObjectIds()
-                        Module2.upisi_podatak(tr.GetObject(id, OpenMode.ForWrite), app, 3, zakrenut)
-                        If app.StartsWith("ESScad") Then ima_postavke = True
-                    Next
-                End If
-            Next
+            Dim filList(1) As TypedValue
+            filList(0) = New TypedValue(DxfCode.Start, "Circle,")
+            filList(1) = New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad_KANAL_POSTAVKE_" & broj_s)
+            Dim psr As PromptSelectionResult = doc.Editor.SelectAll(New SelectionFilter(filList))
+            If psr.Status = PromptStatus.OK Then
+                For Each id As ObjectId In psr.Value.GetObjectIds()
+                    Module2.upisi_podatak(tr.GetObject(id, OpenMode.ForWrite), "ESScad_KANAL_POSTAVKE_" & broj_s, 3, zakrenut)
+                Next
+            End If
             ' A channel without its settings circle gets one with the defaults zakreni_kanal uses.
-            If Not ima_postavke Then Module2.krug_s_podacima(tr, "ESScad_KANAL_POSTAVKE_" & broj_s, {"Kanal_" & broj_s, "Mjesoviti", zakrenut})
+            If psr.Status <> PromptStatus.OK Then Module2.krug_s_podacima(tr, "ESScad_KANAL_POSTAVKE_" & broj_s, {"Kanal_" & broj_s, "Mjesoviti", zakrenut})
             tr.Commit()
         End Using
 

@@ -31,8 +31,8 @@ Partial Module Module1
             Dim acTypValAr(1) As TypedValue
             acTypValAr.SetValue(New TypedValue(DxfCode.Start, "Circle,"), 0)
             ' Matches only circles carrying extended data under this application name, so channel
-            ' "3" gives "ElneVo_U3".
-            acTypValAr.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo_U" & broj_s), 1)
+            ' "3" gives "ESScad_U3".
+            acTypValAr.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad_U" & broj_s), 1)
 
             Dim acSelFtrU As SelectionFilter = New SelectionFilter(acTypValAr)
             Dim acSSPrompt As Editor

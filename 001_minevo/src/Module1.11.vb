@@ -116,7 +116,7 @@ Partial Module Module1
             ' layer names. Entities must carry ElneVo data and lie on either the source layer or
             ' the target layer.
             Dim typedValues(4) As TypedValue
-            typedValues.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo"), 0)
+            typedValues.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad"), 0)
             typedValues.SetValue(New TypedValue(DxfCode.Operator, "<or"), 1)
             typedValues.SetValue(New TypedValue(DxfCode.LayerName, "ESS_KANAL_" & broj_s), 2)
             typedValues.SetValue(New TypedValue(DxfCode.LayerName, "ESS_KANAL_" & broj_s1), 3)
@@ -148,7 +148,7 @@ Partial Module Module1
                     ent = tr.GetObject(obj, OpenMode.ForWrite)
 
                     Dim ix = 0
-                    Dim rb = ent.GetXDataForApplication("ElneVo")
+                    Dim rb = ent.GetXDataForApplication("ESScad")
 
                     ' Disposing without Commit aborts the transaction. Every edit already made to
                     ' earlier entities in this call is discarded, but palette rows removed earlier
@@ -333,7 +333,7 @@ Partial Module Module1
                                     ' The record is rebuilt with all 31 slots, 0 to 30, in the
                                     ' same order as read. A shorter array would shift or drop the
                                     ' fields that readers of this data expect.
-                                    xdata_vrijednosti.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo"), 0)
+                                    xdata_vrijednosti.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad"), 0)
                                     xdata_vrijednosti.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, RO_A), 1)
                                     xdata_vrijednosti.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, vrsta_podzemnog_objekta), 2)
                                     xdata_vrijednosti.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, stacionaza), 3)
@@ -387,7 +387,7 @@ Partial Module Module1
                                     ' and D move and A stays. The reconnected pipe sits at an
                                     ' equal index, not a higher one, so only the block above
                                     ' handles it.
-                                    xdata_vrijednosti.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo"), 0)
+                                    xdata_vrijednosti.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad"), 0)
                                     xdata_vrijednosti.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, RO_A), 1)
                                     xdata_vrijednosti.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, vrsta_podzemnog_objekta), 2)
                                     xdata_vrijednosti.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, stacionaza), 3)
@@ -491,7 +491,7 @@ Partial Module Module1
 
 
                                             Dim xdata_vrijednosti(30) As TypedValue
-                                            xdata_vrijednosti.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo"), 0)
+                                            xdata_vrijednosti.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad"), 0)
                                             xdata_vrijednosti.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, RO_A), 1)
                                             xdata_vrijednosti.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, vrsta_podzemnog_objekta), 2)
                                             xdata_vrijednosti.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, stacionaza), 3)
@@ -623,7 +623,7 @@ Partial Module Module1
                                         ' slot 23 lists. The other slots are written back as read,
                                         ' with separators converted.
                                         Dim xdata_vrijednosti(30) As TypedValue
-                                        xdata_vrijednosti.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo"), 0)
+                                        xdata_vrijednosti.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad"), 0)
                                         xdata_vrijednosti.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, RO_A), 1)
                                         xdata_vrijednosti.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, vrsta_podzemnog_objekta), 2)
                                         xdata_vrijednosti.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, stacionaza), 3)

@@ -96,7 +96,7 @@ Partial Module Module1
             ' ESS_KANAL_<broj_s> OR layer ESS_KANAL_<broj_s1>). Top-level entries are combined
             ' with AND, so an entity must carry ElneVo data and lie on one of the two layers.
             Dim myfiltarray(4) As Teigha.DatabaseServices.TypedValue
-            myfiltarray.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), "ElneVo"), 0)
+            myfiltarray.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), "ESScad"), 0)
             myfiltarray.SetValue(New TypedValue(CInt(DxfCode.Operator), "<or"), 1)
             myfiltarray.SetValue(New TypedValue(CInt(DxfCode.LayerName), "ESS_KANAL_" & broj_s), 2)
             myfiltarray.SetValue(New TypedValue(CInt(DxfCode.LayerName), "ESS_KANAL_" & broj_s1), 3)
@@ -126,7 +126,7 @@ Partial Module Module1
                     Dim resData As Teigha.DatabaseServices.TypedValue
                     brojac_polje = 0
 
-                    resbuf = acEnt.GetXDataForApplication("ElneVo")
+                    resbuf = acEnt.GetXDataForApplication("ESScad")
 
                     ' The filter already requires ElneVo data. If an entity still has none, the
                     ' transaction is disposed without a commit, so changes made through acTrans to
@@ -309,7 +309,7 @@ Partial Module Module1
                                         ' data, so every field must be written back even when
                                         ' unchanged.
                                         Dim resbuf1(30) As TypedValue
-                                        resbuf1.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo"), 0)
+                                        resbuf1.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad"), 0)
                                         resbuf1.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, vrijednost_desno), 1)
                                         resbuf1.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, vrijednost_lijevo), 2)
                                         resbuf1.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, vrijednost_ro1), 3)
@@ -361,7 +361,7 @@ Partial Module Module1
                                         crtaj_tekst_cijevi_rekonekt("ESS_KANAL_" & broj_s2, podatak1_cijev, vrijednost_tekst_ro1, vrijednost_pozicija_slova_desno, startPoint, tocka, vrijednost_a_slova_lijevo)
                                         Dim resbuf_novi As ResultBuffer
                                         Dim resbuf1(30) As TypedValue
-                                        resbuf1.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo"), 0)
+                                        resbuf1.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad"), 0)
                                         resbuf1.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, vrijednost_desno), 1)
                                         resbuf1.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, vrijednost_lijevo), 2)
                                         resbuf1.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, vrijednost_ro1), 3)
@@ -404,7 +404,7 @@ Partial Module Module1
                                     polyline.Layer = "ESS_KANAL_" & broj_s2
                                     Dim resbuf_novi As ResultBuffer
                                     Dim resbuf1(30) As TypedValue
-                                    resbuf1.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo"), 0)
+                                    resbuf1.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad"), 0)
                                     resbuf1.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, vrijednost_desno), 1)
                                     resbuf1.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, vrijednost_lijevo), 2)
                                     resbuf1.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, vrijednost_ro1), 3)
@@ -495,7 +495,7 @@ Partial Module Module1
 
                                         Dim resbuf_novi As ResultBuffer
                                         Dim resbuf1(30) As TypedValue
-                                        resbuf1.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo"), 0)
+                                        resbuf1.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad"), 0)
                                         resbuf1.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, vrijednost_desno), 1)
                                         resbuf1.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, vrijednost_lijevo), 2)
                                         resbuf1.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, vrijednost_ro1), 3)
@@ -606,7 +606,7 @@ Partial Module Module1
 
                                     Dim resbuf_novi As ResultBuffer
                                     Dim resbuf1(30) As TypedValue
-                                    resbuf1.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo"), 0)
+                                    resbuf1.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad"), 0)
                                     resbuf1.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, vrijednost_desno), 1)
                                     resbuf1.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, vrijednost_lijevo), 2)
                                     resbuf1.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, vrijednost_ro1), 3)

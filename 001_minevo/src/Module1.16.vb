@@ -146,7 +146,7 @@ Partial Module Module1
             Dim sf_Filter(1) As TypedValue
             ' The user selection accepts only LINE entities that carry XData under ElneVo.
             sf_Filter(0) = New TypedValue(DxfCode.Start, "Line,")
-            sf_Filter(1) = New TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo")
+            sf_Filter(1) = New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad")
 
             Dim sf_Filter2 As New SelectionFilter(sf_Filter)
             Dim ed_Editor As Editor = Application.DocumentManager.MdiActiveDocument.Editor
@@ -167,10 +167,10 @@ Partial Module Module1
                     ' Label XData below is written under ElneVo. That name has to be in the
                     ' registered application table first, or the assignment is rejected. Only the
                     ' first pass through this loop can add it.
-                    If Not acRegTable.Has("ElneVo") Then
+                    If Not acRegTable.Has("ESScad") Then
                         acRegTable.UpgradeOpen()
                         Dim acRegAppTblRec As New RegAppTableRecord
-                        acRegAppTblRec.Name = "ElneVo"
+                        acRegAppTblRec.Name = "ESScad"
                         acRegTable.Add(acRegAppTblRec)
                         Trans.AddNewlyCreatedDBObject(acRegAppTblRec, True)
                     End If
@@ -186,7 +186,7 @@ Partial Module Module1
                         ' If a selected line has no ElneVo data, the whole command ends without
                         ' Commit. Labels already erased or added for earlier lines in this run are
                         ' discarded as well.
-                        Dim xdata As ResultBuffer = dbobjsel.GetXDataForApplication("ElneVo")
+                        Dim xdata As ResultBuffer = dbobjsel.GetXDataForApplication("ESScad")
                         If xdata Is Nothing Then
                             acRegTable.Dispose()
                             Trans.Dispose()
@@ -396,7 +396,7 @@ Partial Module Module1
                             sf_Filter1(1) = New TypedValue(DxfCode.Start, "Line,")
                             sf_Filter1(2) = New TypedValue(DxfCode.Start, "Text,")
                             sf_Filter1(3) = New TypedValue(DxfCode.Operator, "or>")
-                            sf_Filter1(4) = New TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo")
+                            sf_Filter1(4) = New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad")
                             sf_Filter1(5) = New TypedValue(DxfCode.LayerName, oLine.Layer & "_T_CIJEVI")
 
                             Dim sf_Filter12 As New SelectionFilter(sf_Filter1)
@@ -417,7 +417,7 @@ Partial Module Module1
 
                                     Dim m_dbobjsel As Teigha.DatabaseServices.Entity = CType(Trans.GetObject(m_Cijev_objid, OpenMode.ForWrite), Teigha.DatabaseServices.Entity)
 
-                                    Dim m_xdata As ResultBuffer = m_dbobjsel.GetXDataForApplication("ElneVo")
+                                    Dim m_xdata As ResultBuffer = m_dbobjsel.GetXDataForApplication("ESScad")
                                     ' Ending here also leaves the transaction uncommitted, so
                                     ' nothing done for any line in this run is kept.
                                     If m_xdata Is Nothing Then
@@ -809,7 +809,7 @@ Partial Module Module1
                                     ' "#". The 31 entries line up with the 30 fields the reader
                                     ' loop above walks, and the erase check there depends on
                                     ' indexes 1 and 2.
-                                    numbers(0) = New TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo")
+                                    numbers(0) = New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad")
                                     numbers(1) = New TypedValue(DxfCode.ExtendedDataAsciiString, m_Xdata_Pipe)
                                     numbers(2) = New TypedValue(DxfCode.ExtendedDataAsciiString, "TEKST CIJEVI")
                                     numbers(3) = New TypedValue(DxfCode.ExtendedDataAsciiString, "PAD")
@@ -870,7 +870,7 @@ Partial Module Module1
                                     ' identifier, holding that identifier, is added.
                                     m_Mtext_Promjer.XData = xRec12
 
-                                    numbers(0) = New TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo")
+                                    numbers(0) = New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad")
                                     numbers(1) = New TypedValue(DxfCode.ExtendedDataAsciiString, m_Xdata_Pipe)
                                     numbers(2) = New TypedValue(DxfCode.ExtendedDataAsciiString, "TEKST CIJEVI")
                                     numbers(3) = New TypedValue(DxfCode.ExtendedDataAsciiString, "LIN2")
@@ -917,7 +917,7 @@ Partial Module Module1
                                     cPref(1) = New TypedValue(DxfCode.ExtendedDataAsciiString, m_Xdata_Pipe)
                                     m_LinijaDuljineMala.XData = xRec12
 
-                                    numbers(0) = New TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo")
+                                    numbers(0) = New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad")
                                     numbers(1) = New TypedValue(DxfCode.ExtendedDataAsciiString, m_Xdata_Pipe)
                                     numbers(2) = New TypedValue(DxfCode.ExtendedDataAsciiString, "TEKST CIJEVI")
                                     numbers(3) = New TypedValue(DxfCode.ExtendedDataAsciiString, "LIN1")
@@ -964,7 +964,7 @@ Partial Module Module1
                                     cPref(1) = New TypedValue(DxfCode.ExtendedDataAsciiString, m_Xdata_Pipe)
                                     m_LinijaDuljine.XData = xRec12
 
-                                    numbers(0) = New TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo")
+                                    numbers(0) = New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad")
                                     numbers(1) = New TypedValue(DxfCode.ExtendedDataAsciiString, m_Xdata_Pipe)
                                     numbers(2) = New TypedValue(DxfCode.ExtendedDataAsciiString, "TEKST CIJEVI")
                                     numbers(3) = New TypedValue(DxfCode.ExtendedDataAsciiString, "DN")
@@ -1011,7 +1011,7 @@ Partial Module Module1
                                     cPref(1) = New TypedValue(DxfCode.ExtendedDataAsciiString, m_Xdata_Pipe)
                                     m_Mtext_SLOJ.XData = xRec12
 
-                                    numbers(0) = New TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo")
+                                    numbers(0) = New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad")
                                     numbers(1) = New TypedValue(DxfCode.ExtendedDataAsciiString, m_Xdata_Pipe)
                                     numbers(2) = New TypedValue(DxfCode.ExtendedDataAsciiString, "TEKST CIJEVI")
                                     numbers(3) = New TypedValue(DxfCode.ExtendedDataAsciiString, "DULJINA")
@@ -1170,7 +1170,7 @@ Partial Module Module1
                                     btr.AppendEntity(m_Mtext_Promjer_Mapa)
                                     Trans.AddNewlyCreatedDBObject(m_Mtext_Promjer_Mapa, True)
 
-                                    numbers(0) = New TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo")
+                                    numbers(0) = New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad")
                                     numbers(1) = New TypedValue(DxfCode.ExtendedDataAsciiString, m_Xdata_Pipe)
                                     numbers(2) = New TypedValue(DxfCode.ExtendedDataAsciiString, "TEKST CIJEVI")
                                     numbers(3) = New TypedValue(DxfCode.ExtendedDataAsciiString, "PAD")
@@ -1225,7 +1225,7 @@ Partial Module Module1
                                     xRec12 = New ResultBuffer(cPref)
                                     m_Mtext_Promjer_Mapa.XData = xRec12
 
-                                    numbers(0) = New TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo")
+                                    numbers(0) = New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad")
                                     numbers(1) = New TypedValue(DxfCode.ExtendedDataAsciiString, m_Xdata_Pipe)
                                     numbers(2) = New TypedValue(DxfCode.ExtendedDataAsciiString, "TEKST CIJEVI")
                                     numbers(3) = New TypedValue(DxfCode.ExtendedDataAsciiString, "LIN2")
@@ -1272,7 +1272,7 @@ Partial Module Module1
                                     cPref(1) = New TypedValue(DxfCode.ExtendedDataAsciiString, m_Xdata_Pipe)
                                     m_LinijaDuljineMala.XData = xRec12
 
-                                    numbers(0) = New TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo")
+                                    numbers(0) = New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad")
                                     numbers(1) = New TypedValue(DxfCode.ExtendedDataAsciiString, m_Xdata_Pipe)
                                     numbers(2) = New TypedValue(DxfCode.ExtendedDataAsciiString, "TEKST CIJEVI")
                                     numbers(3) = New TypedValue(DxfCode.ExtendedDataAsciiString, "LIN1")
@@ -1319,7 +1319,7 @@ Partial Module Module1
                                     cPref(1) = New TypedValue(DxfCode.ExtendedDataAsciiString, m_Xdata_Pipe)
                                     m_LinijaDuljine.XData = xRec12
 
-                                    numbers(0) = New TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo")
+                                    numbers(0) = New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad")
                                     numbers(1) = New TypedValue(DxfCode.ExtendedDataAsciiString, m_Xdata_Pipe)
                                     numbers(2) = New TypedValue(DxfCode.ExtendedDataAsciiString, "TEKST CIJEVI")
                                     numbers(3) = New TypedValue(DxfCode.ExtendedDataAsciiString, "DN")
@@ -1366,7 +1366,7 @@ Partial Module Module1
                                     cPref(1) = New TypedValue(DxfCode.ExtendedDataAsciiString, m_Xdata_Pipe)
                                     m_Mtext_SLOJ.XData = xRec12
 
-                                    numbers(0) = New TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo")
+                                    numbers(0) = New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad")
                                     numbers(1) = New TypedValue(DxfCode.ExtendedDataAsciiString, m_Xdata_Pipe)
                                     numbers(2) = New TypedValue(DxfCode.ExtendedDataAsciiString, "TEKST CIJEVI")
                                     numbers(3) = New TypedValue(DxfCode.ExtendedDataAsciiString, "DULJINA")

@@ -117,7 +117,7 @@ Partial Module Module1
                     Dim my_filter(1) As TypedValue
 
                     my_filter.SetValue(New TypedValue(DxfCode.Start, "Line,"), 0)
-                    my_filter.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo"), 1)
+                    my_filter.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad"), 1)
 
                     Dim acSSPrompt As PromptSelectionResult
                     Dim acSSet As SelectionSet
@@ -139,7 +139,7 @@ Partial Module Module1
                             Dim acRegAppTbl As RegAppTable
                             acRegAppTbl = acTrans.GetObject(acCurDb.RegAppTableId, OpenMode.ForRead)
 
-                            If acRegAppTbl.Has("ElneVo") = False Then
+                            If acRegAppTbl.Has("ESScad") = False Then
 
                                 ' To change the RegAppTable we must upgrade it to OpenMode.ForWrite
 
@@ -151,7 +151,7 @@ Partial Module Module1
 
                                 Dim acRegAppTblRec As RegAppTableRecord
                                 acRegAppTblRec = New RegAppTableRecord()
-                                acRegAppTblRec.Name = "ElneVo"
+                                acRegAppTblRec.Name = "ESScad"
 
                                 acRegAppTbl.Add(acRegAppTblRec)
 
@@ -169,7 +169,7 @@ Partial Module Module1
 
                                 i = 0
 
-                                Dim rb As ResultBuffer = dbo.GetXDataForApplication("ElneVo")
+                                Dim rb As ResultBuffer = dbo.GetXDataForApplication("ESScad")
 
                                 If rb Is Nothing Then
                                     acRegAppTbl.Dispose()

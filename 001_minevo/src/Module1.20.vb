@@ -9,7 +9,7 @@ Partial Module Module1
 #Region "Postavke"
 
     ' Postavke crteza: skriveni krug s XData "ESScad_POSTAVKE" (Forma_uvoz ga prenosi s kanalima), kao
-    ' krugovi "ElneVo_KANAL_POSTAVKE_" kanala. Vrijednosti iza imena aplikacije:
+    ' krugovi "ESScad_KANAL_POSTAVKE_" kanala. Vrijednosti iza imena aplikacije:
     '  1 ESS_SKALA (1040)       2 ESS_D_ISKOPA (1040)      3 ESS_V_TEKSTA (1070)     4 ESS_V_RO1_TEKSTA (1070)
     '  5 ESS_V_RO2_TEKSTA (1070) 6 ESS_N_DULJINA (1070)    7 ESS_P_PAD (1040)        8 ESS_SIT (1000)
     '  9 ESS_I_OKNA (1070)      10 ESS_POINTER (1070)      11 ESS_3D_TEREN (1070)
@@ -127,7 +127,7 @@ Partial Module Module1
 #End Region
 
     ''' <summary>
-    ''' The number of channels in the drawing: the channel numbers of the "ElneVo_KANAL" circles (one, or
+    ''' The number of channels in the drawing: the channel numbers of the "ESScad_KANAL" circles (one, or
     ''' several joined by ';'), as the palette lists them.
     ''' </summary>
     Public Function provjera_kanala() As Integer
@@ -135,12 +135,12 @@ Partial Module Module1
         Dim acDoc As Document = Application.DocumentManager.MdiActiveDocument
         Dim filList(1) As TypedValue
         filList(0) = New TypedValue(DxfCode.Start, "Circle,")
-        filList(1) = New TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo_KANAL")
+        filList(1) = New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad_KANAL")
         Dim acPSR As PromptSelectionResult = acDoc.Editor.SelectAll(New SelectionFilter(filList))
         If acPSR.Status = PromptStatus.OK Then
             Using acTrans As Transaction = acDoc.Database.TransactionManager.StartTransaction
                 For Each id As ObjectId In acPSR.Value.GetObjectIds()
-                    Dim v As TypedValue() = CType(acTrans.GetObject(id, OpenMode.ForRead), Entity).GetXDataForApplication("ElneVo_KANAL").AsArray
+                    Dim v As TypedValue() = CType(acTrans.GetObject(id, OpenMode.ForRead), Entity).GetXDataForApplication("ESScad_KANAL").AsArray
                     For Each broj As String In v(1).Value.ToString.Split(";"c)
                         If broj <> "" And Not kanali.Contains(broj) Then kanali.Add(broj)
                     Next

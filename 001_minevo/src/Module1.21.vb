@@ -286,7 +286,7 @@ Partial Module Module1
     ''' <summary>
     ''' Takes the next free channel number (after the highest channel layer "ESS_KANAL_n") and
     ''' makes its records: its list circle ("ESScad_KANAL" and the number, empty) and its entry
-    ''' in the palette's channel circles ("ElneVo_KANAL").
+    ''' in the palette's channel circles ("ESScad_KANAL").
     ''' </summary>
     Public Function nadi_broj_s2_i_napravi_krug_za_njega() As String
         Dim db As Database = Application.DocumentManager.MdiActiveDocument.Database
@@ -301,7 +301,7 @@ Partial Module Module1
             Next
             Dim broj_s2 As String = (najveci + 1).ToString
             Module2.krug_s_podacima(tr, "ESScad_KANAL" & broj_s2, {""})
-            Module2.krug_s_podacima(tr, "ElneVo_KANAL", {broj_s2})
+            Module2.krug_s_podacima(tr, "ESScad_KANAL", {broj_s2})
             tr.Commit()
             Return broj_s2
         End Using

@@ -119,7 +119,7 @@ Partial Module Module1
             Next
 
             krug_s_podacima(tr, "ESScad_KANAL" & novi_broj, {String.Join(";", novi_oibovi)})
-            krug_s_podacima(tr, "ElneVo_KANAL", {novi_broj.ToString})
+            krug_s_podacima(tr, "ESScad_KANAL", {novi_broj.ToString})
             tr.Commit()
         End Using
 
@@ -444,19 +444,19 @@ Partial Module Module1
     ''' <summary>
     ''' Erases the invisible record circles left without a channel: the channel lists, settings,
     ''' profile and switched-off markers of a channel with nothing left on its layer
-    ''' "ESS_KANAL_n", and takes such channels off the palette markers ("ESScad_KANAL",
-    ''' "ElneVo_KANAL"; a marker left with none is erased). The palette list is filled again.
+    ''' "ESS_KANAL_n", and takes such channels off the palette markers ("ESScad_KANAL";
+    ''' a marker left with none is erased). The palette list is filled again.
     ''' </summary>
     Public Sub brisanje_nevidljivih_objekata()
         Dim doc As Document = Application.DocumentManager.MdiActiveDocument
         Dim db As Database = doc.Database
         Dim ed As Editor = doc.Editor
-        Dim predmeci() As String = {"ESScad_KANAL_POSTAVKE_", "ElneVo_KANAL_POSTAVKE_", "ESScad_KANAL", "ElneVo_KANAL", "ESScad_U", "ElneVo_UGASEN", "ElneVo_U"}
+        Dim predmeci() As String = {"ESScad_KANAL_POSTAVKE_", "ESScad_KANAL", "ESScad_U", "ElneVo_UGASEN"}
         Dim ima_objekata As New Dictionary(Of String, Boolean)
 
         Dim filList(1) As TypedValue
         filList(0) = New TypedValue(DxfCode.Start, "Circle,")
-        filList(1) = New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad_KANAL*,ElneVo_KANAL*,ESScad_U*,ElneVo_U*")
+        filList(1) = New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad_KANAL*,ESScad_U*,ElneVo_UGASEN*")
         Dim psr As PromptSelectionResult = ed.SelectAll(New SelectionFilter(filList))
         If psr.Status = PromptStatus.OK Then
             Using tr As Transaction = db.TransactionManager.StartTransaction
@@ -468,7 +468,7 @@ Partial Module Module1
                         If tv.TypeCode = 1001 Then aplikacije.Add(tv.Value.ToString)
                     Next
                     For Each app As String In aplikacije
-                        If app = "ESScad_KANAL" Or app = "ElneVo_KANAL" Then
+                        If app = "ESScad_KANAL" Then
                             Dim ostali As New List(Of String)
                             For Each broj As String In procitaj_xdata(krug, app)(1).Split(";")
                                 If broj <> "" AndAlso kanal_ima_objekata(broj, ima_objekata) Then ostali.Add(broj)
@@ -673,7 +673,7 @@ Partial Module Module1
 
     ''' <summary>
     ''' ESSprovjera: checks the channel records. Each channel named on a palette marker
-    ''' ("ESScad_KANAL" or "ElneVo_KANAL") needs its ordered list ("ESScad_KANAL" and the
+    ''' ("ESScad_KANAL") needs its ordered list ("ESScad_KANAL" and the
     ''' number), and each id on that list a manhole or pipe. The findings go to the command line.
     ''' </summary>
     Public Sub provjera()
@@ -728,24 +728,20 @@ Partial Module Module1
         If greske = 0 Then ed.WriteMessage(vbLf & "Svi objekti su u zapisima svojih kanala.")
     End Sub
 
-    ''' <summary>The channel numbers named on the palette markers "ESScad_KANAL" and "ElneVo_KANAL".</summary>
+    ''' <summary>The channel numbers named on the palette markers "ESScad_KANAL".</summary>
     Private Function brojevi_kanala() As List(Of String)
         Dim doc As Document = Application.DocumentManager.MdiActiveDocument
         Dim brojevi As New List(Of String)
         Dim filList(1) As TypedValue
         filList(0) = New TypedValue(DxfCode.Start, "Circle,")
-        filList(1) = New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad_KANAL,ElneVo_KANAL")
+        filList(1) = New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad_KANAL")
         Dim psr As PromptSelectionResult = doc.Editor.SelectAll(New SelectionFilter(filList))
         If psr.Status <> PromptStatus.OK Then Return brojevi
         Using tr As Transaction = doc.Database.TransactionManager.StartTransaction
             For Each id As ObjectId In psr.Value.GetObjectIds
                 Dim krug As Entity = tr.GetObject(id, OpenMode.ForRead)
-                For Each app As String In {"ESScad_KANAL", "ElneVo_KANAL"}
-                    Dim podatak() As String = procitaj_xdata(krug, app)
-                    If podatak Is Nothing Then Continue For
-                    For Each broj As String In podatak(1).Split(";")
-                        If broj <> "" And brojevi.Contains(broj) = False Then brojevi.Add(broj)
-                    Next
+                For Each broj As String In procitaj_xdata(krug, "ESScad_KANAL")(1).Split(";")
+                    If broj <> "" And brojevi.Contains(broj) = False Then brojevi.Add(broj)
                 Next
             Next
             tr.Commit()
@@ -755,8 +751,8 @@ Partial Module Module1
 
     ''' <summary>
     ''' ESSopkan: renames the channel of a picked object. The name the palette shows (field 1 of
-    ''' the channel's settings circle "ElneVo_KANAL_POSTAVKE_n", and of "ESScad_KANAL_POSTAVKE_n"
-    ''' where there is one) is offered for editing; an empty answer keeps it.
+    ''' the channel's settings circle "ESScad_KANAL_POSTAVKE_n") is offered for editing; an empty
+    ''' answer keeps it.
     ''' </summary>
     Public Sub mjenjaj_opis_kanala()
         Dim doc As Document = Application.DocumentManager.MdiActiveDocument
@@ -779,18 +775,14 @@ Partial Module Module1
         Dim naziv As String = "Kanal_" & broj_s
         Dim filList(1) As TypedValue
         filList(0) = New TypedValue(DxfCode.Start, "Circle,")
-        filList(1) = New TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo_KANAL_POSTAVKE_" & broj_s & ",ESScad_KANAL_POSTAVKE_" & broj_s)
+        filList(1) = New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad_KANAL_POSTAVKE_" & broj_s)
         Dim psr As PromptSelectionResult = ed.SelectAll(New SelectionFilter(filList))
 
-        Dim ima_postavke As Boolean = False
-        If psr.Status = PromptStatus.OK Then
+        Dim ima_postavke As Boolean = psr.Status = PromptStatus.OK
+        If ima_postavke Then
             Using tr As Transaction = db.TransactionManager.StartTransaction
                 For Each id As ObjectId In psr.Value.GetObjectIds
-                    Dim podatak() As String = procitaj_xdata(tr.GetObject(id, OpenMode.ForRead), "ElneVo_KANAL_POSTAVKE_" & broj_s)
-                    If podatak IsNot Nothing Then
-                        naziv = podatak(1)
-                        ima_postavke = True
-                    End If
+                    naziv = procitaj_xdata(tr.GetObject(id, OpenMode.ForRead), "ESScad_KANAL_POSTAVKE_" & broj_s)(1)
                 Next
                 tr.Commit()
             End Using
@@ -803,12 +795,10 @@ Partial Module Module1
             If psr.Status = PromptStatus.OK Then
                 For Each id As ObjectId In psr.Value.GetObjectIds
                     Dim krug As Entity = tr.GetObject(id, OpenMode.ForWrite)
-                    For Each app As String In {"ElneVo_KANAL_POSTAVKE_" & broj_s, "ESScad_KANAL_POSTAVKE_" & broj_s}
-                        If krug.GetXDataForApplication(app) IsNot Nothing Then upisi_podatak(krug, app, 1, novi_naziv)
-                    Next
+                    upisi_podatak(krug, "ESScad_KANAL_POSTAVKE_" & broj_s, 1, novi_naziv)
                 Next
             End If
-            If ima_postavke = False Then krug_s_podacima(tr, "ElneVo_KANAL_POSTAVKE_" & broj_s, {novi_naziv, "Mjesoviti", "0"})
+            If ima_postavke = False Then krug_s_podacima(tr, "ESScad_KANAL_POSTAVKE_" & broj_s, {novi_naziv, "Mjesoviti", "0"})
             tr.Commit()
         End Using
 

@@ -90,7 +90,7 @@ Partial Module Module1
         Dim db As Database = doc.Database
         ' Only entities carrying ElneVo xdata can be picked.
         Dim TipoviVrijednosti(0) As TypedValue
-        TipoviVrijednosti.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo"), 0)
+        TipoviVrijednosti.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad"), 0)
         Dim Filter_za_odabir As New SelectionFilter(TipoviVrijednosti)
         Dim Odabrani_r As PromptSelectionResult = doc.Editor.GetSelection(Filter_za_odabir)
 
@@ -108,17 +108,17 @@ Partial Module Module1
                     ' read.
                     If TypeOf ent Is Solid3d Then ent.Erase()
                     Dim regTablica As RegAppTable = trans.GetObject(db.RegAppTableId, OpenMode.ForRead)
-                    If Not regTablica.Has("ElneVo") Then
+                    If Not regTablica.Has("ESScad") Then
                         regTablica.UpgradeOpen()
                         Dim regZapis As New RegAppTableRecord()
-                        regZapis.Name = "ElneVo"
+                        regZapis.Name = "ESScad"
                         regTablica.Add(regZapis)
                         trans.AddNewlyCreatedDBObject(regZapis, True)
                     End If
                     ' GetXDataForApplication returns the regapp name as the first value. So
                     ' podatak0 is always the application name and the stored data starts at
                     ' podatak1.
-                    Dim rb As ResultBuffer = ent.GetXDataForApplication("ElneVo")
+                    Dim rb As ResultBuffer = ent.GetXDataForApplication("ESScad")
                     If rb Is Nothing Then
                         ' Disposing without commit rolls back the erasures made so far. A single
                         ' selected entity without ElneVo xdata ends the whole command before
@@ -479,7 +479,7 @@ Partial Module Module1
                             ' channel part of the layer are searched. With none found, ime_kanala
                             ' stays empty.
                             Vrijednosti_kanala.SetValue(New TypedValue(DxfCode.Start, "Circle,"), 0)
-                            Vrijednosti_kanala.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo_KANAL_POSTAVKE_" & naziv_kanala), 1)
+                            Vrijednosti_kanala.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad_KANAL_POSTAVKE_" & naziv_kanala), 1)
                             Dim Filter_kanala As New SelectionFilter(Vrijednosti_kanala)
                             Dim ed_kanala As Editor = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Editor
                             Dim Odabir_kanala As PromptSelectionResult = ed_kanala.SelectAll(Filter_kanala)
@@ -489,7 +489,7 @@ Partial Module Module1
                                 For Each Objekt_kanala As Object In Objekti_kanala
                                     Dim ent_kanala As Entity = trans.GetObject(Objekt_kanala, OpenMode.ForRead)
                                     Dim brojac_kanala As Integer = 0
-                                    Dim rb_kanala As ResultBuffer = ent_kanala.GetXDataForApplication("ElneVo_KANAL_POSTAVKE_" & naziv_kanala)
+                                    Dim rb_kanala As ResultBuffer = ent_kanala.GetXDataForApplication("ESScad_KANAL_POSTAVKE_" & naziv_kanala)
                                     ' A circle found by the filter without that xdata disposes
                                     ' trans and ends the command. This pipe's solid is lost and no
                                     ' later pipe or shaft is processed.
@@ -663,7 +663,7 @@ Partial Module Module1
                                 Dim Objekti_kanala As New ObjectIdCollection()
                                 Dim Vrijednosti_kanala(1) As TypedValue
                                 Vrijednosti_kanala.SetValue(New TypedValue(DxfCode.Start, "Circle,"), 0)
-                                Vrijednosti_kanala.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo_KANAL_POSTAVKE_" & naziv_kanala), 1)
+                                Vrijednosti_kanala.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad_KANAL_POSTAVKE_" & naziv_kanala), 1)
                                 Dim Filter_kanala As New SelectionFilter(Vrijednosti_kanala)
                                 Dim ed_kanala As Editor = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Editor
                                 Dim Odabir_kanala As PromptSelectionResult = ed_kanala.SelectAll(Filter_kanala)
@@ -673,7 +673,7 @@ Partial Module Module1
                                     For Each Objekt_kanala As Object In Objekti_kanala
                                         Dim ent_kanala As Entity = trans.GetObject(Objekt_kanala, OpenMode.ForRead)
                                         Dim brojac_kanala As Integer = 0
-                                        Dim rb_kanala As ResultBuffer = ent_kanala.GetXDataForApplication("ElneVo_KANAL_POSTAVKE_" & naziv_kanala)
+                                        Dim rb_kanala As ResultBuffer = ent_kanala.GetXDataForApplication("ESScad_KANAL_POSTAVKE_" & naziv_kanala)
                                         If rb_kanala Is Nothing Then
                                             trans.Dispose()
                                             Exit Sub
@@ -793,7 +793,7 @@ Partial Module Module1
                                 Dim Objekti_kanala As New ObjectIdCollection()
                                 Dim Vrijednosti_kanala(1) As TypedValue
                                 Vrijednosti_kanala.SetValue(New TypedValue(DxfCode.Start, "Circle,"), 0)
-                                Vrijednosti_kanala.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo_KANAL_POSTAVKE_" & naziv_kanala), 1)
+                                Vrijednosti_kanala.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad_KANAL_POSTAVKE_" & naziv_kanala), 1)
                                 Dim Filter_kanala As New SelectionFilter(Vrijednosti_kanala)
                                 Dim ed_kanala As Editor = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Editor
                                 Dim Odabir_kanala As PromptSelectionResult = ed_kanala.SelectAll(Filter_kanala)
@@ -803,7 +803,7 @@ Partial Module Module1
                                     For Each Objekt_kanala As Object In Objekti_kanala
                                         Dim ent_kanala As Entity = trans.GetObject(Objekt_kanala, OpenMode.ForRead)
                                         Dim brojac_kanala As Integer = 0
-                                        Dim rb_kanala As ResultBuffer = ent_kanala.GetXDataForApplication("ElneVo_KANAL_POSTAVKE_" & naziv_kanala)
+                                        Dim rb_kanala As ResultBuffer = ent_kanala.GetXDataForApplication("ESScad_KANAL_POSTAVKE_" & naziv_kanala)
                                         If rb_kanala Is Nothing Then
                                             trans.Dispose()
                                             Exit Sub

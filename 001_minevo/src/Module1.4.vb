@@ -158,11 +158,11 @@ Partial Module Module1
 
                 ' An XData app name must be registered in the RegAppTable before it is assigned to
                 ' an entity.
-                If Not acRegAppTbl.Has("ElneVo") Then
+                If Not acRegAppTbl.Has("ESScad") Then
                     acRegAppTbl.UpgradeOpen()
 
                     Dim acRegAppTblRec As New RegAppTableRecord
-                    acRegAppTblRec.Name = "ElneVo"
+                    acRegAppTblRec.Name = "ESScad"
                     acRegAppTbl.Add(acRegAppTblRec)
                     tr.AddNewlyCreatedDBObject(acRegAppTblRec, True)
 
@@ -270,11 +270,11 @@ Partial Module Module1
                 Dim acRegAppTbl As RegAppTable
                 acRegAppTbl = tr.GetObject(db.RegAppTableId, OpenMode.ForRead)
 
-                If Not acRegAppTbl.Has("ElneVo") Then
+                If Not acRegAppTbl.Has("ESScad") Then
                     acRegAppTbl.UpgradeOpen()
 
                     Dim acRegAppTbltR As New RegAppTableRecord
-                    acRegAppTbltR.Name = "ElneVo"
+                    acRegAppTbltR.Name = "ESScad"
                     acRegAppTbl.Add(acRegAppTbltR)
                     tr.AddNewlyCreatedDBObject(acRegAppTbltR, True)
 

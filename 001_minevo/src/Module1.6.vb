@@ -71,14 +71,14 @@ Partial Module Module1
                         Dim rat As RegAppTable = trans.GetObject(db.RegAppTableId, OpenMode.ForRead)
                         ' Registers the application name if the drawing does not have it yet. The
                         ' record is kept only when the transaction is committed.
-                        If Not rat.Has("ElneVo") Then
+                        If Not rat.Has("ESScad") Then
                             rat.UpgradeOpen()
                             Dim ratr As New RegAppTableRecord()
-                            ratr.Name = "ElneVo"
+                            ratr.Name = "ESScad"
                             rat.Add(ratr)
                             trans.AddNewlyCreatedDBObject(ratr, True)
                         End If
-                        Dim rb2 As ResultBuffer = ent.GetXDataForApplication("ElneVo")
+                        Dim rb2 As ResultBuffer = ent.GetXDataForApplication("ESScad")
                         If rb2 Is Nothing Then
                             rat.Dispose()
                             trans.Dispose()

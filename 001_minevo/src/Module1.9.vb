@@ -187,16 +187,16 @@ Re_1:
                         ' The application name has to be registered before xdata under it can
                         ' exist. The new record is kept only if this transaction commits.
                         Dim tbl2 As RegAppTable = trans.GetObject(dbase.RegAppTableId, OpenMode.ForRead)
-                        If tbl2.Has("ElneVo") = False Then
+                        If tbl2.Has("ESScad") = False Then
                             tbl2.UpgradeOpen()
                             Dim record4 As New RegAppTableRecord
-                            record4.Name = "ElneVo"
+                            record4.Name = "ESScad"
                             tbl2.Add(record4)
                             trans.AddNewlyCreatedDBObject(record4, True)
                         End If
                         Dim kk As Integer = 0
 
-                        Dim data As ResultBuffer = myEntity3.GetXDataForApplication("ElneVo")
+                        Dim data As ResultBuffer = myEntity3.GetXDataForApplication("ESScad")
                         ' With no xdata, the transaction is disposed without commit, which drops a
                         ' registration made just above. The command then ends without prompting
                         ' again.
@@ -438,7 +438,7 @@ Re_1:
                         values.SetValue(New TypedValue(DxfCode.Start, "Circle,"), 0)
                         ' Run settings sit on circles whose xdata application name ends in the run
                         ' number taken from the pipe's layer.
-                        values.SetValue(New TypedValue(1001, "ElneVo_KANAL_POSTAVKE_" & up3), 1)
+                        values.SetValue(New TypedValue(1001, "ESScad_KANAL_POSTAVKE_" & up3), 1)
 
                         Dim filter54 As SelectionFilter = New SelectionFilter(values)
                         Dim ed5 As Editor = Application.DocumentManager.MdiActiveDocument.Editor
@@ -454,7 +454,7 @@ Re_1:
                                 Dim kk As Integer = 0
 
 
-                                Dim data1 As ResultBuffer = myEntity4.GetXDataForApplication("ElneVo_KANAL_POSTAVKE_" & up3)
+                                Dim data1 As ResultBuffer = myEntity4.GetXDataForApplication("ESScad_KANAL_POSTAVKE_" & up3)
                                 If data1 Is Nothing Then
                                     trans3.Dispose()
                                     Exit Function
@@ -540,17 +540,17 @@ Re_2:
 
                     If TypeOf (myEntity4) Is BlockReference Then
                         Dim tbl2 As RegAppTable = trans2.GetObject(dbase.RegAppTableId, OpenMode.ForRead)
-                        If tbl2.Has("ElneVo") = False Then
+                        If tbl2.Has("ESScad") = False Then
                             tbl2.UpgradeOpen()
                             Dim record4 As New RegAppTableRecord
-                            record4.Name = "ElneVo"
+                            record4.Name = "ESScad"
                             tbl2.Add(record4)
                             trans2.AddNewlyCreatedDBObject(record4, True)
                         End If
                         Dim kk As Integer = 0
                         ' The manhole's xdata uses the same positional layout as the pipe's: field
                         ' 1 is the object's id and field 2 its type.
-                        Dim data As ResultBuffer = myEntity4.GetXDataForApplication("ElneVo")
+                        Dim data As ResultBuffer = myEntity4.GetXDataForApplication("ESScad")
                         If data Is Nothing Then
                             tbl2.Dispose()
                             trans2.Dispose()
@@ -799,9 +799,9 @@ Re_21:
             ' "Circle," limits the selection to circles. Together with the 1001 code, only circles
             ' that carry xdata for this application name are returned.
             values.SetValue(New TypedValue(DxfCode.Start, "Circle,"), 0)
-            ' Run circles use "ElneVo_KANAL" followed directly by the run number, with no
-            ' underscore. The settings circles use "ElneVo_KANAL_POSTAVKE_" instead.
-            values.SetValue(New TypedValue(1001, "ElneVo_KANAL" & up2), 1)
+            ' Run circles use "ESScad_KANAL" followed directly by the run number, with no
+            ' underscore. The settings circles use "ESScad_KANAL_POSTAVKE_" instead.
+            values.SetValue(New TypedValue(1001, "ESScad_KANAL" & up2), 1)
 
             Dim filter53 As SelectionFilter = New SelectionFilter(values)
             Dim ed4 As Editor = Application.DocumentManager.MdiActiveDocument.Editor
@@ -813,7 +813,7 @@ Re_21:
                 For Each acObjId1 As Object In acObjIdColl
                     Dim myEntity5 As Entity = trans5.GetObject(acObjId1, OpenMode.ForWrite)
                     Dim kk As Integer = 0
-                    Dim data As ResultBuffer = myEntity5.GetXDataForApplication("ElneVo_KANAL" & up2)
+                    Dim data As ResultBuffer = myEntity5.GetXDataForApplication("ESScad_KANAL" & up2)
                     If data Is Nothing Then
                         trans5.Dispose()
                         Exit Function
@@ -860,7 +860,7 @@ Re_21:
             Dim acObjIdColl1 As ObjectIdCollection = New ObjectIdCollection()
             Dim values(1) As TypedValue
             values.SetValue(New TypedValue(DxfCode.Start, "Circle,"), 0)
-            values.SetValue(New TypedValue(1001, "ElneVo_KANAL" & up1), 1)
+            values.SetValue(New TypedValue(1001, "ESScad_KANAL" & up1), 1)
 
             Dim filter51 As SelectionFilter = New SelectionFilter(values)
             Dim ed3 As Editor = Application.DocumentManager.MdiActiveDocument.Editor
@@ -874,7 +874,7 @@ Re_21:
                 For Each acObjId1 As Object In acObjIdColl1
                     Dim myEntity2 As Entity = trans1.GetObject(acObjId1, OpenMode.ForWrite)
                     Dim kk As Integer = 0
-                    Dim data As ResultBuffer = myEntity2.GetXDataForApplication("ElneVo_KANAL" & up1)
+                    Dim data As ResultBuffer = myEntity2.GetXDataForApplication("ESScad_KANAL" & up1)
                     If data Is Nothing Then
                         trans1.Dispose()
                         Exit Function
@@ -915,7 +915,7 @@ Re_21:
                         Dim acObjIdColl2 As ObjectIdCollection = New ObjectIdCollection()
                         Dim values1(1) As TypedValue
                         values1.SetValue(New TypedValue(DxfCode.Start, "Circle,"), 0)
-                        values1.SetValue(New TypedValue(1001, "ElneVo_KANAL_POSTAVKE_" & up2), 1)
+                        values1.SetValue(New TypedValue(1001, "ESScad_KANAL_POSTAVKE_" & up2), 1)
 
                         Dim filter52 As SelectionFilter = New SelectionFilter(values1)
                         Dim ed41 As Editor = Application.DocumentManager.MdiActiveDocument.Editor

@@ -45,7 +45,7 @@ Partial Module Module2
             Dim Lista_KANAL As New ObjectIdCollection
             Dim filList(1) As TypedValue
             filList(0) = New TypedValue(DxfCode.Start, "Circle,")
-            filList(1) = New TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo_KANAL")
+            filList(1) = New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad_KANAL")
             Dim filter As New SelectionFilter(filList)
             Dim ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             Dim acPSR As PromptSelectionResult = ed.SelectAll(filter)
@@ -66,7 +66,7 @@ Partial Module Module2
                     ' Disposing without Commit aborts the transaction. Settings circles created
                     ' for earlier channels in this pass are then discarded, while rows already
                     ' added stay in the list.
-                    resBuf = acEnt.GetXDataForApplication("ElneVo_KANAL")
+                    resBuf = acEnt.GetXDataForApplication("ESScad_KANAL")
                     If resBuf Is Nothing Then
                         Tr_.Dispose()
                         Exit Sub
@@ -102,7 +102,7 @@ Partial Module Module2
                             'Filter
                             Dim filList1(1) As TypedValue
                             filList1(0) = New TypedValue(DxfCode.Start, "Circle,")
-                            filList1(1) = New TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo_KANAL_POSTAVKE_" & Broj_kanala_)
+                            filList1(1) = New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad_KANAL_POSTAVKE_" & Broj_kanala_)
                             Dim filter1 As New SelectionFilter(filList1)
                             Dim ed1 As Editor = Application.DocumentManager.MdiActiveDocument.Editor
                             Dim acPSR1 As PromptSelectionResult = ed1.SelectAll(filter1)
@@ -124,7 +124,7 @@ Partial Module Module2
                                     Dim resBuf1 As ResultBuffer
                                     Dim counter1 As Int32
                                     counter1 = 0
-                                    resBuf1 = acEnt1.GetXDataForApplication("ElneVo_KANAL_POSTAVKE_" & Broj_kanala_)
+                                    resBuf1 = acEnt1.GetXDataForApplication("ESScad_KANAL_POSTAVKE_" & Broj_kanala_)
                                     If resBuf1 Is Nothing Then
                                         Tr_.Dispose()
                                         Exit Sub
@@ -169,13 +169,13 @@ Partial Module Module2
                                 ' Extended data can only be attached under an application name
                                 ' registered in the RegApp table. The name is registered once per
                                 ' channel.
-                                If acRegAppTbl1.Has("ElneVo_KANAL_POSTAVKE_" & Broj_kanala_) = False Then
+                                If acRegAppTbl1.Has("ESScad_KANAL_POSTAVKE_" & Broj_kanala_) = False Then
 
 
                                     acRegAppTbl1.UpgradeOpen()
                                     Dim acRegAppTblRec2 As New RegAppTableRecord
 
-                                    acRegAppTblRec2.Name = "ElneVo_KANAL_POSTAVKE_" & Broj_kanala_
+                                    acRegAppTblRec2.Name = "ESScad_KANAL_POSTAVKE_" & Broj_kanala_
                                     'try to add the new RegAppTableRecord  
                                     acRegAppTbl1.Add(acRegAppTblRec2)
                                     Tr_.AddNewlyCreatedDBObject(acRegAppTblRec2, True)
@@ -201,7 +201,7 @@ Partial Module Module2
                                 ' Four values: code 1001 for the application name, then three 1000
                                 ' strings. This matches the read order above.
                                 Dim typedValue1(3) As TypedValue
-                                typedValue1.SetValue(New TypedValue(1001, "ElneVo_KANAL_POSTAVKE_" & Broj_kanala_), 0)
+                                typedValue1.SetValue(New TypedValue(1001, "ESScad_KANAL_POSTAVKE_" & Broj_kanala_), 0)
                                 typedValue1.SetValue(New TypedValue(1000, Lejer_kanala_), 1)
                                 typedValue1.SetValue(New TypedValue(1000, medjuvrijeme_predah), 2)
                                 typedValue1.SetValue(New TypedValue(1000, vrijeme_predaha), 3)
@@ -227,8 +227,8 @@ Partial Module Module2
                                 acTypVal1(0) = New TypedValue(DxfCode.Start, "Circle,")
 
                                 ' The application name filter matches the whole name, so
-                                ' "ElneVo_U5" does not match "ElneVo_UGASEN5".
-                                acTypVal1(1) = New TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo_U" & Broj_kanala_)
+                                ' "ESScad_U5" does not match "ElneVo_UGASEN5".
+                                acTypVal1(1) = New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad_U" & Broj_kanala_)
                                 Dim acSelFilt1 As New SelectionFilter(acTypVal1)
                                 Dim acEd1 As Editor = Application.DocumentManager.MdiActiveDocument.Editor
                                 acSSPrompt1 = ed.SelectAll(acSelFilt1)
@@ -292,7 +292,7 @@ Partial Module Module2
                             'Filter------------------------------------------------------
                             Dim filList1(1) As TypedValue
                             filList1(0) = New TypedValue(DxfCode.Start, "Circle,")
-                            filList1(1) = New TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo_KANAL_POSTAVKE_" & Broj_kanala_1)
+                            filList1(1) = New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad_KANAL_POSTAVKE_" & Broj_kanala_1)
                             Dim filter1 As New SelectionFilter(filList1)
                             Dim ed1 As Editor = Application.DocumentManager.MdiActiveDocument.Editor
                             Dim acPSR1 As PromptSelectionResult = ed1.SelectAll(filter1)
@@ -312,7 +312,7 @@ Partial Module Module2
                                     Dim resBuf1 As ResultBuffer
                                     Dim counter1 As Int32
                                     counter1 = 0
-                                    resBuf1 = acEnt1.GetXDataForApplication("ElneVo_KANAL_POSTAVKE_" & Broj_kanala_1)
+                                    resBuf1 = acEnt1.GetXDataForApplication("ESScad_KANAL_POSTAVKE_" & Broj_kanala_1)
                                     If resBuf1 Is Nothing Then
                                         Tr_.Dispose()
                                         Exit Sub
@@ -348,13 +348,13 @@ Partial Module Module2
                                 Dim acRegAppTbl1 As RegAppTable
                                 acRegAppTbl1 = Tr_.GetObject(mydb.RegAppTableId, OpenMode.ForRead)
 
-                                If acRegAppTbl1.Has("ElneVo_KANAL_POSTAVKE_" & Broj_kanala_1) = False Then
+                                If acRegAppTbl1.Has("ESScad_KANAL_POSTAVKE_" & Broj_kanala_1) = False Then
 
 
                                     acRegAppTbl1.UpgradeOpen()
                                     Dim acRegAppTblRec2 As New RegAppTableRecord
 
-                                    acRegAppTblRec2.Name = "ElneVo_KANAL_POSTAVKE_" & Broj_kanala_1
+                                    acRegAppTblRec2.Name = "ESScad_KANAL_POSTAVKE_" & Broj_kanala_1
                                     'try to add the new RegAppTableRecord  
                                     acRegAppTbl1.Add(acRegAppTblRec2)
                                     Tr_.AddNewlyCreatedDBObject(acRegAppTblRec2, True)
@@ -374,7 +374,7 @@ Partial Module Module2
 
                                 Dim rb1 As ResultBuffer
                                 Dim typedValue1(3) As TypedValue
-                                typedValue1.SetValue(New TypedValue(1001, "ElneVo_KANAL_POSTAVKE_" & Broj_kanala_1), 0)
+                                typedValue1.SetValue(New TypedValue(1001, "ESScad_KANAL_POSTAVKE_" & Broj_kanala_1), 0)
                                 typedValue1.SetValue(New TypedValue(1000, Lejer_kanala_), 1)
                                 typedValue1.SetValue(New TypedValue(1000, medjuvrijeme_predah), 2)
                                 typedValue1.SetValue(New TypedValue(1000, vrijeme_predaha), 3)
@@ -395,7 +395,7 @@ Partial Module Module2
 
                                 acTypVal1(0) = New TypedValue(DxfCode.Start, "Circle,")
 
-                                acTypVal1(1) = New TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo_U" & Broj_kanala_1)
+                                acTypVal1(1) = New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad_U" & Broj_kanala_1)
                                 Dim acSelFilt1 As New SelectionFilter(acTypVal1)
                                 Dim acEd1 As Editor = Application.DocumentManager.MdiActiveDocument.Editor
                                 acSSPrompt1 = ed.SelectAll(acSelFilt1)
@@ -487,7 +487,7 @@ Partial Module Module2
 
                     Dim filList1(1) As TypedValue
                     filList1(0) = New TypedValue(DxfCode.Start, "Circle,")
-                    filList1(1) = New TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo_U" & LEJER_UZDUZNOG)
+                    filList1(1) = New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad_U" & LEJER_UZDUZNOG)
                     Dim filter1 As New SelectionFilter(filList1)
                     Dim ed1 As Editor = Application.DocumentManager.MdiActiveDocument.Editor
                     Dim acPSR1 As PromptSelectionResult = ed.SelectAll(filter1)

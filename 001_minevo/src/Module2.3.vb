@@ -112,15 +112,15 @@ Partial Module Module2
 										Dim regTable As RegAppTable = DirectCast((tr.GetObject(mdb.RegAppTableId, OpenMode.ForRead)), RegAppTable)
 										' The record is created inside the transaction, so it is
 										' kept only if the command reaches the commit.
-										If Not regTable.Has("ElneVo") Then
+										If Not regTable.Has("ESScad") Then
 											regTable.UpgradeOpen()
 											Dim newRegTable As New RegAppTableRecord
-											newRegTable.Name = "ElneVo"
+											newRegTable.Name = "ESScad"
 											regTable.Add(newRegTable)
 											tr.AddNewlyCreatedDBObject(newRegTable, True)
 										End If
 										Dim i1 As Integer = 0
-										Dim resbuf1 = ent.GetXDataForApplication("ElneVo")
+										Dim resbuf1 = ent.GetXDataForApplication("ESScad")
 										' A pipe without ElneVo XData ends the command silently,
 										' with nothing drawn.
 										If resbuf1 Is Nothing Then
@@ -238,7 +238,7 @@ Partial Module Module2
 										' The counter is reset so the second buffer is read with
 										' the same field positions as the first.
 										i1 = 0
-										Dim resbuf2 = ent2.GetXDataForApplication("ElneVo")
+										Dim resbuf2 = ent2.GetXDataForApplication("ESScad")
 										If resbuf2 Is Nothing Then
 											regTable.Dispose()
 											tr.Dispose()

@@ -115,7 +115,7 @@ Partial Module crtanje_uzduznog_module
         ' Counts every block reference that carries ElneVo xdata. That count, doubled, sizes
         ' the per-position arrays below.
         aDbTypValue_k(0) = New Teigha.DatabaseServices.TypedValue(DxfCode.Start, "INSERT")
-        aDbTypValue_k(1) = New Teigha.DatabaseServices.TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo")
+        aDbTypValue_k(1) = New Teigha.DatabaseServices.TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad")
         Dim oSelFilter_k As New SelectionFilter(aDbTypValue_k)
         Dim oEditor_k As Editor = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Editor
         Dim oPSR_k As PromptSelectionResult = oEditor_k.SelectAll(oSelFilter_k)
@@ -177,7 +177,7 @@ Partial Module crtanje_uzduznog_module
 
             Dim aDbTypValue_kanal(1) As Teigha.DatabaseServices.TypedValue
             aDbTypValue_kanal(0) = New Teigha.DatabaseServices.TypedValue(DxfCode.Start, "Circle,")
-            aDbTypValue_kanal(1) = New Teigha.DatabaseServices.TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo_U" & naziv_kanala_lejer)
+            aDbTypValue_kanal(1) = New Teigha.DatabaseServices.TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad_U" & naziv_kanala_lejer)
             Dim oSelFilter_k_1 As New SelectionFilter(aDbTypValue_kanal)
             Dim oEditor_k_1 As Editor = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Editor
             Dim oPSR_k_1 As PromptSelectionResult = oEditor_k_1.SelectAll(oSelFilter_k_1)
@@ -186,9 +186,9 @@ Partial Module crtanje_uzduznog_module
 
             Dim aDbTypValue_kanalX(1) As Teigha.DatabaseServices.TypedValue
             aDbTypValue_kanalX(0) = New Teigha.DatabaseServices.TypedValue(DxfCode.Start, "Circle,")
-            ' Only circles whose xdata sits under "ElneVo_KANAL" plus the channel name are
+            ' Only circles whose xdata sits under "ESScad_KANAL" plus the channel name are
             ' read. Each such circle carries this channel's ordered list of object IDs.
-            aDbTypValue_kanalX(1) = New Teigha.DatabaseServices.TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo_KANAL" & naziv_kanala_lejer)
+            aDbTypValue_kanalX(1) = New Teigha.DatabaseServices.TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad_KANAL" & naziv_kanala_lejer)
             Dim oSelFilter_k_1X As New SelectionFilter(aDbTypValue_kanalX)
             Dim oEditor_k_1X As Editor = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Editor
             Dim oPSR_k_1X As PromptSelectionResult = oEditor_k_1X.SelectAll(oSelFilter_k_1X)
@@ -209,7 +209,7 @@ Partial Module crtanje_uzduznog_module
 
                     ' The filter already required this app, so Nothing here ends the run with
                     ' False and discards the transaction.
-                    Dim xRegBuf As ResultBuffer = oEnt.GetXDataForApplication("ElneVo_KANAL" & naziv_kanala_lejer)
+                    Dim xRegBuf As ResultBuffer = oEnt.GetXDataForApplication("ESScad_KANAL" & naziv_kanala_lejer)
                     If xRegBuf Is Nothing Then
                         trans.Dispose()
                         Return False
@@ -244,7 +244,7 @@ Partial Module crtanje_uzduznog_module
                             ' xdata. All of them are scanned once per channel circle, and each
                             ' one is compared with every listed ID.
                             Dim aDbTypValue(4) As Teigha.DatabaseServices.TypedValue
-                            aDbTypValue(0) = New Teigha.DatabaseServices.TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo")
+                            aDbTypValue(0) = New Teigha.DatabaseServices.TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad")
                             aDbTypValue(1) = New Teigha.DatabaseServices.TypedValue(DxfCode.Operator, "<or")
                             aDbTypValue(2) = New Teigha.DatabaseServices.TypedValue(DxfCode.Start, "INSERT")
                             aDbTypValue(3) = New Teigha.DatabaseServices.TypedValue(DxfCode.Start, "Line,")
@@ -267,7 +267,7 @@ Partial Module crtanje_uzduznog_module
 
                                     ' A selected object without ElneVo xdata returns False
                                     ' and drops everything done so far.
-                                    Dim xRegBuf_cijev As ResultBuffer = oEnt_cijev.GetXDataForApplication("ElneVo")
+                                    Dim xRegBuf_cijev As ResultBuffer = oEnt_cijev.GetXDataForApplication("ESScad")
                                     If xRegBuf_cijev Is Nothing Then
                                         trans.Dispose()
                                         Return False

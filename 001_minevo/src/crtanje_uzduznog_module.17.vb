@@ -97,7 +97,7 @@ Partial Module crtanje_uzduznog_module
         Dim acSelOptTyped As SelectionFilter
 
         acSelectTyped.SetValue(New TypedValue(DxfCode.Start, "INSERT"), 0)
-        acSelectTyped.SetValue(New TypedValue(1001, "ElneVo"), 1)
+        acSelectTyped.SetValue(New TypedValue(1001, "ESScad"), 1)
         acSelOptTyped = New SelectionFilter(acSelectTyped)
 
         Dim objectID_blue_editor As Editor
@@ -160,7 +160,7 @@ Partial Module crtanje_uzduznog_module
 
             acSelectTyped6 = New TypedValue(1) {}
             acSelectTyped6.SetValue(New TypedValue(0, "Circle,"), 0)
-            acSelectTyped6.SetValue(New TypedValue(1001, "ElneVo_U" & c_uzduznog_br_kanala), 1)
+            acSelectTyped6.SetValue(New TypedValue(1001, "ESScad_U" & c_uzduznog_br_kanala), 1)
             Dim acSelOptTyped6 As SelectionFilter
             acSelOptTyped6 = New SelectionFilter(acSelectTyped6)
             Dim Objector_u_editor As Editor
@@ -172,7 +172,7 @@ Partial Module crtanje_uzduznog_module
             Dim acSelectTyped31 As TypedValue()
             acSelectTyped31 = New TypedValue(1) {}
             acSelectTyped31.SetValue(New TypedValue(0, "Circle,"), 0)
-            acSelectTyped31.SetValue(New TypedValue(1001, "ElneVo_KANAL" & c_uzduznog_br_kanala), 1)
+            acSelectTyped31.SetValue(New TypedValue(1001, "ESScad_KANAL" & c_uzduznog_br_kanala), 1)
             Dim acSelOptTyped31 As SelectionFilter
             acSelOptTyped31 = New SelectionFilter(acSelectTyped31)
             Dim Objector_u_editor3 As Editor
@@ -190,7 +190,7 @@ Partial Module crtanje_uzduznog_module
                 For Each parOid3 In pom_lista
                     Dim out_red_circle As Entity = CType(acTrans1.GetObject(parOid3, OpenMode.ForRead), Entity)
                     Dim cnt As Integer = 0
-                    Dim lista_xdata As ResultBuffer = out_red_circle.GetXDataForApplication("ElneVo_KANAL" & c_uzduznog_br_kanala)
+                    Dim lista_xdata As ResultBuffer = out_red_circle.GetXDataForApplication("ESScad_KANAL" & c_uzduznog_br_kanala)
                     ' Leaving without Commit discards the transaction. Nothing has been added to
                     ' the drawing at this point, so False means the drawing is unchanged.
                     If lista_xdata Is Nothing Then
@@ -232,7 +232,7 @@ Partial Module crtanje_uzduznog_module
                             ' Both block references and lines that carry ElneVo are candidates.
                             ' Each is matched to the list by its first xdata field.
                             acSelectTyped2 = New TypedValue(4) {}
-                            acSelectTyped2.SetValue(New TypedValue(1001, "ElneVo"), 0)
+                            acSelectTyped2.SetValue(New TypedValue(1001, "ESScad"), 0)
                             acSelectTyped2.SetValue(New TypedValue(DxfCode.Operator, "<or"), 1)
                             acSelectTyped2.SetValue(New TypedValue(DxfCode.Start, "INSERT"), 2)
                             acSelectTyped2.SetValue(New TypedValue(DxfCode.Start, "Line,"), 3)
@@ -256,7 +256,7 @@ Partial Module crtanje_uzduznog_module
 
                                     Dim cnt2 As Integer = 0
 
-                                    Dim lista_xdata2 As ResultBuffer = out_red.GetXDataForApplication("ElneVo")
+                                    Dim lista_xdata2 As ResultBuffer = out_red.GetXDataForApplication("ESScad")
                                     If lista_xdata2 Is Nothing Then
                                         acTrans1.Dispose()
                                         Return False

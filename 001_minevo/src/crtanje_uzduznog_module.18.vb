@@ -224,7 +224,7 @@ Partial Friend Module crtanje_uzduznog_module
                     ' the unit. The remaining slots are filled with "#" so later readers find
                     ' every field at its index.
                     Dim kdati1(30) As TypedValue
-                    kdati1.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo"), 0)
+                    kdati1.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad"), 0)
                     kdati1.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_t), 1)
                     kdati1.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "TEKST RO"), 2)
                     kdati1.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "#"), 3)

@@ -99,7 +99,7 @@ Partial Module crtanje_uzduznog_module
     ''' Draws the whole profile of channel lejer at vrati_tocku_uzduzni after erasing the channel's
     ''' old one: the pointer with its "_N" record (1 level at the pointer, 2 horizontal scale,
     ''' 3 bedding, 4 "POINTER", 5 level at the pointer, 6 colour), the row titles left of it, the
-    ''' "ElneVo_U" circle that marks the channel as having a profile, then farbaj_uzduzni.
+    ''' "ESScad_U" circle that marks the channel as having a profile, then farbaj_uzduzni.
     ''' </summary>
     Private Sub nacrtaj_uzduzni(ByVal lejer As String, ByVal kota As String, ByVal skala As String, ByVal d_iskopa As String, ByVal boja As String)
         Dim broj_s As String = Right(lejer, lejer.Length - 10)
@@ -130,7 +130,7 @@ Partial Module crtanje_uzduznog_module
             dodaj(acTrans, ms, rub, lejer, 50, New TypedValue(1001, lejer & "_N"), New TypedValue(1000, ""))
             dodaj(acTrans, ms, tekst(db, "USPOREDNA RAVNINA " & Format(CDbl(kota), "0.00"), New Point3d(t.X - 10.8, t.Y + 0.3, 0), 0, 0.25), lejer, 7, New TypedValue(1001, lejer & "_N"), New TypedValue(1000, ""))
 
-            krug_s_podacima(acTrans, "ElneVo_U" & broj_s, {lejer})
+            krug_s_podacima(acTrans, "ESScad_U" & broj_s, {lejer})
             acTrans.Commit()
         End Using
 

@@ -381,7 +381,7 @@ Partial Module crtanje_uzduznog_module
                                                 ' ESS_RO that carry xdata under the run's
                                                 ' application name.
                                                 SelTv_ID.SetValue(New Teigha.DatabaseServices.TypedValue(Teigha.DatabaseServices.DxfCode.Start, "Circle,"), 0)
-                                                SelTv_ID.SetValue(New Teigha.DatabaseServices.TypedValue(Teigha.DatabaseServices.DxfCode.ExtendedDataRegAppName, "ElneVo_KANAL" & broj_kanala_iz_umjesto_ESS_KANAL_100000), 1)
+                                                SelTv_ID.SetValue(New Teigha.DatabaseServices.TypedValue(Teigha.DatabaseServices.DxfCode.ExtendedDataRegAppName, "ESScad_KANAL" & broj_kanala_iz_umjesto_ESS_KANAL_100000), 1)
                                                 SelTv_ID.SetValue(New Teigha.DatabaseServices.TypedValue(Teigha.DatabaseServices.DxfCode.LayerName, "ESS_RO"), 2)
                                                 Dim SelFt_ID As New Bricscad.EditorInput.SelectionFilter(SelTv_ID)
                                                 Dim edId_ID As Bricscad.EditorInput.Editor = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Editor
@@ -400,7 +400,7 @@ Partial Module crtanje_uzduznog_module
                                                         ' Item 1 of this xdata is the run's
                                                         ' semicolon-separated label list. It is the only
                                                         ' item read.
-                                                        Dim rb_45 As Teigha.DatabaseServices.ResultBuffer = entX_ID.GetXDataForApplication("ElneVo_KANAL" & broj_kanala_iz_umjesto_ESS_KANAL_100000)
+                                                        Dim rb_45 As Teigha.DatabaseServices.ResultBuffer = entX_ID.GetXDataForApplication("ESScad_KANAL" & broj_kanala_iz_umjesto_ESS_KANAL_100000)
 
                                                         If (rb_45 Is Nothing) Then
                                                             Tl.Dispose()

@@ -13,8 +13,8 @@ Public Class PaletaTests
         HostProgram.Load(GetType(Formaelementi.Container1).Assembly)
         Directory.CreateDirectory(dir)
         File.WriteAllLines(Path.Combine(dir, "kanali.txt"), {
-            "CIRCLE layer=0 center=0,0,0 radius=0.1 1001=ElneVo_KANAL 1000=1",
-            "CIRCLE layer=0 center=0,0,0 radius=0.1 1001=ElneVo_KANAL 1000=2;3"})
+            "CIRCLE layer=0 center=0,0,0 radius=0.1 1001=ESScad_KANAL 1000=1",
+            "CIRCLE layer=0 center=0,0,0 radius=0.1 1001=ESScad_KANAL 1000=2;3"})
         HostProgram.Open(Path.Combine(dir, "kanali.txt"))
     End Sub
 
@@ -27,7 +27,7 @@ Public Class PaletaTests
         HostProgram.Execute("ESScad")
         Assert.True(mypalleteWD.Visible)
         Assert.Equal({"1 Kanal_1", "2 Kanal_2", "3 Kanal_3"}, Kanali())
-        Assert.Contains("1001=ElneVo_KANAL_POSTAVKE_3 1000=Kanal_3", HostProgram.DumpText())
+        Assert.Contains("1001=ESScad_KANAL_POSTAVKE_3 1000=Kanal_3", HostProgram.DumpText())
     End Sub
 
     ' Vikona (Button72) hides the palette for part 005's; a palette command then does nothing.
