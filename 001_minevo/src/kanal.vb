@@ -95,9 +95,8 @@ Public Class kanal
 
     ''' <summary>
     ''' The next channel number with its records (nadi_broj_s2_i_napravi_krug_za_njega), its layer
-    ''' coloured by the number, its text layers and its settings circles: name, kind and the rotated
-    ''' flag "0", for the palette list ("ElneVo_KANAL_POSTAVKE_") and for the rotation
-    ''' ("ESScad_KANAL_POSTAVKE_"). The channel's layer becomes LEJER_GL_OBJEKTA.
+    ''' coloured by the number, its text layers and its settings circle ("ESScad_KANAL_POSTAVKE_"):
+    ''' name, kind and the rotated flag "0". The channel's layer becomes LEJER_GL_OBJEKTA.
     ''' </summary>
     Private Function novi_kanal() As String
         Dim broj_s As String = nadi_broj_s2_i_napravi_krug_za_njega()
@@ -110,7 +109,6 @@ Public Class kanal
         If naziv = "" Then naziv = "Kanal_" & broj_s
         Using tr As Transaction = Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction()
             Module2.krug_s_podacima(tr, "ESScad_KANAL_POSTAVKE_" & broj_s, {naziv, ComboBox1.Text, "0"})
-            Module2.krug_s_podacima(tr, "ElneVo_KANAL_POSTAVKE_" & broj_s, {naziv, ComboBox1.Text, "0"})
             tr.Commit()
         End Using
         Return broj_s
