@@ -1,0 +1,37 @@
+Imports Bricscad.Host
+Imports minevo
+
+' Channels drawn as a user draws them, behind ESSkanal's licence check: the settings loaded, then
+' frm_kanal with its name, Crtaj, and the manholes' points, Enter ending the channel. A point on an
+' existing manhole starts a branch there.
+Public Module Kanali
+    Public Function Crtaj(naziv As String, ParamArray tocke As String()) As String
+        For Each t In tocke
+            HostProgram.Input.Enqueue(t)
+        Next
+        HostProgram.Input.Enqueue("")
+        FileDialogs.WhenShown(Function(f) TypeOf f Is minevo.kanal,
+            Sub(f)
+                frm_kanal.TextBox1.Text = naziv
+                frm_kanal.Button1.PerformClick()
+            End Sub)
+        HostProgram.Execute("CALL Module1.Pocetne_postavke")
+        HostProgram.Execute("SHOW Module1.frm_kanal")
+        Return HostProgram.DumpText()
+    End Function
+
+    ' A new drawing with the palette shown and two channels: 1 "Glavni" (0,0)-(30,40)-(60,40) and
+    ' 2 "Sporedni" branching from its middle manhole to (30,80).
+    Public Function DvaKanala() As String
+        HostProgram.Load(GetType(UserControl1).Assembly)
+        HostProgram.NewDocument()
+        HostProgram.Execute("ESScad")
+        Crtaj("Glavni", "0,0", "30,40", "60,40")
+        Return Crtaj("Sporedni", "30,40", "30,80")
+    End Function
+
+    ' The lines of a DUMP that carry the given text.
+    Public Function Redovi(crtez As String, sadrzi As String) As String()
+        Return crtez.Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Where(Function(l) l.Contains(sadrzi)).ToArray()
+    End Function
+End Module
