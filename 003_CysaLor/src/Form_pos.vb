@@ -62,6 +62,7 @@ Public Class Form_pos
         H_N = Me.NumericUpDown8.Value
 
 
+        If mjesovita Then Exit Sub
         Dim form As New Form_h1()
         ' Shown through AutoCAD's ShowModalDialog, so this handler does not return until Form_h1
         ' is closed.

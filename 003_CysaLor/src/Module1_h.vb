@@ -27,6 +27,9 @@ Partial Module Module1_h
     ''' used, and every command gets the same instance.
     ''' </summary>
     Public frm_HP As New Form_pos
+    ''' <summary>Set by H_OB_SAN (SymeVo): step 1 only stores the stormwater settings, and the
+    ''' sanitary step sizes the combined channel with both flows.</summary>
+    Public mjesovita As Boolean
     Public MINIMALNI_PROFIL_CIJEVI_POCETNI As Double
     Public MINIMALNI_PROFIL_CIJEVI As Double
     Public ISPUNJENOST_PROFILA As Double

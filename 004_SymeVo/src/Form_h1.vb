@@ -10,6 +10,7 @@ Public Class Form_h1
         Text = "HIDRAULIKA I RELACIJE (2/3) - sanitarna odvodnja"
         Stupac8.HeaderText = "Qind [l/s]"
         pocetno_8 = "0"
+        If mjesovita Then Text = "HIDRAULIKA I RELACIJE (2/3) - mjesovita odvodnja" : Stupac8.HeaderText = "c" : pocetno_8 = "1"
     End Sub
 
     ''' <summary>
@@ -20,6 +21,14 @@ Public Class Form_h1
     ''' foreign water is a percentage of the mean waste water or a flow per hectare.
     ''' </summary>
     Protected Overrides Sub racunaj_protoke()
+        ' Combined sewer: column 8 is c, the stormwater flows come first and are added; no Qind.
+        Dim Qob As New List(Of Double)
+        If mjesovita Then
+            MyBase.racunaj_protoke()
+            For Each red As DataGridViewRow In DataGridView1.Rows
+                Qob.Add(broj(red.Cells(9).Value))
+            Next
+        End If
         Dim L_ukupno As Double = 0
         For Each red As DataGridViewRow In DataGridView1.Rows
             L_ukupno += broj(red.Cells(5).Value)
@@ -30,7 +39,7 @@ Public Class Form_h1
         For Each red As DataGridViewRow In DataGridView1.Rows
             L += broj(red.Cells(5).Value)
             A += broj(red.Cells(7).Value)
-            Qind += broj(red.Cells(8).Value)
+            If Not mjesovita Then Qind += broj(red.Cells(8).Value)
             Dim P As Double = H_GUSTOCA_ST * A
             If BROJ_STAN_IDENT = 1 Then P = H_BROJ_STANOVNIKA * L / L_ukupno
             Dim Qsr As Double = P * H_SPEC_POTROSNJA / 86400
@@ -38,7 +47,7 @@ Public Class Form_h1
             If koeficijent_neravnomjernosti_ident = 1 Then k = 1 + 14 / (4 + Math.Sqrt(P / 1000))
             Dim Qtuda As Double = H_spec_dot_tude_vode * A
             If POSTOTAK_TUDE_VODE_IDENT = 1 Then Qtuda = H_POSTOTAK_TUDE_VODE / 100 * (Qsr + Qind)
-            red.Cells(9).Value = Format(Qsr * k + Qind * koeficijent_neravnomjernosti_IND + Qtuda, "0.00")
+            red.Cells(9).Value = Format(Qsr * k + Qind * koeficijent_neravnomjernosti_IND + Qtuda + If(mjesovita, Qob(red.Index), 0), "0.00")
         Next
     End Sub
 
