@@ -704,7 +704,6 @@ Partial Module crtanje_uzduznog_module
                                                 pro_o_all = Math.Round((pro_okn - pro_o_fi22), 2)
                                                 If pro_o_all < 0 Then pro_o_all = 0
                                                 Form_iskop2.DataGridView1.Rows(i_zbroj + 1).Cells(8).Value = (pro_o_all).ToString
-                                                pl_Fi_Fi = pro_o_all
                                             End If
                                         End If
                                     End If
@@ -717,8 +716,8 @@ Partial Module crtanje_uzduznog_module
                                             pro_o_all2 = Math.Round((pro_o1 - pro_o_fi3), 2)
                                             If pro_o_all2 < 0 Then pro_o_all2 = 0
                                             Form_iskop2.DataGridView1.Rows(i_zbroj - 1).Cells(9).Value = (pro_o_all2).ToString
-                                            ' Cell 16 gets pl_Fi_Fi: the last value set by the
-                                            ' block above plus the part below 2 m.
+                                            ' Cell 16 gets pl_Fi_Fi: the manhole's part above 2 m
+                                            ' from the block above plus the part below 2 m.
                                             pl_Fi_Fi = pl_Fi_Fi + pro_o_all2
                                             Form_iskop2.DataGridView1.Rows(i_zbroj - 1).Cells(16).Value = (pl_Fi_Fi).ToString
                                             If i = trenutna_y - 2 Then
@@ -727,7 +726,7 @@ Partial Module crtanje_uzduznog_module
                                                 pro_o_all2 = Math.Round((pro_okn1 - pro_o_fi4), 2)
                                                 If pro_o_all2 < 0 Then pro_o_all2 = 0
                                                 Form_iskop2.DataGridView1.Rows(i_zbroj + 1).Cells(9).Value = (pro_o_all2).ToString
-                                                pl_Fi_Fi = pl_Fi_Fi + pro_o_all2
+                                                pl_Fi_Fi = CDbl(Form_iskop2.DataGridView1.Rows(i_zbroj + 1).Cells(8).Value) + pro_o_all2
                                                 Form_iskop2.DataGridView1.Rows(i_zbroj + 1).Cells(16).Value = (pl_Fi_Fi).ToString
                                             End If
                                         End If
@@ -778,7 +777,6 @@ Partial Module crtanje_uzduznog_module
                                                 pro_o_all = Math.Round((pro_okn - pro_o_fi22), 2)
                                                 If pro_o_all < 0 Then pro_o_all = 0
                                                 Form_iskop2.DataGridView1.Rows(i_zbroj + 1).Cells(8).Value = (pro_o_all).ToString
-                                                pl_Fi_Fi = pro_o_all
                                             End If
                                         End If
                                     End If
@@ -800,7 +798,7 @@ Partial Module crtanje_uzduznog_module
                                                 pro_o_all2 = Math.Round((pro_okn1 - pro_o_fi4), 2)
                                                 If pro_o_all2 < 0 Then pro_o_all2 = 0
                                                 Form_iskop2.DataGridView1.Rows(i_zbroj + 1).Cells(9).Value = (pro_o_all2).ToString
-                                                pl_Fi_Fi = pl_Fi_Fi + pro_o_all2
+                                                pl_Fi_Fi = CDbl(Form_iskop2.DataGridView1.Rows(i_zbroj + 1).Cells(8).Value) + pro_o_all2
                                                 Form_iskop2.DataGridView1.Rows(i_zbroj + 1).Cells(16).Value = (pl_Fi_Fi).ToString
                                             End If
                                         End If

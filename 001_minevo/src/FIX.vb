@@ -6,9 +6,10 @@ Imports Teigha.Geometry
 ''' <summary>
 ''' ESSfixkanal: repairs the channel records provjera_kanala_ESS finds broken. A channel's list
 ''' ("ESScad_KANAL" and the number: manhole, pipe, manhole, ...) is made again from the drawing:
-''' from the manhole at the start of its first pipe, each pipe of the channel (field 22) that
-''' starts at the last manhole, then the manhole at its end; a rotated channel's list runs the
-''' other way. The channels whose list differs from that are listed, and Popravi writes theirs.
+''' a pipe runs from its manhole back to the one before it (kanal), so from the manhole at the end
+''' of its first pipe, each pipe of the channel (field 22) that ends at the last manhole, then the
+''' manhole at its start; a rotated channel's list runs the other way. The channels whose list
+''' differs from that are listed, and Popravi writes theirs.
 ''' </summary>
 Public Class FIX
 
@@ -73,7 +74,7 @@ Public Class FIX
                 Dim ent As Entity = tr.GetObject(id, OpenMode.ForRead)
                 Dim podatak() As String = Module2.procitaj_xdata(ent, "ESScad")
                 If TypeOf ent Is BlockReference And podatak(2) = "REVIZIJSKO OKNO" Then okna.Add(Tuple.Create(podatak(1), CType(ent, BlockReference).Position))
-                If TypeOf ent Is Line And podatak(2) = "CIJEV" And podatak(22) = broj_s Then cijevi.Add(Tuple.Create(podatak(1), CType(ent, Line).StartPoint, CType(ent, Line).EndPoint))
+                If TypeOf ent Is Line And podatak(2) = "CIJEV" And podatak(22) = broj_s Then cijevi.Add(Tuple.Create(podatak(1), CType(ent, Line).EndPoint, CType(ent, Line).StartPoint))
             Next
             tr.Commit()
         End Using

@@ -209,7 +209,6 @@ Partial Public Class Form_iskop2
                                     Površina_iii_posl = Math.Round(Površina_iii_posl - Površina_iii_posl_sac, 2)
                                     If Površina_iii_posl < 0 Then Površina_iii_posl = 0
                                     DataGridView1.Rows(iii + 1).Cells(8).Value = Površina_iii_posl.ToString
-                                    oblaganja_stepenica_upola_zidovi = Površina_iii_posl
                                 End If
 
                             End If
@@ -237,7 +236,7 @@ Partial Public Class Form_iskop2
                                     Površina_iii_posl = Math.Round(Površina_iii_posl - Površina_iii_posl_sac, 2)
                                     If Površina_iii_posl < 0 Then Površina_iii_posl = 0
                                     DataGridView1.Rows(iii + 1).Cells(9).Value = Površina_iii_posl.ToString
-                                    oblaganja_stepenica_upola_zidovi += Površina_iii_posl
+                                    oblaganja_stepenica_upola_zidovi = CDbl(DataGridView1.Rows(iii + 1).Cells(8).Value) + Površina_iii_posl
                                     DataGridView1.Rows(iii + 1).Cells(16).Value = oblaganja_stepenica_upola_zidovi.ToString
                                 End If
 
@@ -298,7 +297,6 @@ Partial Public Class Form_iskop2
                                     Površina_iii_posl = Math.Round(Površina_iii_posl - Površina_iii_posl_sac, 2)
                                     If Površina_iii_posl < 0 Then Površina_iii_posl = 0
                                     DataGridView1.Rows(iii + 1).Cells(8).Value = Površina_iii_posl.ToString
-                                    oblaganja_stepenica_upola_zidovi = Površina_iii_posl
                                 End If
 
                             End If
@@ -324,7 +322,7 @@ Partial Public Class Form_iskop2
                                     Površina_iii_posl = Math.Round(Površina_iii_posl - Površina_iii_posl_sac, 2)
                                     If Površina_iii_posl < 0 Then Površina_iii_posl = 0
                                     DataGridView1.Rows(iii + 1).Cells(9).Value = Površina_iii_posl.ToString
-                                    oblaganja_stepenica_upola_zidovi += Površina_iii_posl
+                                    oblaganja_stepenica_upola_zidovi = CDbl(DataGridView1.Rows(iii + 1).Cells(8).Value) + Površina_iii_posl
                                     DataGridView1.Rows(iii + 1).Cells(16).Value = oblaganja_stepenica_upola_zidovi.ToString
                                 End If
 
@@ -453,7 +451,7 @@ Partial Public Class Form_iskop2
                 iiii = 0
                 ' iiii held the trench width until here and is reused for cell 16. Every width
                 ' use must stay above this line; the next station reloads it from cell 6.
-                iiii = ii * iiiii - zapremina_zatrpavanja
+                iiii = CDbl(DataGridView1.Rows(iii).Cells(8).Value) + CDbl(DataGridView1.Rows(iii).Cells(9).Value) - zapremina_zatrpavanja
                 iiii = Math.Round(iiii, 2)
                 DataGridView1.Rows(iii).Cells(16).Value = iiii.ToString
 

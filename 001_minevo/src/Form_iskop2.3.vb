@@ -231,7 +231,6 @@ Partial Class Form_iskop2
                                         volumen_pravokutnika1 = 0
                                     End If
                                     DataGridView1.Rows(p + 1).Cells(8).Value = volumen_pravokutnika1.ToString
-                                    volumen_dosko2_bok = volumen_pravokutnika1
                                 End If
                             End If
                         End If
@@ -268,7 +267,7 @@ Partial Class Form_iskop2
                                         volumen_pravokutnika1 = 0
                                     End If
                                     DataGridView1.Rows(p + 1).Cells(9).Value = volumen_pravokutnika1.ToString
-                                    volumen_dosko2_bok += volumen_pravokutnika1
+                                    volumen_dosko2_bok = CDbl(DataGridView1.Rows(p + 1).Cells(8).Value) + volumen_pravokutnika1
                                     DataGridView1.Rows(p + 1).Cells(16).Value = volumen_dosko2_bok.ToString
                                 End If
                             End If
@@ -338,7 +337,6 @@ Partial Class Form_iskop2
                                         volumen_pravokutnika1 = 0
                                     End If
                                     DataGridView1.Rows(p + 1).Cells(8).Value = volumen_pravokutnika1.ToString
-                                    volumen_dosko2_bok = volumen_pravokutnika1
                                 End If
                             End If
                         End If
@@ -373,7 +371,7 @@ Partial Class Form_iskop2
                                         volumen_pravokutnika1 = 0
                                     End If
                                     DataGridView1.Rows(p + 1).Cells(9).Value = volumen_pravokutnika1.ToString
-                                    volumen_dosko2_bok += volumen_pravokutnika1
+                                    volumen_dosko2_bok = CDbl(DataGridView1.Rows(p + 1).Cells(8).Value) + volumen_pravokutnika1
                                     DataGridView1.Rows(p + 1).Cells(16).Value = volumen_dosko2_bok.ToString
                                 End If
                             End If
@@ -509,9 +507,9 @@ Partial Class Form_iskop2
 
 
                 Dim sub_rovna_dosko As Double = 0
-                ' This is C * vis * duz, whatever kut_beta is, less cell 14. Only the segment
+                ' This is the dug volume, cells 8 and 9, less cell 14. Only the segment
                 ' row's cell 16 is set here, so the opening rows keep the cell 16 written above.
-                sub_rovna_dosko = Math.Round((povrsina_bocne_ilice * duz - volumen_vc), 2)
+                sub_rovna_dosko = Math.Round((CDbl(DataGridView1.Rows(k).Cells(8).Value) + CDbl(DataGridView1.Rows(k).Cells(9).Value) - volumen_vc), 2)
                 DataGridView1.Rows(k).Cells(16).Value = sub_rovna_dosko.ToString
 
                 ' These accumulators start at 0 on every segment pass, so the totals are rebuilt

@@ -220,7 +220,6 @@ Partial Public Class Form_iskop2
                                     volumen_okna1 = 0
                                 End If
                                 DataGridView1.Rows(ik1 + 1).Cells(8).Value = volumen_okna1.ToString
-                                volumen_bez_prolaza = volumen_okna1
                             End If
                         End If
                     End If
@@ -254,7 +253,7 @@ Partial Public Class Form_iskop2
                                     volumen_okna1 = 0
                                 End If
                                 DataGridView1.Rows(ik1 + 1).Cells(9).Value = volumen_okna1.ToString
-                                volumen_bez_prolaza += volumen_okna1
+                                volumen_bez_prolaza = CDbl(DataGridView1.Rows(ik1 + 1).Cells(8).Value) + volumen_okna1
                                 DataGridView1.Rows(ik1 + 1).Cells(16).Value = volumen_bez_prolaza.ToString
                             End If
                         End If
@@ -323,7 +322,6 @@ Partial Public Class Form_iskop2
                                     volumen_okna1 = 0
                                 End If
                                 DataGridView1.Rows(ik1 + 1).Cells(8).Value = volumen_okna1.ToString
-                                volumen_bez_prolaza = volumen_okna1
                             End If
                         End If
                     End If
@@ -356,7 +354,7 @@ Partial Public Class Form_iskop2
                                     volumen_okna1 = 0
                                 End If
                                 DataGridView1.Rows(ik1 + 1).Cells(9).Value = volumen_okna1.ToString
-                                volumen_bez_prolaza += volumen_okna1
+                                volumen_bez_prolaza = CDbl(DataGridView1.Rows(ik1 + 1).Cells(8).Value) + volumen_okna1
                                 DataGridView1.Rows(ik1 + 1).Cells(16).Value = volumen_bez_prolaza.ToString
                             End If
                         End If
@@ -491,9 +489,8 @@ Partial Public Class Form_iskop2
             End If
             '################################################################################################################
             Dim volumen_iskopa_ukupn As Double = 0
-            ' Net volume uses the vertical body area * duzina for every section, sloped ones
-            ' included, minus the haulage.
-            volumen_iskopa_ukupn = povrsina_iskopa * duzina - odvoz_iskopanog_mat
+            ' Net volume is the dug volume, cells 8 and 9, minus the haulage.
+            volumen_iskopa_ukupn = CDbl(DataGridView1.Rows(ik1).Cells(8).Value) + CDbl(DataGridView1.Rows(ik1).Cells(9).Value) - odvoz_iskopanog_mat
             volumen_iskopa_ukupn = Math.Round(volumen_iskopa_ukupn, 2)
             DataGridView1.Rows(ik1).Cells(16).Value = volumen_iskopa_ukupn.ToString
             'zbrajanje stavaka

@@ -236,7 +236,6 @@ Partial Class Form_iskop2
                                     i3 = 0
                                 End If
                                 DataGridView1.Rows(r + 1).Cells(8).Value = i3.ToString
-                                broj10 = i3
                             End If
                         End If
                     End If
@@ -271,7 +270,7 @@ Partial Class Form_iskop2
                                     i5 = 0
                                 End If
                                 DataGridView1.Rows(r + 1).Cells(9).Value = i5.ToString
-                                broj10 = (broj10 + i5)
+                                broj10 = CDbl(DataGridView1.Rows(r + 1).Cells(8).Value) + i5
                                 DataGridView1.Rows(r + 1).Cells(16).Value = broj10.ToString
                             End If
                         End If
@@ -337,7 +336,6 @@ Partial Class Form_iskop2
                                     i3 = 0
                                 End If
                                 DataGridView1.Rows(r + 1).Cells(8).Value = i3.ToString
-                                broj10 = i3
                             End If
                         End If
                     End If
@@ -373,7 +371,7 @@ Partial Class Form_iskop2
                                     i5 = 0
                                 End If
                                 DataGridView1.Rows(r + 1).Cells(9).Value = i5.ToString
-                                broj10 = (broj10 + i5)
+                                broj10 = CDbl(DataGridView1.Rows(r + 1).Cells(8).Value) + i5
                                 DataGridView1.Rows(r + 1).Cells(16).Value = broj10.ToString
                             End If
                         End If
@@ -520,8 +518,8 @@ Partial Class Form_iskop2
             End If
 
             Dim broj15 As Double = 0
-            ' Cell 16 of the section row is plan area × depth less cell 14.
-            broj15 = broj9 * broj3 - broj20
+            ' Cell 16 of the section row is the dug volume, cells 8 and 9, less cell 14.
+            broj15 = CDbl(DataGridView1.Rows(r).Cells(8).Value) + CDbl(DataGridView1.Rows(r).Cells(9).Value) - broj20
             broj15 = Math.Round(broj15, 2)
             DataGridView1.Rows(r).Cells(16).Value = broj15.ToString
 

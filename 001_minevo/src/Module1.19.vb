@@ -194,7 +194,7 @@ Partial Module Module1
                                     If i = 14 Then najveci_broj_palet = tv.Value.ToString
                                     If i = 15 Then maksimalni_kut_lomljenja_cijevi = tv.Value.ToString
                                     If i = 16 Then sirina_cijevi_za_prikaz_u_profilu = tv.Value.ToString
-                                    If i = 17 Then debljina_cijevi_za_prikaz_u_profilu = tv.Value.ToString
+                                    If i = 29 Then debljina_cijevi_za_prikaz_u_profilu = tv.Value.ToString
                                     If i = 18 Then DELTA_XD = tv.Value.ToString
                                     If i = 19 Then DELTA_YD = tv.Value.ToString
                                     If i = 20 Then DELTA_XLD = tv.Value.ToString
@@ -211,7 +211,7 @@ Partial Module Module1
                                     If i = 31 Then DN_C = tv.Value.ToString
                                     If i = 32 Then D_PERF_C = tv.Value.ToString
                                     If i = 33 Then DELTAHOP_C = tv.Value.ToString
-                                    If i = 34 Then OD_ID = tv.Value.ToString
+                                    If i = 30 Then OD_ID = tv.Value.ToString
 
                                     i = i + 1
 
@@ -278,7 +278,7 @@ Partial Module Module1
                                 End If
 
                                 'AKO JE PROFIL ZA CIJEVI ONDA UMJESTO DEBLJINE POLYLINIJA UZMI VRIJEDNOSTI IZ TABELE
-                                If vrsta_profila23 = "CIJEV" Then
+                                If vrsta_profila = "CIJEV" Then
                                     pWidth = 0
 
                                     If DEBLJ_POLY = 0 Then

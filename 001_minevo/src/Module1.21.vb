@@ -65,21 +65,21 @@ Partial Module Module1
             End If
 
             If id_cijevi <> ObjectId.Null Then
-                ' The pipe now ends at the manhole; a new pipe with the same record and a new id
-                ' runs from the manhole to the old end. The list gets "manhole;new pipe" after
-                ' the old pipe.
+                ' A pipe runs from the later manhole back to the earlier one. The pipe now starts
+                ' at the manhole; a new pipe with the same record and a new id runs from the old
+                ' start to the manhole. The list gets "manhole;new pipe" after the old pipe.
                 Dim cijev As Line = tr.GetObject(id_cijevi, OpenMode.ForWrite)
                 Dim podatak_cijevi() As String = Module2.procitaj_xdata(cijev, "ESScad")
                 kanal = Mid(cijev.Layer, 11)
                 okno.Layer = cijev.Layer
-                Dim kraj As Point3d = cijev.EndPoint
-                cijev.EndPoint = New Point3d(tocka1.X, tocka1.Y, 0)
+                Dim kraj As Point3d = cijev.StartPoint
+                cijev.StartPoint = New Point3d(tocka1.X, tocka1.Y, 0)
 
                 Dim oib_nove As String = "C" & Timedate()
                 registriraj_aplikaciju(tr, oib_nove)
                 Dim bt As BlockTable = tr.GetObject(db.BlockTableId, OpenMode.ForRead)
                 Dim ms As BlockTableRecord = tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
-                Dim nova_cijev As New Line(New Point3d(tocka1.X, tocka1.Y, 0), kraj)
+                Dim nova_cijev As New Line(kraj, New Point3d(tocka1.X, tocka1.Y, 0))
                 nova_cijev.SetDatabaseDefaults(db)
                 nova_cijev.Layer = cijev.Layer
                 ms.AppendEntity(nova_cijev)

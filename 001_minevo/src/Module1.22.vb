@@ -338,8 +338,8 @@ Partial Module Module1
 
     ''' <summary>
     ''' ESStekstoic: writes the text of one picked manhole or pipe. A manhole gets its name and
-    ''' chainage marker (crtaj_tekst_roa, block "ESSOroT_"); a pipe its length, DN and slope
-    ''' labels, replacing the ones it had.
+    ''' chainage marker (crtaj_tekst_roa, block "ESSOroT_") and a pipe its length, DN and slope
+    ''' labels, each replacing the ones it had.
     ''' </summary>
     Public Sub tekstokna_i_cijevi()
         Dim doc As Document = Application.DocumentManager.MdiActiveDocument
@@ -366,6 +366,14 @@ Partial Module Module1
         If podatak Is Nothing Then Exit Sub
 
         If podatak(2) = "REVIZIJSKO OKNO" Then
+            ' crtaj_tekst_roa draws only while the marker's block is not defined, so the old
+            ' marker goes with its block first.
+            crtanje_uzduznog_module.brisanje_TEKST_RO(lejer, podatak(1), podatak(18))
+            Using tr As Transaction = doc.Database.TransactionManager.StartTransaction
+                Dim bt As BlockTable = tr.GetObject(doc.Database.BlockTableId, OpenMode.ForRead)
+                If bt.Has("ESSOroT_" & podatak(1) & podatak(18)) Then tr.GetObject(bt("ESSOroT_" & podatak(1) & podatak(18)), OpenMode.ForWrite).Erase()
+                tr.Commit()
+            End Using
             crtaj_tekst_roa(podatak(1), podatak(5), vrati_STACIONAZu_okna(podatak(1), lejer).ToString, lejer, podatak(18), pocetak)
         End If
         If podatak(2) = "CIJEV" Then

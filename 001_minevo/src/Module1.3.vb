@@ -279,7 +279,7 @@ Partial Module Module1
                             Okno_spojevi.Add(podatak30)
                             Okno_rotacija.Add(blok_ref.Rotation)
                             Okno_kote_ulaza.Add(podatak23)
-                            Okno_ulazi.Add(podatak23)
+                            Okno_ulazi.Add(podatak22)
                         End If
                     End If
                 Next
@@ -343,9 +343,9 @@ Partial Module Module1
                                     Dim spojevi() As String = Okno_spojevi(k_okno).Split(";"c)
                                     vrsta_spoja = spojevi(0)
                                 End If
-                                ' A value without ';' is used directly as the end level.
+                                ' A single inlet's level is used directly as the end level.
                                 If InStr(1, Okno_ulazi(k_okno), ";") = 0 Then
-                                    kota_kraja = CDbl(Okno_ulazi(k_okno))
+                                    kota_kraja = CDbl(Okno_kote_ulaza(k_okno))
                                 Else
                                     Dim ulazi() As String = Okno_ulazi(k_okno).Split(";"c)
                                     Dim kote() As String = Okno_kote_ulaza(k_okno).Split(";"c)

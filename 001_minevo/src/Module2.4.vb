@@ -1502,7 +1502,7 @@ KOTA_RJESENJA_NIVELETE:
 
                                             Dim visina_terena_inst, visina_inst As Double
                                             visina_terena_inst = 0.0
-                                            visina_inst = kota_pocetka + (kota_kraja - kota_pocetka) * Zd_ps * 0.01
+                                            visina_inst = kota_pocetka + (kota_kraja - kota_pocetka) * Zd_pp / (Zd_pp + Zd_pn)
                                             Dim promjer_inst As Double
                                             ' In installation records, slot 1 (Rezultat_string)
                                             ' holds the diameter in millimetres. A value of 0

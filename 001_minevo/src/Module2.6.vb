@@ -78,7 +78,7 @@ Partial Module Module2
                         krug.Erase()
                     Next
                 End If
-            ElseIf acPSR.Status <> PromptStatus.OK Then
+            ElseIf acPSR.Status <> PromptStatus.OK And lt.Has(lejer) Then
                 krug_s_podacima(Tr_, "ElneVo_UGASEN" & broj_kanala, {broj_kanala})
             End If
 

@@ -10,7 +10,7 @@ Imports Teigha.Geometry
 ''' size, the pipe DN, SN, wall and ID/OD, the angle and length options and the pipe labels.
 ''' Crtaj runs the jig crtanje_kanala point by point until Enter or Esc. The first point may lie
 ''' on a manhole of another channel, which the new one then branches from. From the second point
-''' on, the channel is made (its number, layers and records) and each point gets the pipe from
+''' on, the channel is made (its number, layers and records) and each point gets the pipe back to
 ''' the last manhole, then its manhole (ro); the inverts fall by the slope along the pipes from
 ''' the first manhole's, the cover levels come from the terrain.
 ''' </summary>
@@ -33,6 +33,10 @@ Public Class kanal
         Me.Hide()
     End Sub
 
+    ''' <summary>The objects' ids are the second (Timedate) and this count, which goes on from
+    ''' channel to channel, so objects drawn within one second keep apart.</summary>
+    Private Shared redni As Integer
+
     Private Sub crtaj_kanal()
         Dim br_m As Integer = 100
         If ESS_SIT = "m" Then br_m = 1
@@ -41,7 +45,6 @@ Public Class kanal
         Dim zadnja_tocka As Point3d
         Dim kn As Double
         Dim broj_okna As Integer = NumericUpDown2.Value
-        Dim redni As Integer = 0
 
         ' The jig previews the manholes of the shape the palette has checked.
         If Not (mypalleteWD.RadioButton1.Checked Or mypalleteWD.RadioButton2.Checked Or mypalleteWD.RadioButton4.Checked) Then mypalleteWD.RadioButton1.Checked = True
@@ -82,7 +85,8 @@ Public Class kanal
             Dim duljina As Double = Math.Round(Math.Sqrt((tocka.X - zadnja_tocka.X) ^ 2 + (tocka.Y - zadnja_tocka.Y) ^ 2) / br_m, 2)
             kn = Math.Round(kn - duljina * NumericUpDown1.Value / 100, 2)
             redni += 1
-            upisi_cijev(zadnja_tocka, tocka, broj_s, redni)
+            ' Each pipe runs from its new manhole back to the one before it.
+            upisi_cijev(tocka, zadnja_tocka, podaci_cijevi(broj_s, redni))
             redni += 1
             upisi_okno(tocka, kut, kn, broj_okna, redni)
             broj_okna += 1
@@ -167,35 +171,39 @@ Public Class kanal
     End Sub
 
     ''' <summary>
-    ''' Draws the pipe of channel broj_s from tocka_p to tocka_k on LEJER_GL_OBJEKTA with its
-    ''' record ("ESScad": id, "CIJEV", manufacturer, material, DN, SN, type, slope %, unit, channel
-    ''' in field 22, wall in 29, ID/OD in 30, "#" elsewhere) and its id as a second application,
-    ''' puts it at the end of the channel's list and, with the palette's "Ispisuj profil cijevi",
-    ''' labels it.
+    ''' The record of the next pipe of channel broj_s: id, "CIJEV", manufacturer, material, DN,
+    ''' SN, type, slope %, unit, channel in field 22, wall in 29, ID/OD in 30, "#" elsewhere.
     ''' </summary>
-    Private Sub upisi_cijev(ByVal tocka_p As Point3d, ByVal tocka_k As Point3d, ByVal broj_s As String, ByVal redni As Integer)
-        Dim oib As String = "C" & Timedate() & redni
-        Dim dn As String = mypalleteWD.NumericUpDown5.Value.ToString
-        Dim pad As String = NumericUpDown1.Value.ToString
+    Private Function podaci_cijevi(ByVal broj_s As String, ByVal redni As Integer) As String()
         Dim proizvodac As String = ComboBox2.Text
         If proizvodac = "" Then proizvodac = "#"
         Dim podatak(30) As String
         For i = 0 To 30
             podatak(i) = "#"
         Next
-        podatak(1) = oib
+        podatak(1) = "C" & Timedate() & redni
         podatak(2) = "CIJEV"
         podatak(3) = proizvodac
         podatak(4) = ComboBox3.Text
-        podatak(5) = dn
+        podatak(5) = mypalleteWD.NumericUpDown5.Value.ToString
         podatak(6) = mypalleteWD.NumericUpDown6.Value.ToString
         podatak(7) = "0"
-        podatak(8) = pad
+        podatak(8) = NumericUpDown1.Value.ToString
         podatak(9) = ESS_SIT
         podatak(22) = broj_s
         podatak(29) = mypalleteWD.NumericUpDown7.Value.ToString
         podatak(30) = Strings.Right(mypalleteWD.CheckBox7.Text, 2)
+        Return podatak
+    End Function
 
+    ''' <summary>
+    ''' Draws the pipe from tocka_p to tocka_k on LEJER_GL_OBJEKTA with its record podatak
+    ''' (fields 1 to 30, "ESScad") and its id (field 1) as a second application; a pipe of a
+    ''' channel (field 22) goes at the end of the channel's list. With the palette's "Ispisuj
+    ''' profil cijevi" it is labelled. Also the pipe writer of Form1 (ESScijev).
+    ''' </summary>
+    Public Shared Sub upisi_cijev(ByVal tocka_p As Point3d, ByVal tocka_k As Point3d, ByVal podatak() As String)
+        Dim oib As String = podatak(1)
         Dim db As Database = Application.DocumentManager.MdiActiveDocument.Database
         Using tr As Transaction = db.TransactionManager.StartTransaction()
             Dim rat As RegAppTable = tr.GetObject(db.RegAppTableId, OpenMode.ForRead)
@@ -225,8 +233,8 @@ Public Class kanal
             tr.Commit()
         End Using
 
-        promjeni_podatke_u_krugu_rekonekt(broj_s, oibovi_postojeceg_kanala(LEJER_GL_OBJEKTA) & ";" & oib)
-        If mypalleteWD.CheckBox3.Checked Then crtaj_tekst_cijevi_rekonekt(LEJER_GL_OBJEKTA, oib, dn, ESS_SIT, tocka_p, tocka_k, pad)
+        If podatak(22) <> "#" Then promjeni_podatke_u_krugu_rekonekt(podatak(22), oibovi_postojeceg_kanala(LEJER_GL_OBJEKTA) & ";" & oib)
+        If mypalleteWD.CheckBox3.Checked Then crtaj_tekst_cijevi_rekonekt(LEJER_GL_OBJEKTA, oib, podatak(5), podatak(9), tocka_p, tocka_k, podatak(8))
     End Sub
 
 End Class

@@ -205,6 +205,7 @@ Namespace Teigha.DatabaseServices
                 f.Items.Add(New KeyValuePair(Of String, String)(t.Substring(0, eq), t.Substring(eq + 1)))
             Next
             e.Layer = If(f.Take("layer"), "0") : e.ColorIndex = CInt(f.TakeNum("color", 256)) : e.Visible = f.TakeNum("visible", 1) <> 0
+            If Not db.Layers.Has(e.Layer) Then db.Layers.Add(New LayerTableRecord With {.Name = e.Layer}) ' a drawing holds the layers of its entities
             e.Linetype = If(f.Take("ltype"), "ByLayer") : e.LinetypeScale = f.TakeNum("ltscale", 1) : e.LineWeight = CType(CInt(f.TakeNum("lweight", -1)), LineWeight)
             e.ReadFrom(f)
             For Each kv In f.Items

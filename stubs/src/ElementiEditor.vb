@@ -110,7 +110,7 @@ Namespace Bricscad.EditorInput
 
         ''' <summary>Without Accept3dCoordinates a typed Z is dropped (the point lies in the XY plane).</summary>
         Public Function AcquirePoint(options As JigPromptPointOptions) As PromptPointResult
-            Dim r = ed.AskPoint(options.Message, (options.UserInputControls And UserInputControls.NullResponseAccepted) <> 0)
+            Dim r = If(Kursor.HasValue, New PromptPointResult(PromptStatus.OK, Kursor.Value), ed.AskPoint(options.Message, (options.UserInputControls And UserInputControls.NullResponseAccepted) <> 0))
             LastStatus = r.Status : LastPoint = r.Value
             If r.Status = PromptStatus.OK AndAlso (options.UserInputControls And UserInputControls.Accept3dCoordinates) = 0 Then
                 Return New PromptPointResult(PromptStatus.OK, New Point3d(r.Value.X, r.Value.Y, 0))
@@ -159,6 +159,7 @@ Namespace Bricscad.EditorInput
                 If allowNone AndAlso answer.Trim() = "" Then Return New PromptPointResult(PromptStatus.None, Point3d.Origin)
                 Try
                     Dim pt = DwgFields.ParsePoint(answer.Trim())
+                    Kursor = pt
                     MonitorPoint(pt)
                     Return New PromptPointResult(PromptStatus.OK, pt)
                 Catch ex As FormatException

@@ -72,12 +72,18 @@ Namespace Bricscad.EditorInput
         ''' <summary>The preview of the last sample.</summary>
         Friend Property Preview As WorldDraw
 
+        ''' <summary>As the mouse would, the cursor first samples where it rests (the last point typed),
+        ''' then the point of the line.</summary>
         Friend Function Run(prompts As JigPrompts) As PromptStatus
+            prompts.Kursor = Editor.Kursor
+            Sampler(prompts)
+            prompts.Kursor = Nothing
             Dim s = Sampler(prompts)
             If s = SamplerStatus.Cancel Then Return PromptStatus.Cancel
             If prompts.LastStatus <> PromptStatus.OK Then Return prompts.LastStatus
             Preview = New WorldDraw
             WorldDraw(Preview)
+            prompts.MonitorAgain()
             Return PromptStatus.OK
         End Function
     End Class
@@ -86,6 +92,13 @@ Namespace Bricscad.EditorInput
         ''' <summary>The status of the last AcquirePoint (None for an accepted Enter).</summary>
         Friend Property LastStatus As PromptStatus = PromptStatus.OK
         Friend Property LastPoint As Point3d
+        ''' <summary>A point the next AcquirePoint answers without asking: the cursor where it rests.</summary>
+        Friend Property Kursor As Point3d?
+
+        ''' <summary>The cursor rests on the point once the preview is drawn: the monitor runs again and sees what it computed.</summary>
+        Friend Sub MonitorAgain()
+            ed.MonitorPoint(LastPoint)
+        End Sub
     End Class
 
     Public Class InputPointContext
@@ -121,6 +134,8 @@ Namespace Bricscad.EditorInput
 
     Partial Public Class Editor
         Public Event PointMonitor As PointMonitorEventHandler
+        ''' <summary>Where the one mouse of the program rests: the last point typed.</summary>
+        Friend Shared Kursor As Point3d
 
         ''' <summary>The pick box: entities whose geometry passes within this distance of the point.</summary>
         Friend Const PickBox = 0.5

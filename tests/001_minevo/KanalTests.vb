@@ -10,7 +10,7 @@ Public Class KanalTests
         Dim cijevi = Kanali.Redovi(crtez, "1000=CIJEV")
         Assert.Equal(4, okna.Length)
         Assert.Equal(3, cijevi.Length)
-        Assert.Contains("start=0,0,0 end=30,40,0", cijevi(0))
+        Assert.Contains("start=30,40,0 end=0,0,0", cijevi(0))
         Assert.Single(Kanali.Redovi(crtez, "1001=ESScad_KANAL1 "))
         Assert.Single(Kanali.Redovi(crtez, "1001=ESScad_KANAL2 "))
         Assert.Single(Kanali.Redovi(crtez, "1001=ESScad_KANAL_POSTAVKE_1 1000=Glavni"))

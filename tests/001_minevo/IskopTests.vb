@@ -1,0 +1,122 @@
+Imports Bricscad.Host
+Imports minevo
+Imports Xunit
+
+' ESSiskop's job, behind its licence check: Form_iskop1's trench options, then iskop asks for a
+' profile's pointer and izracun_iskopa shows the earthworks report (Form_iskop2), which
+' "Ispisi na crtez" places in the drawing with ISkop_DrawJig.
+Public Class IskopTests
+    ' A new drawing with channel 1 (0,0)-(30,40)-(60,40) and its profile drawn at (0,-50); the
+    ' pointer's handle.
+    Private Shared Function Profil() As String
+        HostProgram.Load(GetType(UserControl1).Assembly)
+        HostProgram.NewDocument()
+        HostProgram.Execute("ESScad")
+        Dim crtez = Kanali.Crtaj("Glavni", "0,0", "30,40", "60,40")
+        Dim cijev = Kanali.Redovi(crtez, "1000=CIJEV").First(Function(l) l.Contains(" layer=ESS_KANAL_1 "))
+        HostProgram.Input.Enqueue(cijev.Split(" "c)(0))
+        HostProgram.Input.Enqueue("0,-50")
+        HostProgram.Execute("CALL crtanje_uzduznog_module.crtaj_uzduzni")
+        Return Kanali.Redovi(HostProgram.DumpText(), "block=ESSO_POINTER").Single().Split(" "c)(0)
+    End Function
+
+    ' The command's lines after the check: Form_iskop1 answered by opcije, then (unless it was
+    ' cancelled) iskop on the pointer. Returns the report's rows, read before izvjestaj acts on
+    ' the report.
+    Private Shared Function Iskop(pointer As String, opcije As Action(Of Form_iskop1), izvjestaj As Action(Of Form_iskop2)) As String()()
+        Dim redovi As String()() = Nothing
+        HostProgram.Execute("CALL Module1.Pocetne_postavke")
+        FileDialogs.WhenShown(Function(f) TypeOf f Is Form_iskop1, Sub(f) opcije(f))
+        HostProgram.Execute("SHOW Form_iskop1")
+        If preskoci_naredbu = 0 Then
+            FileDialogs.WhenShown(Function(f) TypeOf f Is Form_iskop2,
+                Sub(f)
+                    redovi = Celije(f)
+                    izvjestaj(f)
+                End Sub)
+            HostProgram.Input.Enqueue(pointer)
+            HostProgram.Execute("CALL Module1.iskop")
+        End If
+        Return redovi
+    End Function
+
+    ' The report's rows, each cell as text.
+    Private Shared Function Celije(f As Form_iskop2) As String()()
+        Return f.DataGridView1.Rows.Cast(Of Windows.Forms.DataGridViewRow)().Select(
+            Function(red) red.Cells.Cast(Of Windows.Forms.DataGridViewCell)().Select(Function(c) If(c.Value, "").ToString()).ToArray()).ToArray()
+    End Function
+
+    ' Form_iskop1 answered: walls at kut degrees, 0.30 m round the pipe, pits widened by 1 m at
+    ' the manholes when okna, no shoring; U redu.
+    Private Shared Sub Postavke(f As Form_iskop1, kut As Integer, okna As Boolean)
+        f.NumericUpDown1.Value = kut
+        f.NumericUpDown2.Value = 0.3D
+        f.CheckBox1.Checked = okna
+        f.NumericUpDown3.Value = 1
+        f.CheckBox2.Checked = False
+        f.NumericUpDown5.Value = 0
+        f.Button1.PerformClick()
+    End Sub
+
+    ' Section RO1-RO2 by hand. Terrain 100 (field 7), inverts 98 and 97.5 (field 9), chainages 0
+    ' and 50 (field 8), bedding 0.1 (the pointer's field 3), DN 250 OD with a 5 mm wall (0.005
+    ' rounds to 0.00). Depths 100 - 98 + 0.1 = 2.1 and 100 - 97.5 + 0.1 = 2.6, mean 2.35; width
+    ' max(0.9 by depth 1.75-4 m, 0.25 + 0.50 for DN 225-350 with walls over 60 degrees) = 0.9;
+    ' area 0.9 x 50 = 45; dig 45 x 2 = 90 and 45 x 0.35 = 15.75; bedding zone (0.25 + 0.30) x 45 =
+    ' 24.75; pipe 0.125^2 x pi x 50 = 2.45; 24.75 - 2.45 = 22.3; bed 0.1 x 45 = 4.5; backfill
+    ' 45 x 2.35 - 24.75 - 4.5 = 76.5; carted away 105.75 - 76.5 = 29.25.
+    <Fact>
+    Public Sub ReportOfAChannelFollowsItsProfilesLevelsAndIsPlaced()
+        Dim pointer = Profil()
+        Dim okna = Kanali.Redovi(HostProgram.DumpText(), "1000=""REVIZIJSKO OKNO""")
+        Assert.Contains("1000=RO1 1000=100 1000=100 1000=0 1000=98 ", okna(0))
+        Assert.Contains("1000=RO2 1000=100 1000=100 1000=50 1000=97.5 ", okna(1))
+        Dim redovi = Iskop(pointer, Sub(f) Postavke(f, 90, False),
+            Sub(f)
+                HostProgram.Input.Enqueue("0,-80")
+                f.Button2.PerformClick()
+            End Sub)
+        Assert.Equal({"RO1", "2"}, redovi(0).Take(2))
+        Assert.Equal({"", "", "2.35", "2.35", "50", "250", "0.9", "45", "90", "15.75", "24.75", "2.45", "22.3", "4.5", "76.5", "", "29.25"}, redovi(1))
+        Assert.Equal({"RO2", "2.5"}, redovi(2).Take(2))
+        Assert.Equal("SUMA", redovi(7)(0))
+        Assert.Equal("80", redovi(7)(4))
+        Dim tablica = HostProgram.DumpText()
+        Assert.Single(Kanali.Redovi(tablica, "text=""ElneVo - Dokaznica zemljanih masa (HRN EN 1610) - Glavni"""))
+        Assert.Contains(Kanali.Redovi(tablica, " TEXT "), Function(l) l.Contains("text=76.5 ") AndAlso l.Contains(",-8"))
+    End Sub
+
+    ' Odustani leaves preskoci_naredbu at 1: the command ends without asking for a pointer.
+    <Fact>
+    Public Sub CancellingTheOptionsEndsTheCommand()
+        Dim pointer = Profil()
+        preskoci_naredbu = 0
+        Assert.Null(Iskop(pointer, Sub(f) f.Button2.PerformClick(), Nothing))
+        Assert.Equal(1, preskoci_naredbu)
+    End Sub
+
+    ' Walls at 60 degrees and pits widened at the manholes: each manhole's total (cell 16) is its
+    ' own part above 2 m plus its part below, not the one before it summed in; a section's carted
+    ' away volume (cell 16) is the dug volume less the backfill. Both hold again when the report
+    ' recomputes from the other depths (RadioButton2; here they are the same depths).
+    <Fact>
+    Public Sub SlopedTrenchWithPitsKeepsItsVolumesWhenRecomputed()
+        Dim pointer = Profil()
+        Dim ponovo As String()() = Nothing
+        Dim redovi = Iskop(pointer, Sub(f) Postavke(f, 60, True),
+            Sub(f)
+                f.RadioButton2.Checked = True
+                ponovo = Celije(f)
+                f.Close()
+            End Sub)
+        For Each r In {redovi, ponovo}
+            Assert.Equal("RO3", r(4)(0))
+            For Each okno In {0, 2, 4}
+                Assert.Equal(Math.Round(CDbl(r(okno)(8)) + CDbl(r(okno)(9)), 2), CDbl(r(okno)(16)))
+            Next
+            For Each dionica In {1, 3}
+                Assert.InRange(CDbl(r(dionica)(16)) - CDbl(redovi(dionica)(16)), -0.011, 0.011)
+            Next
+        Next
+    End Sub
+End Class

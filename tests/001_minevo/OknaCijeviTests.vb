@@ -1,0 +1,121 @@
+Imports Bricscad.Host
+Imports minevo
+Imports Xunit
+
+' Pipes and manholes on the two-channel drawing (Kanali.DvaKanala), each job by the lines its
+' command runs after the licence check: ESScijev(1) (Form1), ESSinsro (Form2 and ro), ESSrot,
+' ESSbrisokna, ESSmicanje, ESSrekonekt. A pipe runs from the later manhole back to the earlier.
+Public Class OknaCijeviTests
+
+    ' The handle of the first DUMP line that carries every given text.
+    Private Shared Function Rucka(crtez As String, ParamArray sadrzi As String()) As String
+        Return Kanali.Redovi(crtez, sadrzi(0)).First(Function(l) sadrzi.All(Function(s) l.Contains(s))).Split(" "c)(0)
+    End Function
+
+    Private Shared Function Pokreni(ParamArray redovi As String()) As String
+        For Each r In redovi.Skip(1)
+            HostProgram.Input.Enqueue(r)
+        Next
+        HostProgram.Execute(redovi(0))
+        Return HostProgram.DumpText()
+    End Function
+
+    <Fact>
+    Public Sub CijevIzDijalogaSeCrtaISprema()
+        Kanali.DvaKanala()
+        b_crtanje_cijevi = True
+        b_crtanje_cijevi_1 = True
+        FileDialogs.WhenShown(Function(f) TypeOf f Is Form1, Sub(f) frm_cijev.Button1.PerformClick())
+        Dim crtez = Pokreni("SHOW Module1.frm_cijev", "100,0", "130,0", "130,20", "ESC")
+        Dim cijev = Rucka(crtez, "start=100,0,0 end=130,0,0", "1000=CIJEV")
+        Assert.Contains("1000=""PE-HD KOR"" 1000=160 1000=8 1000=0 1000=1 1000=m 1000=#", Kanali.Redovi(crtez, cijev & " LINE")(0))
+        Assert.Single(Kanali.Redovi(crtez, "start=130,0,0 end=130,20,0"))
+
+        ' Spremi (ESSspec on the pipe): the new DN goes into its record.
+        FileDialogs.WhenShown(Function(f) TypeOf f Is Form1 AndAlso f.Text.StartsWith("Postavke"),
+            Sub(f)
+                frm_cijev.ComboBox3.Text = "200"
+                frm_cijev.Button1.PerformClick()
+            End Sub)
+        crtez = Pokreni("CALL Module1.Specifikacija", cijev)
+        Assert.Contains("1000=CIJEV 1000=VARGON 1000=""PE-HD KOR"" 1000=200 ", Kanali.Redovi(crtez, cijev & " LINE")(0))
+        ' Form1's unticked "Ispisuj profil cijevi" unticked the palette's pipe labels; ticked again.
+        mypalleteWD.CheckBox3.Checked = True
+    End Sub
+
+    <Fact>
+    Public Sub UbaceniOknoDijeliCijevIStacionaze()
+        Kanali.DvaKanala()
+        INSERTIRANJE_ro = 1
+        FileDialogs.WhenShown(Function(f) TypeOf f Is Form2,
+            Sub(f)
+                frm_insro.TextBox3.Text = "RN"
+                frm_insro.Button1.PerformClick()
+            End Sub)
+        Dim crtez = Pokreni("SHOW Module1.frm_insro", "45,40")
+        INSERTIRANJE_ro = 0
+        Assert.Single(Kanali.Redovi(crtez, "start=45,40,0 end=30,40,0"))
+        Assert.Single(Kanali.Redovi(crtez, "start=60,40,0 end=45,40,0"))
+        ' Its levels are what the one Form2 shows (the last manhole edited, or 0); its chainage 65.
+        Assert.Matches("1000=RN 1000=[^ ]+ 1000=[^ ]+ 1000=65 ", crtez)
+        Assert.Single(Kanali.Redovi(crtez, "1000=RO3 1000=100 1000=100 1000=80 "))
+        Assert.Equal(7, Kanali.Redovi(crtez, "1001=ESScad_KANAL1 ")(0).Split(";"c).Length)
+    End Sub
+
+    <Fact>
+    Public Sub TekstOknaSeZakreceSaSvojimTekstovima()
+        Dim crtez = Kanali.DvaKanala()
+        Dim tekst = Rucka(crtez, """TEKST RO""", "pos=60,40,0")
+        crtez = Pokreni("CALL Module1.rotacija_objekta", tekst, "50,40")
+        Assert.Contains("rot=1.5707963267948966 ", Kanali.Redovi(crtez, tekst & " INSERT")(0))
+        Dim db = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database
+        Using tr = db.TransactionManager.StartTransaction()
+            Dim ime = Kanali.Redovi(crtez, tekst & " INSERT")(0).Split(" "c).First(Function(d) d.StartsWith("block=")).Substring(6)
+            Dim bt = CType(tr.GetObject(db.BlockTableId, Teigha.DatabaseServices.OpenMode.ForRead), Teigha.DatabaseServices.BlockTable)
+            Dim btr = CType(tr.GetObject(bt(ime), Teigha.DatabaseServices.OpenMode.ForRead), Teigha.DatabaseServices.BlockTableRecord)
+            Dim tekstovi = btr.Cast(Of Teigha.DatabaseServices.ObjectId)().Select(Function(id) tr.GetObject(id, Teigha.DatabaseServices.OpenMode.ForRead)).OfType(Of Teigha.DatabaseServices.DBText)().ToList()
+            tekstovi = tekstovi.Where(Function(t) t.GetXDataForApplication("IME") IsNot Nothing OrElse t.GetXDataForApplication("STAC") IsNot Nothing).ToList()
+            Assert.NotEmpty(tekstovi)
+            Assert.All(tekstovi, Sub(t) Assert.Equal(kut90 + kut180, t.Rotation, 6))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ObrisanoZadnjeOknoNosiSvojuCijev()
+        Dim crtez = Kanali.DvaKanala()
+        crtez = Pokreni("CALL Module1.brisanje_okna", Rucka(crtez, "pos=60,40,0", """REVIZIJSKO OKNO"""))
+        Assert.Empty(Kanali.Redovi(crtez, "pos=60,40,0"))
+        Assert.Empty(Kanali.Redovi(crtez, "start=60,40,0"))
+        Assert.Equal(3, Kanali.Redovi(crtez, "1001=ESScad_KANAL1 ")(0).Split(";"c).Length)
+    End Sub
+
+    <Fact>
+    Public Sub PomaknutoOknoVuceCijeviITekst()
+        Dim crtez = Kanali.DvaKanala()
+        crtez = Pokreni("CALL Module1.micanje_objekta", Rucka(crtez, "pos=60,40,0", """REVIZIJSKO OKNO"""), "70,50")
+        Assert.Single(Kanali.Redovi(crtez, "start=70,50,0 end=30,40,0"))
+        Assert.Single(Kanali.Redovi(crtez, "1000=RO3 1000=100 1000=100 1000=91.23 "))
+        Assert.Single(Kanali.Redovi(crtez, """TEKST RO"""), Function(l) l.Contains("pos=70,50,0"))
+    End Sub
+
+    <Fact>
+    Public Sub CijevSporednogSeSpajaNaZadnjeOknoGlavnog()
+        Dim crtez = Kanali.DvaKanala()
+        Dim cijev = Rucka(crtez, "layer=ESS_KANAL_2 ", "1000=CIJEV")
+        crtez = Pokreni("CALL Module1.rekonekt_okna", cijev, Rucka(crtez, "pos=60,40,0", """REVIZIJSKO OKNO"""))
+        Assert.Contains("layer=ESS_KANAL_1 color=256 start=30,80,0 end=60,40,0", Kanali.Redovi(crtez, cijev & " LINE")(0))
+        Assert.Empty(Kanali.Redovi(crtez, "1001=ESScad_KANAL2 "))
+        Assert.Single(Kanali.Redovi(crtez, "pos=30,80,0"), Function(l) l.Contains("1000=130 "))
+    End Sub
+
+    <Fact>
+    Public Sub OdbijaObjektKojiNijeOkno()
+        Dim crtez = Kanali.DvaKanala()
+        Dim cijev = Rucka(crtez, "1000=CIJEV")
+        Dim posli = Pokreni("CALL Module1.micanje_objekta", cijev, "ESC")
+        Assert.Equal(crtez, posli)
+        Assert.Equal(crtez, Pokreni("CALL Module1.rotacija_objekta", cijev, "ESC"))
+        Assert.Contains("Niste oznacili dobar objekat:", HostProgram.Output.ToString())
+    End Sub
+
+End Class

@@ -1,0 +1,196 @@
+Imports System.IO
+Imports System.Net
+Imports System.Text.RegularExpressions
+Imports Bricscad.ApplicationServices
+Imports Bricscad.Host
+Imports minevo
+Imports Teigha.DatabaseServices
+Imports Teigha.Geometry
+Imports Xunit
+
+' The terrain model (Class_tri), behind the GEOMODUL commands' licence check: triangles from points,
+' height texts, blocks or polyface meshes on a 4 x 4 grid (0..15, step 5) lying on the plane
+' z = 100 + 0.1x + 0.2y; hiding, showing and erasing them; a WMS map background (Form_wms).
+Public Class TerenTests
+    Private ReadOnly dir As String = Path.Combine(Path.GetTempPath(), "teren" & Guid.NewGuid().ToString("N"))
+    Private Shared ReadOnly Inv As Globalization.CultureInfo = Globalization.CultureInfo.InvariantCulture
+
+    Public Sub New()
+        HostProgram.Load(GetType(UserControl1).Assembly)
+        Directory.CreateDirectory(dir)
+    End Sub
+
+    Private Shared Function Ravnina(x As Double, y As Double) As Double
+        Return 100 + 0.1 * x + 0.2 * y
+    End Function
+
+    ' A new drawing holding the grid's points once for each kind of entity asked for.
+    Private Sub Crtez(ParamArray vrste As String())
+        Dim tocke = (From x In {0, 5, 10, 15} From y In {0, 5, 10, 15} Select String.Format(Inv, "{0},{1},{2}", x, y, Ravnina(x, y))).ToArray()
+        Dim redovi As New List(Of String)
+        For Each vrsta In vrste
+            Select Case vrsta
+                Case "POINT" : redovi.AddRange(tocke.Select(Function(t) "POINT pos=" & t))
+                Case "TEXT" : redovi.AddRange(tocke.Select(Function(t) Regex.Replace(t, "^(.*),(.*),(.*)$", "TEXT layer=KOTE pos=$1,$2,0 text=$3 height=1 rot=0")))
+                Case "INSERT" : redovi.AddRange(tocke.Select(Function(t) "INSERT block=KOTA pos=" & t & " rot=0 scale=1"))
+                Case "PFACE" ' two triangles a cell, vertices numbered from 1 down the columns
+                    redovi.Add("PFACE " & String.Join(" ", tocke.Select(Function(t) "v=" & t)) & " " & String.Join(" ",
+                        From i In {1, 2, 3, 5, 6, 7, 9, 10, 11} From f In {$"{i},{i + 4},{i + 5},0", $"{i},{i + 5},{i + 1},0"} Select "f=" & f))
+            End Select
+        Next
+        Dim put = Path.Combine(dir, String.Join("_", vrste) & ".txt")
+        File.WriteAllLines(put, redovi)
+        HostProgram.Open(put)
+    End Sub
+
+    Private Shared Sub Trianguliraj(rutina As String)
+        HostProgram.Input.Enqueue("ALL")
+        HostProgram.Execute("CALL Module1.Pocetne_postavke")
+        HostProgram.Execute("CALL Class_tri." & rutina)
+    End Sub
+
+    Private Shared Function Plohe() As String()
+        Return Kanali.Redovi(HostProgram.DumpText(), " 3DFACE ")
+    End Function
+
+    ' Each command's triangulation: the 18 triangles of the grid on its layer (in its colour), each
+    ' corner at its point's height, and the height asked inside lying on the plane.
+    <Theory>
+    <InlineData("POINT", "ESSTriangulate_postojeci_teren", "CP_POSTOJECI_TEREN")>
+    <InlineData("TEXT", "ESSTriangulate_postojeci_teren_TEKST", "CP_POSTOJECI_TEREN")>
+    <InlineData("TEXT", "ESSTriangulate_uredeni_teren_tekst", "CP_UREDENI_TEREN")>
+    <InlineData("INSERT", "ESSTriangulate_postojeci_teren_blok", "CP_POSTOJECI_TEREN")>
+    <InlineData("INSERT", "ESSTriangulate_uredeni_teren_BLOK", "CP_UREDENI_TEREN")>
+    <InlineData("PFACE", "ESStriangulate_postojeci_teren_pomocu_polyfacemesh", "CP_POSTOJECI_TEREN")>
+    <InlineData("PFACE", "ESStriangulate_uredeni_teren_pomocu_polyfacemesh", "CP_UREDENI_TEREN")>
+    Public Sub TrianglesOnTheTerrainLayerAtTheirPointsHeights(vrsta As String, rutina As String, lejer As String)
+        Crtez(vrsta)
+        Trianguliraj(rutina)
+        Dim trokuti = Plohe()
+        Assert.Equal(18, trokuti.Length)
+        For Each p In trokuti
+            Assert.Contains("layer=" & lejer & " ", p)
+            For Each v As Match In Regex.Matches(p, "v=(\S+)")
+                Dim k = v.Groups(1).Value.Split(","c).Select(Function(s) Double.Parse(s, Inv)).ToArray()
+                Assert.Equal(Ravnina(k(0), k(1)), k(2), 9)
+            Next
+        Next
+        Dim uredeni = lejer = "CP_UREDENI_TEREN"
+        Dim tocka As New Point3d(7, 3, 0)
+        Assert.Equal(Ravnina(7, 3), If(uredeni, Class_tri.visina_uredenog_terena_3d(tocka), Class_tri.visina_POSTOJECEG_terena_3d(tocka)), 9)
+        Dim db = Application.DocumentManager.MdiActiveDocument.Database
+        Using tr = db.TransactionManager.StartTransaction()
+            Dim sloj As LayerTableRecord = tr.GetObject(CType(tr.GetObject(db.LayerTableId, OpenMode.ForRead), LayerTable)(lejer), OpenMode.ForRead)
+            Assert.Equal(If(uredeni, "yellow", "green"), sloj.Color.ColorNameForDisplay)
+        End Using
+    End Sub
+
+    ' ESSsakrijdtm, ESSprikazidtm and ESSobrisidtm on both terrains. After the erase, with the terrain
+    ' on, Form_Progress reads the terrain into memory again: no height is left.
+    <Fact>
+    Public Sub TerrainHiddenShownAndErased()
+        Crtez("POINT", "TEXT")
+        Trianguliraj("ESSTriangulate_postojeci_teren")
+        Trianguliraj("ESSTriangulate_uredeni_teren_tekst")
+        Assert.Equal(Ravnina(7, 3), Class_tri.visina_POSTOJECEG_terena_3d(New Point3d(7, 3, 0)), 9)
+        HostProgram.Execute("CALL Class_tri.sakrij_3d_teren")
+        Assert.Equal(36, Plohe().Count(Function(p) p.Contains(" visible=0 ")))
+        HostProgram.Execute("CALL Class_tri.PRIKAZI_3d_teren")
+        Assert.Equal(36, Plohe().Count(Function(p) Not p.Contains("visible=0")))
+        HostProgram.Execute("CALL Class_tri.obrisi_3d_teren")
+        Assert.Empty(Plohe())
+        HostProgram.Execute("SHOW Form_Progress")
+        Assert.Equal(0.0, Class_tri.visina_POSTOJECEG_terena_3d(New Point3d(7, 3, 0)))
+    End Sub
+
+    ' A WMS server on 127.0.0.1 while a test runs, answering at most five requests: GetMap of its
+    ' layer "ortofoto" gets a PNG of the asked size, anything else a service exception (XML).
+    Private Class WmsServer
+        Implements IDisposable
+        Private ReadOnly slusac As New HttpListener
+        Public ReadOnly Adresa As String
+        Public ReadOnly Zahtjevi As New Concurrent.ConcurrentQueue(Of String)
+
+        Public Sub New()
+            Dim slobodan As New Sockets.TcpListener(IPAddress.Loopback, 0)
+            slobodan.Start()
+            Dim port = CType(slobodan.LocalEndpoint, IPEndPoint).Port
+            slobodan.Stop()
+            Adresa = "http://127.0.0.1:" & port & "/wms"
+            slusac.Prefixes.Add("http://127.0.0.1:" & port & "/")
+            slusac.Start()
+            slusac.BeginGetContext(AddressOf Odgovori, Nothing)
+        End Sub
+
+        Private Sub Odgovori(rezultat As IAsyncResult)
+            Dim zahtjev As HttpListenerContext
+            Try
+                zahtjev = slusac.EndGetContext(rezultat)
+            Catch ex As Exception
+                Return ' closed
+            End Try
+            Dim q = zahtjev.Request.QueryString
+            Zahtjevi.Enqueue(zahtjev.Request.Url.Query)
+            Dim podaci = Text.Encoding.UTF8.GetBytes("<ServiceExceptionReport><ServiceException code=""LayerNotDefined""/></ServiceExceptionReport>")
+            zahtjev.Response.ContentType = "application/vnd.ogc.se_xml"
+            If q("REQUEST") = "GetMap" AndAlso q("LAYERS") = "ortofoto" Then
+                Using slika As New Drawing.Bitmap(CInt(q("WIDTH")), CInt(q("HEIGHT"))), tok As New MemoryStream
+                    Drawing.Graphics.FromImage(slika).Clear(Drawing.Color.ForestGreen)
+                    slika.Save(tok, Drawing.Imaging.ImageFormat.Png)
+                    podaci = tok.ToArray()
+                End Using
+                zahtjev.Response.ContentType = "image/png"
+            End If
+            zahtjev.Response.OutputStream.Write(podaci, 0, podaci.Length)
+            zahtjev.Response.Close()
+            If Zahtjevi.Count < 5 Then slusac.BeginGetContext(AddressOf Odgovori, Nothing)
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            slusac.Close()
+        End Sub
+    End Class
+
+    ' Form_wms filled in and Ucitaj clicked, then the area's corners given (the second by the jig).
+    Private Shared Sub Wms(adresa As String, sloj As String)
+        HostProgram.Input.Enqueue("0,0")
+        HostProgram.Input.Enqueue("40,20")
+        FileDialogs.WhenShown(Function(f) TypeOf f Is Form_wms,
+            Sub(f)
+                Dim w = DirectCast(f, Form_wms)
+                w.TextBox1.Text = adresa
+                w.TextBox2.Text = sloj
+                w.NumericUpDown1.Value = 200
+                w.Button1.PerformClick()
+            End Sub)
+        HostProgram.Execute("SHOW Form_wms")
+    End Sub
+
+    ' ESSgeowms: the map of the area, asked for at 200 px wide, lies under the drawing on ESS_WMS. A
+    ' layer the server lacks gets its service exception shown, and nothing drawn.
+    <Fact>
+    Public Sub WmsMapPutUnderTheGivenArea()
+        Crtez("POINT")
+        Dim naslov As String = Nothing
+        Using server As New WmsServer
+            Wms(server.Adresa, "ortofoto")
+            Assert.Contains("REQUEST=GetMap&LAYERS=ortofoto&STYLES=&SRS=EPSG%3A3765&BBOX=0,0,40,20&WIDTH=200&HEIGHT=100&", server.Zahtjevi.Single())
+            FileDialogs.WhenShown(Function(f) f.GetType().Name = "MessageBoxForm",
+                Sub(f)
+                    naslov = f.Text
+                    f.Close()
+                End Sub)
+            Wms(server.Adresa, "nema")
+            Assert.Equal(2, server.Zahtjevi.Count)
+        End Using
+        Assert.Equal("ESScad - Upozorenje", naslov)
+        Dim dump = HostProgram.DumpText()
+        Dim slika = Assert.Single(Kanali.Redovi(dump, " IMAGE "))
+        Assert.Contains("layer=ESS_WMS ", slika)
+        Assert.Contains(" origin=0,0,0 u=40,0,0 v=0,20,0", slika)
+        Assert.Equal(slika, dump.Split({vbLf}, StringSplitOptions.None)(0)) ' at the bottom of the draw order
+        Using png = Drawing.Image.FromFile(Regex.Match(slika, "file=(\S+)").Groups(1).Value)
+            Assert.Equal(New Drawing.Size(200, 100), png.Size)
+        End Using
+    End Sub
+End Class

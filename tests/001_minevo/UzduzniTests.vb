@@ -1,0 +1,216 @@
+Imports Bricscad.Host
+Imports minevo
+Imports Xunit
+
+' The longitudinal profile's jobs, each behind its command's licence check (the command's own
+' lines): drawing a channel's profile (ESSuzduzni), its settings and moving it (ESSposprof,
+' ESSmicprof), erasing and redrawing it (ESSbrisprof, ESSPRSLIKE), recomputing and moving its
+' levels (ESSrackota, ESSrackota1, ESSmicanjekota) and crossing installations (ESSinstu1/2).
+' Channel 1 of Kanali.DvaKanala: RO1 (0,0) 98.00, RO2 (30,40) 97.50, RO3 (60,40) 97.20, terrain
+' 100; its profile at (0,-50) is drawn 1:1 from level 95, so a level h lies at Y = h - 145.
+Public Class UzduzniTests
+    ' ESSuzduzni's lines on the channel's pipe: the profile at tocka; returns the drawing.
+    Private Shared Function Profil(cijev As String, tocka As String) As String
+        HostProgram.Input.Enqueue(cijev)
+        HostProgram.Input.Enqueue(tocka)
+        HostProgram.Execute("CALL Module1.Pocetne_postavke")
+        HostProgram.Execute("CALL crtanje_uzduznog_module.crtaj_uzduzni")
+        HostProgram.Execute("CALL Module2.ispuni_listview_kanalima_uzduzni")
+        Return HostProgram.DumpText()
+    End Function
+
+    Private Shared Function Ruka(crtez As String, ParamArray sadrzi As String()) As String
+        Return Kanali.Redovi(crtez, "").Single(Function(l) sadrzi.All(Function(s) l.Contains(s))).Split(" "c)(0)
+    End Function
+
+    ' Channel 1's profile on the two-channel drawing; returns the drawing.
+    Private Shared Function Kanal1() As String
+        Dim crtez = Kanali.DvaKanala()
+        Return Profil(Ruka(crtez, "1000=CIJEV", "=60,40,0 "), "0,-50")
+    End Function
+
+    ' The level marker (KN, KU, KD, KT) of manhole RO1/RO2/RO3 of channel 1.
+    Private Shared Function Kota(crtez As String, okno As Integer, vrsta As String) As String
+        Dim oib = Kanali.Redovi(crtez, "1000=RO" & okno & " ").First().Split({"1000="}, StringSplitOptions.None)(1).Trim()
+        Return Ruka(crtez, "1001=ESS_KANAL_1_P 1000=" & oib & " 1000=" & vrsta & " ", "INSERT")
+    End Function
+
+    Private Shared Function Tekst(crtez As String, okno As Integer, oznaka As String) As String
+        Dim oib = Kanali.Redovi(crtez, "1000=RO" & okno & " ").First().Split({"1000="}, StringSplitOptions.None)(1).Trim()
+        Return Kanali.Redovi(crtez, "1000=" & oib & " 1000=" & oznaka & " ").Single().Split({"text="}, StringSplitOptions.None)(1).Split(" "c)(0)
+    End Function
+
+    <Fact>
+    Public Sub ESSuzduzniDrawsTheChannelsProfileFromItsRecords()
+        Dim crtez = Kanal1()
+        Assert.Single(Kanali.Redovi(crtez, "block=ESSO_POINTER pos=0,-50,0 rot=0 scale=1 1001=ESS_KANAL_1_N 1000=95 1000=1 1000=0.1 1000=POINTER 1000=95"))
+        Assert.Single(Kanali.Redovi(crtez, "1001=ESScad_U1 1000=ESS_KANAL_1"))
+        Assert.Equal({"98.00", "97.50", "97.20"}, {1, 2, 3}.Select(Function(o) Tekst(crtez, o, "TKN")))
+        Assert.Equal("2.50", Tekst(crtez, 2, "TDI"))
+        Assert.Equal("0+080.00", Tekst(crtez, 3, "TST"))
+        Assert.Contains("pos=52,-47.5,0", Kanali.Redovi(crtez, Kota(crtez, 2, "KN") & " ")(0))
+        Assert.Single(Kanali.Redovi(crtez, "LINE layer=ESS_KANAL_1 color=3 start=2,-45,0 end=52,-45,0"))
+        Assert.Equal(1, mypalleteWD.ListView1.Items(0).ImageIndex)
+    End Sub
+
+    ' Forma_spec1 answered with scale 1:2 and 0.3 m below the pipe; the profile is drawn again.
+    <Fact>
+    Public Sub ESSposprofRedrawsTheProfileWithTheFormsSettings()
+        Dim pointer = Ruka(Kanal1(), "block=ESSO_POINTER")
+        FileDialogs.WhenShown(Function(f) TypeOf f Is Forma_spec1,
+            Sub(f)
+                Assert.Equal("1", frm_spec1.TextBox1.Text)
+                frm_spec1.TextBox1.Text = "2"
+                frm_spec1.TextBox2.Text = "0.3"
+                frm_spec1.Button1.PerformClick()
+            End Sub)
+        HostProgram.Input.Enqueue(pointer)
+        HostProgram.Execute("CALL crtanje_uzduznog_module.spec_uzduzni")
+        Dim crtez = HostProgram.DumpText()
+        Assert.Single(Kanali.Redovi(crtez, "1001=ESS_KANAL_1_N 1000=95 1000=2 1000=0.3 1000=POINTER"))
+        Assert.Contains("align=42,", Kanali.Redovi(crtez, "1000=TST ").Last())
+    End Sub
+
+    <Fact>
+    Public Sub ESSmicprofMovesTheProfileToThePointGiven()
+        Dim pointer = Ruka(Kanal1(), "block=ESSO_POINTER")
+        HostProgram.Input.Enqueue(pointer)
+        HostProgram.Input.Enqueue("100,-20")
+        HostProgram.Execute("CALL crtanje_uzduznog_module.mic_uzduzni")
+        Dim crtez = HostProgram.DumpText()
+        Assert.Single(Kanali.Redovi(crtez, "block=ESSO_POINTER pos=100,-20,0"))
+        Assert.Contains("pos=152,-17.5,0", Kanali.Redovi(crtez, Kota(crtez, 2, "KN") & " ")(0))
+        Assert.Empty(Kanali.Redovi(crtez, ",-50,0 end="))
+    End Sub
+
+    ' f_brisprof lists channel 1; Obrisi erases its profile.
+    <Fact>
+    Public Sub ESSbrisprofErasesTheProfileChosenInTheDialog()
+        Kanal1()
+        FileDialogs.WhenShown(Function(f) TypeOf f Is f_brisprof,
+            Sub(f)
+                Dim d = DirectCast(f, f_brisprof)
+                Assert.Equal("Kanal 1", d.ListView1.Items.Cast(Of Windows.Forms.ListViewItem)().Single().Text)
+                d.ListView1.Items(0).Selected = True
+                d.Button1.PerformClick()
+            End Sub)
+        HostProgram.Execute("SET crtanje_uzduznog_module.ess_brisanje_kanala 0")
+        HostProgram.Execute("CALL crtanje_uzduznog_module.bris_uzduzni")
+        Dim crtez = HostProgram.DumpText()
+        Assert.Empty(Kanali.Redovi(crtez, "ESS_KANAL_1_P"))
+        Assert.Empty(Kanali.Redovi(crtez, "ESS_KANAL_1_N"))
+        Assert.Empty(Kanali.Redovi(crtez, "ESScad_U1"))
+        Assert.Equal(3, Kanali.Redovi(crtez, "1000=CIJEV").Length)
+    End Sub
+
+    ' RO3's invert changed in its record; ESSPRSLIKE on USERS2 = "1" draws the profile again.
+    <Fact>
+    Public Sub ESSPRSLIKERedrawsTheNamedChannelsProfileFromTheDrawing()
+        Dim crtez = Kanal1()
+        Dim okno = Module2.nadi_objekt_kanala(Kanali.Redovi(crtez, "1000=RO3 ").First().Split({"1000="}, StringSplitOptions.None)(1).Trim())
+        Using tr = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction()
+            Module2.upisi_podatak(tr.GetObject(okno, Teigha.DatabaseServices.OpenMode.ForWrite), "ESScad", 9, "96.8")
+            tr.Commit()
+        End Using
+        Bricscad.ApplicationServices.Application.SetSystemVariable("USERS1", "ELNEVO")
+        Bricscad.ApplicationServices.Application.SetSystemVariable("USERS2", "1")
+        HostProgram.Execute("ESSPRSLIKE")
+        crtez = HostProgram.DumpText()
+        Assert.Equal({"98.00", "97.50", "96.80"}, {1, 2, 3}.Select(Function(o) Tekst(crtez, o, "TKN")))
+        Assert.Single(Kanali.Redovi(crtez, "block=ESSO_POINTER"))
+    End Sub
+
+    ' RO1's KN to RO3's KU, the jig at level 96.50: RO2 on the new grade, the tooltip shows it.
+    <Fact>
+    Public Sub ESSrackotaRecomputesTheLevelsBetweenTwoMarkers()
+        Dim crtez = Kanal1()
+        HostProgram.Input.Enqueue(Kota(crtez, 1, "KN"))
+        HostProgram.Input.Enqueue(Kota(crtez, 3, "KU"))
+        HostProgram.Input.Enqueue("82,-48.5")
+        HostProgram.Output.Clear()
+        HostProgram.Execute("CALL crtanje_uzduznog_module.racunanje_kota")
+        Assert.Contains("h= 96.5m", HostProgram.Output.ToString())
+        crtez = HostProgram.DumpText()
+        Assert.Equal("97.06", Tekst(crtez, 2, "TKN"))
+        Assert.Contains("1000=RO3 1000=100 1000=100 1000=80 1000=96.50 ", crtez)
+        Assert.Contains("pos=52,-47.94,0", Kanali.Redovi(crtez, Kota(crtez, 2, "KN") & " ")(0))
+    End Sub
+
+    ' ESSrackota1 sets only the kind picked at the end: RO3's inflow, its outflow stays.
+    <Fact>
+    Public Sub ESSrackota1RecomputesTheLevelsUpToThePickedInflow()
+        Dim crtez = Kanal1()
+        HostProgram.Input.Enqueue(Kota(crtez, 1, "KN"))
+        HostProgram.Input.Enqueue(Kota(crtez, 3, "KU"))
+        HostProgram.Input.Enqueue("82,-48.5")
+        HostProgram.Execute("CALL crtanje_uzduznog_module.racunanje_kota1")
+        crtez = HostProgram.DumpText()
+        Assert.Equal({"97.06", "97.20", "96.50"}, {Tekst(crtez, 2, "TKN"), Tekst(crtez, 3, "TKN"), Tekst(crtez, 3, "TKU")})
+        Assert.Contains("1000=1 1000=96.50 1000=97.2 ", Kanali.Redovi(crtez, "1000=RO3 ")(0))
+    End Sub
+
+    ' RO2's outflow marker dragged to 97.00: its texts, the pipe before it and its record follow.
+    <Fact>
+    Public Sub ESSmicanjekotaMovesALevelMarker()
+        Dim crtez = Kanal1()
+        HostProgram.Input.Enqueue(Kota(crtez, 2, "KN"))
+        HostProgram.Input.Enqueue("52,-48")
+        HostProgram.Execute("CALL crtanje_uzduznog_module.micanje_kota")
+        crtez = HostProgram.DumpText()
+        Assert.Equal("97.00", Tekst(crtez, 2, "TKN"))
+        Assert.Contains("pos=52,-48,0", Kanali.Redovi(crtez, Kota(crtez, 2, "KN") & " ")(0))
+        Assert.Single(Kanali.Redovi(crtez, "start=2,-47,0 end=52,-48,0 1001=ESS_KANAL_1_P"))
+        Assert.Contains("1000=RO2 1000=100 1000=100 1000=50 1000=97.00 ", crtez)
+        Assert.Single(Kanali.Redovi(crtez, "text=-2% "))
+    End Sub
+
+    ' ESSinstu1 with the palette's defaults (water pipe DN20, 120 cm cover) across RO2-RO3.
+    <Fact>
+    Public Sub ESSinstu1DrawsACrossingInstallationIntoTheProfile()
+        Dim crtez = Kanal1()
+        HostProgram.Input.Enqueue(Ruka(crtez, "1000=CIJEV", "=60,40,0 "))
+        HostProgram.Input.Enqueue("45,40")
+        HostProgram.Execute("CALL crtanje_uzduznog_module.inst1_uzduzni")
+        crtez = HostProgram.DumpText()
+        Assert.Single(Kanali.Redovi(crtez, "ELLIPSE layer=ESS_KANAL_1 color=256 center=67,-46.21"))
+        Assert.Single(Kanali.Redovi(crtez, "text=0+065.00 "))
+    End Sub
+
+    ' A third channel crossing channel 1 at (45,40): each pipe is drawn into the other's profile.
+    <Fact>
+    Public Sub ESSinstu2DrawsTwoCrossingPipesIntoEachOthersProfile()
+        Kanal1()
+        ' Ids are made of the time to the second and a count: a third channel drawn within the
+        ' same second as the first would get the first one's ids.
+        Threading.Thread.Sleep(1000)
+        Dim crtez = Kanali.Crtaj("Treci", "45,20", "45,60")
+        crtez = Profil(Ruka(crtez, "1000=CIJEV", "layer=ESS_KANAL_3 "), "0,-80")
+        HostProgram.Input.Enqueue(Ruka(crtez, "1000=CIJEV", "=60,40,0 "))
+        HostProgram.Input.Enqueue(Ruka(crtez, "1000=CIJEV", "layer=ESS_KANAL_3 "))
+        HostProgram.Input.Enqueue("45,40")
+        HostProgram.Execute("CALL Module2.inst2_uzduzni")
+        crtez = HostProgram.DumpText()
+        ' Channel 3's invert at the crossing 97.80 + DN250/2 on channel 1's profile, and channel
+        ' 1's 97.35 + 0.125 at chainage 20 of channel 3's.
+        Assert.Equal(2, Kanali.Redovi(crtez, "ELLIPSE layer=ESS_KANAL_3 color=256 center=67,-47.08").Length)
+        Assert.Equal(2, Kanali.Redovi(crtez, "ELLIPSE layer=ESS_KANAL_1 color=256 center=22,-77.53").Length)
+        Assert.Single(Kanali.Redovi(crtez, "text=0+020.00 "))
+    End Sub
+
+    ' A manhole is no profile pointer, a bottom marker starts no recomputation, a terrain marker
+    ' is not moved and a pointer is no pipe: the drawing stays as it was.
+    <Fact>
+    Public Sub PickingSomethingElseThanTheCommandAsksForChangesNothing()
+        Dim crtez = Kanal1()
+        HostProgram.Input.Enqueue(Ruka(crtez, "1000=RO2 "))
+        HostProgram.Execute("CALL crtanje_uzduznog_module.spec_uzduzni")
+        HostProgram.Input.Enqueue(Kota(crtez, 1, "KD"))
+        HostProgram.Execute("CALL crtanje_uzduznog_module.racunanje_kota")
+        HostProgram.Input.Enqueue(Kota(crtez, 2, "KT"))
+        HostProgram.Execute("CALL crtanje_uzduznog_module.micanje_kota")
+        HostProgram.Input.Enqueue(Ruka(crtez, "block=ESSO_POINTER"))
+        HostProgram.Input.Enqueue("ESC")
+        HostProgram.Execute("CALL crtanje_uzduznog_module.inst1_uzduzni")
+        Assert.Equal(crtez, HostProgram.DumpText())
+    End Sub
+End Class
