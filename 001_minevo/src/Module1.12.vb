@@ -94,10 +94,10 @@ Partial Module Module1
 
 						Dim s_broj_2 As String = ""
 						Dim br As Integer = 0
-						' A marker with no stored numbers is left unchanged.
+						' A marker with no stored numbers, or only another channel's, is left unchanged.
 						If s_broj <> "" Then
 							If InStr(1, s_broj, ";") = 0 Then
-								CircleEntityDB.Erase()
+								If s_broj = broj_s Then CircleEntityDB.Erase()
 							Else
 								' Example: "3;5;7" with broj_s "5" gives "3;7". Every match is
 								' removed and compared as text, so "05" stays. If all entries

@@ -105,6 +105,8 @@ Public Class OknaCijeviTests
         crtez = Pokreni("CALL Module1.rekonekt_okna", cijev, Rucka(crtez, "pos=60,40,0", """REVIZIJSKO OKNO"""))
         Assert.Contains("layer=ESS_KANAL_1 color=256 start=30,80,0 end=60,40,0", Kanali.Redovi(crtez, cijev & " LINE")(0))
         Assert.Empty(Kanali.Redovi(crtez, "1001=ESScad_KANAL2 "))
+        ' Channel 2's palette marker goes, channel 1's stays.
+        Assert.Equal({"1001=ESScad_KANAL 1000=1"}, Kanali.Redovi(crtez, "1001=ESScad_KANAL 1000=").Select(Function(l) l.Substring(l.IndexOf("1001="))).ToArray())
         Assert.Single(Kanali.Redovi(crtez, "pos=30,80,0"), Function(l) l.Contains("1000=130 "))
     End Sub
 
