@@ -676,13 +676,13 @@ Partial Module Module1
 
     '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''' pomocne
 
-    Private Function selektiraj_sve(ByVal ParamArray filtar() As TypedValue) As ObjectId()
+    Friend Function selektiraj_sve(ByVal ParamArray filtar() As TypedValue) As ObjectId()
         Dim rez As PromptSelectionResult = Application.DocumentManager.MdiActiveDocument.Editor.SelectAll(New SelectionFilter(filtar))
         If rez.Status <> PromptStatus.OK Then Return New ObjectId() {}
         Return rez.Value.GetObjectIds()
     End Function
 
-    Private Sub registriraj_aplikaciju(ByVal tr As Transaction, ByVal ime As String)
+    Friend Sub registriraj_aplikaciju(ByVal tr As Transaction, ByVal ime As String)
         Dim rat As RegAppTable = tr.GetObject(Application.DocumentManager.MdiActiveDocument.Database.RegAppTableId, OpenMode.ForRead)
         If Not rat.Has(ime) Then
             rat.UpgradeOpen()

@@ -27,7 +27,7 @@ Partial Module crtanje_uzduznog_module
             If cijev.GetXDataForApplication("ESScad") Is Nothing Or Not lejer.StartsWith("ESS_KANAL_") Then Exit Sub
             Dim broj_s As String = Right(lejer, lejer.Length - 10)
             ' Field 22 of a manhole lists its channels, e.g. "1;3".
-            For Each id As ObjectId In odaberi(New TypedValue(DxfCode.Start, "INSERT"), New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad"))
+            For Each id As ObjectId In selektiraj_sve(New TypedValue(DxfCode.Start, "INSERT"), New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad"))
                 Dim p() As String = procitaj_xdata(acTrans.GetObject(id, OpenMode.ForRead), "ESScad")
                 If p(2) = "REVIZIJSKO OKNO" And Array.IndexOf(p(22).Split(";"c), broj_s) >= 0 Then
                     najniza = Math.Min(najniza, Math.Min(tekst_u_broj(p(9)), tekst_u_broj(p(24))))
@@ -145,7 +145,7 @@ Partial Module crtanje_uzduznog_module
     Public Sub brisi_desni_dio_uzduznog(ByVal lejer As String)
         Dim db As Database = Application.DocumentManager.MdiActiveDocument.Database
         Using acTrans As Transaction = db.TransactionManager.StartTransaction()
-            For Each id As ObjectId In odaberi(New TypedValue(DxfCode.ExtendedDataRegAppName, lejer & "_P"), New TypedValue(DxfCode.LayerName, lejer))
+            For Each id As ObjectId In selektiraj_sve(New TypedValue(DxfCode.ExtendedDataRegAppName, lejer & "_P"), New TypedValue(DxfCode.LayerName, lejer))
                 acTrans.GetObject(id, OpenMode.ForWrite).Erase()
             Next
             acTrans.Commit()
@@ -199,7 +199,7 @@ Partial Module crtanje_uzduznog_module
         Dim nadjen As Boolean = False
         Using tr As Transaction = db.TransactionManager.StartTransaction()
             Dim ms As BlockTableRecord = model_space(tr, db)
-            For Each id As ObjectId In odaberi(New TypedValue(DxfCode.BlockName, "ESSO_POINTER"), New TypedValue(DxfCode.ExtendedDataRegAppName, lejer & "_N"), New TypedValue(DxfCode.LayerName, lejer))
+            For Each id As ObjectId In selektiraj_sve(New TypedValue(DxfCode.BlockName, "ESSO_POINTER"), New TypedValue(DxfCode.ExtendedDataRegAppName, lejer & "_N"), New TypedValue(DxfCode.LayerName, lejer))
                 Dim pointer As BlockReference = tr.GetObject(id, OpenMode.ForRead)
                 Dim p() As String = procitaj_xdata(pointer, lejer & "_N")
                 Dim skala As Double = tekst_u_broj(p(2))
@@ -231,7 +231,7 @@ Partial Module crtanje_uzduznog_module
     Public Sub brisanje_TEKST_RO(ByVal lajer_m As String, ByVal oib_m As String, ByVal sit_id_m As String)
         Dim db As Database = Application.DocumentManager.MdiActiveDocument.Database
         Using acTrans As Transaction = db.TransactionManager.StartTransaction()
-            For Each id As ObjectId In odaberi(New TypedValue(DxfCode.BlockName, "ESSOroT_" & oib_m & sit_id_m), New TypedValue(DxfCode.LayerName, lajer_m & "_T_RO"))
+            For Each id As ObjectId In selektiraj_sve(New TypedValue(DxfCode.BlockName, "ESSOroT_" & oib_m & sit_id_m), New TypedValue(DxfCode.LayerName, lajer_m & "_T_RO"))
                 acTrans.GetObject(id, OpenMode.ForWrite).Erase()
             Next
             acTrans.Commit()
@@ -245,7 +245,7 @@ Partial Module crtanje_uzduznog_module
     Public Sub BRISI_TEKST_RO1(ByVal oib_m As String, ByVal lajer_m As String)
         Dim db As Database = Application.DocumentManager.MdiActiveDocument.Database
         Using acTrans As Transaction = db.TransactionManager.StartTransaction()
-            For Each id As ObjectId In odaberi(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad"), New TypedValue(DxfCode.LayerName, lajer_m & "_T_RO1"))
+            For Each id As ObjectId In selektiraj_sve(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad"), New TypedValue(DxfCode.LayerName, lajer_m & "_T_RO1"))
                 Dim ent As Entity = acTrans.GetObject(id, OpenMode.ForWrite)
                 Dim p() As String = procitaj_xdata(ent, "ESScad")
                 If p(1) = oib_m And p(2).StartsWith("TEKST RO1") Then ent.Erase()
@@ -261,7 +261,7 @@ Partial Module crtanje_uzduznog_module
     Public Sub brisanje_oiba_iz_kruga(ByVal oib_m As String, ByVal broj_s As String)
         Dim db As Database = Application.DocumentManager.MdiActiveDocument.Database
         Using acTrans As Transaction = db.TransactionManager.StartTransaction()
-            For Each id As ObjectId In odaberi(New TypedValue(DxfCode.Start, "Circle,"), New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad_KANAL" & broj_s))
+            For Each id As ObjectId In selektiraj_sve(New TypedValue(DxfCode.Start, "Circle,"), New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad_KANAL" & broj_s))
                 Dim krug As Entity = acTrans.GetObject(id, OpenMode.ForWrite)
                 Dim lista As New List(Of String)(procitaj_xdata(krug, "ESScad_KANAL" & broj_s)(1).Split(";"c))
                 lista.RemoveAll(Function(o) o = oib_m)
@@ -334,7 +334,7 @@ Partial Module crtanje_uzduznog_module
     Public Sub OBRISI_POSTAVKE_UZDUZNOG_J(ByVal broj_s As String)
         Dim db As Database = Application.DocumentManager.MdiActiveDocument.Database
         Using acTrans As Transaction = db.TransactionManager.StartTransaction()
-            For Each id As ObjectId In odaberi(New TypedValue(DxfCode.Start, "Circle,"), New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad_KANAL_POSTAVKE_" & broj_s))
+            For Each id As ObjectId In selektiraj_sve(New TypedValue(DxfCode.Start, "Circle,"), New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad_KANAL_POSTAVKE_" & broj_s))
                 acTrans.GetObject(id, OpenMode.ForWrite).Erase()
             Next
             acTrans.Commit()
@@ -349,7 +349,7 @@ Partial Module crtanje_uzduznog_module
         Dim db As Database = Application.DocumentManager.MdiActiveDocument.Database
         Using acTrans As Transaction = db.TransactionManager.StartTransaction()
             For Each broj_s As String In kanali_m.Split(";"c)
-                For Each id As ObjectId In odaberi(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & broj_s & "_P"), New TypedValue(DxfCode.ExtendedDataRegAppName, oib_m))
+                For Each id As ObjectId In selektiraj_sve(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & broj_s & "_P"), New TypedValue(DxfCode.ExtendedDataRegAppName, oib_m))
                     Dim ent As Entity = acTrans.GetObject(id, OpenMode.ForWrite)
                     If TypeOf ent Is DBText AndAlso procitaj_xdata(ent, "ESS_KANAL_" & broj_s & "_P")(2) = "IME" Then CType(ent, DBText).TextString = ime_m
                 Next
@@ -360,27 +360,10 @@ Partial Module crtanje_uzduznog_module
 
     ' ---------------------------------------------------------------- pomocne
 
-    ''' <summary>The ids SelectAll finds with the filter, none when it finds nothing.</summary>
-    Private Function odaberi(ParamArray filter() As TypedValue) As ObjectId()
-        Dim sel As PromptSelectionResult = Application.DocumentManager.MdiActiveDocument.Editor.SelectAll(New SelectionFilter(filter))
-        If sel.Status <> PromptStatus.OK Then Return New ObjectId() {}
-        Return sel.Value.GetObjectIds()
-    End Function
-
     Private Function model_space(ByVal acTrans As Transaction, ByVal db As Database) As BlockTableRecord
         Dim bt As BlockTable = acTrans.GetObject(db.BlockTableId, OpenMode.ForRead)
         Return acTrans.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
     End Function
-
-    Private Sub registriraj(ByVal acTrans As Transaction, ByVal db As Database, ByVal app As String)
-        Dim rat As RegAppTable = acTrans.GetObject(db.RegAppTableId, OpenMode.ForRead)
-        If rat.Has(app) Then Exit Sub
-        rat.UpgradeOpen()
-        Dim ratr As New RegAppTableRecord
-        ratr.Name = app
-        rat.Add(ratr)
-        acTrans.AddNewlyCreatedDBObject(ratr, True)
-    End Sub
 
     ''' <summary>Adds ent to model space on lejer in colour boja, with the data given.</summary>
     Private Sub dodaj(ByVal acTrans As Transaction, ByVal ms As BlockTableRecord, ByVal ent As Entity, ByVal lejer As String, ByVal boja As Integer, ParamArray xdata() As TypedValue)
@@ -426,7 +409,7 @@ Partial Module crtanje_uzduznog_module
                 acTrans.AddNewlyCreatedDBObject(stranica, True)
             Next
         End If
-        registriraj(acTrans, db, app)
+        registriraj_aplikaciju(acTrans, app)
         Dim pointer As New BlockReference(tocka, bt("ESSO_POINTER"))
         pointer.SetDatabaseDefaults(db)
         Dim zapis(polja.Length) As TypedValue
