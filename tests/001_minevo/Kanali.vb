@@ -34,4 +34,18 @@ Public Module Kanali
     Public Function Redovi(crtez As String, sadrzi As String) As String()
         Return crtez.Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Where(Function(l) l.Contains(sadrzi)).ToArray()
     End Function
+
+    ' The handle of the first DUMP line that carries every given text.
+    Public Function Rucka(crtez As String, ParamArray sadrzi As String()) As String
+        Return Redovi(crtez, sadrzi(0)).First(Function(l) sadrzi.All(Function(s) l.Contains(s))).Split(" "c)(0)
+    End Function
+
+    ' Runs the line (a command or a host line) with the answers given; returns the drawing.
+    Public Function Pokreni(ParamArray redovi As String()) As String
+        For Each r In redovi.Skip(1)
+            HostProgram.Input.Enqueue(r)
+        Next
+        HostProgram.Execute(redovi(0))
+        Return HostProgram.DumpText()
+    End Function
 End Module

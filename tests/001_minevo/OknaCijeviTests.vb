@@ -7,27 +7,14 @@ Imports Xunit
 ' ESSbrisokna, ESSmicanje, ESSrekonekt. A pipe runs from the later manhole back to the earlier.
 Public Class OknaCijeviTests
 
-    ' The handle of the first DUMP line that carries every given text.
-    Private Shared Function Rucka(crtez As String, ParamArray sadrzi As String()) As String
-        Return Kanali.Redovi(crtez, sadrzi(0)).First(Function(l) sadrzi.All(Function(s) l.Contains(s))).Split(" "c)(0)
-    End Function
-
-    Private Shared Function Pokreni(ParamArray redovi As String()) As String
-        For Each r In redovi.Skip(1)
-            HostProgram.Input.Enqueue(r)
-        Next
-        HostProgram.Execute(redovi(0))
-        Return HostProgram.DumpText()
-    End Function
-
     <Fact>
     Public Sub CijevIzDijalogaSeCrtaISprema()
         Kanali.DvaKanala()
         b_crtanje_cijevi = True
         b_crtanje_cijevi_1 = True
         FileDialogs.WhenShown(Function(f) TypeOf f Is Form1, Sub(f) frm_cijev.Button1.PerformClick())
-        Dim crtez = Pokreni("SHOW Module1.frm_cijev", "100,0", "130,0", "130,20", "ESC")
-        Dim cijev = Rucka(crtez, "start=100,0,0 end=130,0,0", "1000=CIJEV")
+        Dim crtez = Kanali.Pokreni("SHOW Module1.frm_cijev", "100,0", "130,0", "130,20", "ESC")
+        Dim cijev = Kanali.Rucka(crtez, "start=100,0,0 end=130,0,0", "1000=CIJEV")
         Assert.Contains("1000=""PE-HD KOR"" 1000=160 1000=8 1000=0 1000=1 1000=m 1000=#", Kanali.Redovi(crtez, cijev & " LINE")(0))
         Assert.Single(Kanali.Redovi(crtez, "start=130,0,0 end=130,20,0"))
 
@@ -37,7 +24,7 @@ Public Class OknaCijeviTests
                 frm_cijev.ComboBox3.Text = "200"
                 frm_cijev.Button1.PerformClick()
             End Sub)
-        crtez = Pokreni("CALL Module1.Specifikacija", cijev)
+        crtez = Kanali.Pokreni("CALL Module1.Specifikacija", cijev)
         Assert.Contains("1000=CIJEV 1000=VARGON 1000=""PE-HD KOR"" 1000=200 ", Kanali.Redovi(crtez, cijev & " LINE")(0))
         ' Form1's unticked "Ispisuj profil cijevi" unticked the palette's pipe labels; ticked again.
         mypalleteWD.CheckBox3.Checked = True
@@ -52,7 +39,7 @@ Public Class OknaCijeviTests
                 frm_insro.TextBox3.Text = "RN"
                 frm_insro.Button1.PerformClick()
             End Sub)
-        Dim crtez = Pokreni("SHOW Module1.frm_insro", "45,40")
+        Dim crtez = Kanali.Pokreni("SHOW Module1.frm_insro", "45,40")
         INSERTIRANJE_ro = 0
         Assert.Single(Kanali.Redovi(crtez, "start=45,40,0 end=30,40,0"))
         Assert.Single(Kanali.Redovi(crtez, "start=60,40,0 end=45,40,0"))
@@ -65,8 +52,8 @@ Public Class OknaCijeviTests
     <Fact>
     Public Sub TekstOknaSeZakreceSaSvojimTekstovima()
         Dim crtez = Kanali.DvaKanala()
-        Dim tekst = Rucka(crtez, """TEKST RO""", "pos=60,40,0")
-        crtez = Pokreni("CALL Module1.rotacija_objekta", tekst, "50,40")
+        Dim tekst = Kanali.Rucka(crtez, """TEKST RO""", "pos=60,40,0")
+        crtez = Kanali.Pokreni("CALL Module1.rotacija_objekta", tekst, "50,40")
         Assert.Contains("rot=1.5707963267948966 ", Kanali.Redovi(crtez, tekst & " INSERT")(0))
         Dim db = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database
         Using tr = db.TransactionManager.StartTransaction()
@@ -83,7 +70,7 @@ Public Class OknaCijeviTests
     <Fact>
     Public Sub ObrisanoZadnjeOknoNosiSvojuCijev()
         Dim crtez = Kanali.DvaKanala()
-        crtez = Pokreni("CALL Module1.brisanje_okna", Rucka(crtez, "pos=60,40,0", """REVIZIJSKO OKNO"""))
+        crtez = Kanali.Pokreni("CALL Module1.brisanje_okna", Kanali.Rucka(crtez, "pos=60,40,0", """REVIZIJSKO OKNO"""))
         Assert.Empty(Kanali.Redovi(crtez, "pos=60,40,0"))
         Assert.Empty(Kanali.Redovi(crtez, "start=60,40,0"))
         Assert.Equal(3, Kanali.Redovi(crtez, "1001=ESScad_KANAL1 ")(0).Split(";"c).Length)
@@ -92,7 +79,7 @@ Public Class OknaCijeviTests
     <Fact>
     Public Sub PomaknutoOknoVuceCijeviITekst()
         Dim crtez = Kanali.DvaKanala()
-        crtez = Pokreni("CALL Module1.micanje_objekta", Rucka(crtez, "pos=60,40,0", """REVIZIJSKO OKNO"""), "70,50")
+        crtez = Kanali.Pokreni("CALL Module1.micanje_objekta", Kanali.Rucka(crtez, "pos=60,40,0", """REVIZIJSKO OKNO"""), "70,50")
         Assert.Single(Kanali.Redovi(crtez, "start=70,50,0 end=30,40,0"))
         Assert.Single(Kanali.Redovi(crtez, "1000=RO3 1000=100 1000=100 1000=91.23 "))
         Assert.Single(Kanali.Redovi(crtez, """TEKST RO"""), Function(l) l.Contains("pos=70,50,0"))
@@ -101,8 +88,8 @@ Public Class OknaCijeviTests
     <Fact>
     Public Sub CijevSporednogSeSpajaNaZadnjeOknoGlavnog()
         Dim crtez = Kanali.DvaKanala()
-        Dim cijev = Rucka(crtez, "layer=ESS_KANAL_2 ", "1000=CIJEV")
-        crtez = Pokreni("CALL Module1.rekonekt_okna", cijev, Rucka(crtez, "pos=60,40,0", """REVIZIJSKO OKNO"""))
+        Dim cijev = Kanali.Rucka(crtez, "layer=ESS_KANAL_2 ", "1000=CIJEV")
+        crtez = Kanali.Pokreni("CALL Module1.rekonekt_okna", cijev, Kanali.Rucka(crtez, "pos=60,40,0", """REVIZIJSKO OKNO"""))
         Assert.Contains("layer=ESS_KANAL_1 color=256 start=30,80,0 end=60,40,0", Kanali.Redovi(crtez, cijev & " LINE")(0))
         Assert.Empty(Kanali.Redovi(crtez, "1001=ESScad_KANAL2 "))
         ' Channel 2's palette marker goes, channel 1's stays.
@@ -113,10 +100,10 @@ Public Class OknaCijeviTests
     <Fact>
     Public Sub OdbijaObjektKojiNijeOkno()
         Dim crtez = Kanali.DvaKanala()
-        Dim cijev = Rucka(crtez, "1000=CIJEV")
-        Dim posli = Pokreni("CALL Module1.micanje_objekta", cijev, "ESC")
+        Dim cijev = Kanali.Rucka(crtez, "1000=CIJEV")
+        Dim posli = Kanali.Pokreni("CALL Module1.micanje_objekta", cijev, "ESC")
         Assert.Equal(crtez, posli)
-        Assert.Equal(crtez, Pokreni("CALL Module1.rotacija_objekta", cijev, "ESC"))
+        Assert.Equal(crtez, Kanali.Pokreni("CALL Module1.rotacija_objekta", cijev, "ESC"))
         Assert.Contains("Niste oznacili dobar objekat:", HostProgram.Output.ToString())
     End Sub
 

@@ -9,19 +9,6 @@ Imports Xunit
 ' ESSspec, ESStablicaro (tablicaro1) and ESSspeckota.
 Public Class OznakeTests
 
-    ' The handle of the first DUMP line that carries every given text.
-    Private Shared Function Rucka(crtez As String, ParamArray sadrzi As String()) As String
-        Return Kanali.Redovi(crtez, sadrzi(0)).First(Function(l) sadrzi.All(Function(s) l.Contains(s))).Split(" "c)(0)
-    End Function
-
-    Private Shared Function Pokreni(ParamArray redovi As String()) As String
-        For Each r In redovi.Skip(1)
-            HostProgram.Input.Enqueue(r)
-        Next
-        HostProgram.Execute(redovi(0))
-        Return HostProgram.DumpText()
-    End Function
-
     ' Runs f on the object of the given handle in a committed transaction.
     Private Shared Sub Objekt(rucka As String, f As Action(Of Transaction, DBObject))
         Dim db = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database
@@ -37,36 +24,36 @@ Public Class OznakeTests
     Public Sub LabelsCarryTheRecordsValues()
         Dim crtez = Kanali.DvaKanala()
         ' ESStekst: RO2's cover level and invert on a shelf at the picked point, led from RO2.
-        crtez = Pokreni("CALL Module1.tekstokna_KT_I_KN", Rucka(crtez, "1000=RO2 "), "35,45")
+        crtez = Kanali.Pokreni("CALL Module1.tekstokna_KT_I_KN", Kanali.Rucka(crtez, "1000=RO2 "), "35,45")
         Assert.Single(Kanali.Redovi(crtez, "start=30,40,0 end=35,45,0 1001=ESScad"))
         Assert.Single(Kanali.Redovi(crtez, "text=KT=100.00 "))
         Assert.Single(Kanali.Redovi(crtez, "text=KN=97.50 "))
 
         ' ESStekstoic: RO3's erased name and chainage marker is drawn again; a pipe's labels
         ' are written anew.
-        Objekt(Rucka(crtez, "block=ESSOroT_", "pos=60,40,0"), Sub(tr, o) o.Erase())
-        crtez = Pokreni("CALL Module1.tekstokna_i_cijevi", Rucka(crtez, "1000=RO3 "))
-        Objekt(Rucka(crtez, "block=ESSOroT_", "pos=60,40,0"),
+        Objekt(Kanali.Rucka(crtez, "block=ESSOroT_", "pos=60,40,0"), Sub(tr, o) o.Erase())
+        crtez = Kanali.Pokreni("CALL Module1.tekstokna_i_cijevi", Kanali.Rucka(crtez, "1000=RO3 "))
+        Objekt(Kanali.Rucka(crtez, "block=ESSOroT_", "pos=60,40,0"),
             Sub(tr, o)
                 Dim blok As BlockTableRecord = tr.GetObject(CType(o, BlockReference).BlockTableRecord, OpenMode.ForRead)
                 Dim tekstovi = blok.Cast(Of ObjectId)().Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).OfType(Of DBText)().Select(Function(t) t.TextString)
                 Assert.Contains("RO3", tekstovi)
                 Assert.Contains("0+080.00", tekstovi)
             End Sub)
-        Dim duljina = Rucka(crtez, "text=L=30.00m ")
-        crtez = Pokreni("CALL Module1.tekstokna_i_cijevi", Rucka(crtez, "LINE layer=ESS_KANAL_1 ", "30,40,0", "60,40,0"))
-        Assert.NotEqual(duljina, Rucka(crtez, "text=L=30.00m "))
+        Dim duljina = Kanali.Rucka(crtez, "text=L=30.00m ")
+        crtez = Kanali.Pokreni("CALL Module1.tekstokna_i_cijevi", Kanali.Rucka(crtez, "LINE layer=ESS_KANAL_1 ", "30,40,0", "60,40,0"))
+        Assert.NotEqual(duljina, Kanali.Rucka(crtez, "text=L=30.00m "))
         Assert.Single(Kanali.Redovi(crtez, "text=L=30.00m "))
 
         ' ESStekstoic2 on two pipes, with the palette's Tekst ticked and then not (labels erased).
         Try
             mypalleteWD.CheckBox3.Checked = True
-            crtez = Pokreni("CALL Module1.tekst_vise_cijevi", Rucka(crtez, "LINE layer=ESS_KANAL_1 ", "0,0,0") & " " & Rucka(crtez, "LINE layer=ESS_KANAL_2 ", "30,80,0"))
+            crtez = Kanali.Pokreni("CALL Module1.tekst_vise_cijevi", Kanali.Rucka(crtez, "LINE layer=ESS_KANAL_1 ", "0,0,0") & " " & Kanali.Rucka(crtez, "LINE layer=ESS_KANAL_2 ", "30,80,0"))
             Assert.Single(Kanali.Redovi(crtez, "text=L=50.00m "))
             Assert.Single(Kanali.Redovi(crtez, "text=L=40.00m "))
             Assert.Equal(3, Kanali.Redovi(crtez, "text=DN250 ").Length)
             mypalleteWD.CheckBox3.Checked = False
-            crtez = Pokreni("CALL Module1.tekst_vise_cijevi", Rucka(crtez, "LINE layer=ESS_KANAL_1 ", "0,0,0"))
+            crtez = Kanali.Pokreni("CALL Module1.tekst_vise_cijevi", Kanali.Rucka(crtez, "LINE layer=ESS_KANAL_1 ", "0,0,0"))
             Assert.Empty(Kanali.Redovi(crtez, "text=L=50.00m "))
         Finally
             ' As ESScad set it, for the tests after this one.
@@ -79,10 +66,10 @@ Public Class OznakeTests
     <Fact>
     Public Sub BillOfMaterialsSumsPipesAndCountsManholes()
         Dim crtez = Kanali.DvaKanala()
-        Dim prije = Pokreni("CALL Module1.spec_materijala", Rucka(crtez, "text=L=50.00m ") & " " & Rucka(crtez, "block=ESSOroT_"))
+        Dim prije = Kanali.Pokreni("CALL Module1.spec_materijala", Kanali.Rucka(crtez, "text=L=50.00m ") & " " & Kanali.Rucka(crtez, "block=ESSOroT_"))
         Assert.Equal(crtez, prije)
 
-        crtez = Pokreni("CALL Module1.spec_materijala", "ALL", "100,100")
+        crtez = Kanali.Pokreni("CALL Module1.spec_materijala", "ALL", "100,100")
         Assert.Single(Kanali.Redovi(crtez, "text=""SPECIFIKACIJA MATERIJALA"""))
         Assert.Contains("pos=100.875,99.125,0 text=""Cijev PVC DN/OD 250 mm, SN8""", crtez)
         Assert.Contains("pos=108.625,99.125,0 text=120.00 ", crtez)
@@ -94,14 +81,14 @@ Public Class OznakeTests
     <Fact>
     Public Sub SpecificationSetsTheEditModeData()
         Dim crtez = Kanali.DvaKanala()
-        Dim ro2 = Rucka(crtez, "1000=RO2 ")
+        Dim ro2 = Kanali.Rucka(crtez, "1000=RO2 ")
         Dim vidjeno As String = ""
         FileDialogs.WhenShown(Function(f) TypeOf f Is Form2,
             Sub(f)
                 vidjeno = String.Join(" ", podatak5_c, podatak9_c, podatak22_c, layer_specifikacija_public, spec_tip_ro, spec_broj_ro, frm_insro.RadioButton6.Checked, CDbl(frm_insro.NumericUpDown3.Value), CDbl(frm_insro.NumericUpDown5.Value))
                 f.Close()
             End Sub)
-        Pokreni("CALL Module1.Specifikacija", ro2)
+        Kanali.Pokreni("CALL Module1.Specifikacija", ro2)
         Assert.Equal("RO2 97.5 1;2 ESS_KANAL_1 1 3 True 100 97.5", vidjeno)
         Assert.Equal(ro2, Specifikacija_id.Handle.ToString())
 
@@ -110,7 +97,7 @@ Public Class OznakeTests
                 vidjeno = String.Join(" ", podatak2_c, podatak5_c, G_PODATAK_5_CI, G_PODATAK_DEB_CIJEV_ID, b_crtanje_cijevi, frm_cijev.ComboBox3.Text, CDbl(frm_cijev.NumericUpDown3.Value))
                 f.Close()
             End Sub)
-        Pokreni("CALL Module1.Specifikacija", Rucka(crtez, "LINE layer=ESS_KANAL_2 ", "30,80,0"))
+        Kanali.Pokreni("CALL Module1.Specifikacija", Kanali.Rucka(crtez, "LINE layer=ESS_KANAL_2 ", "30,80,0"))
         Assert.Equal("CIJEV 250 0 5 False 250 5", vidjeno)
     End Sub
 
@@ -130,7 +117,7 @@ Public Class OznakeTests
                 HostProgram.Input.Enqueue("200,0")
                 t.Button2.PerformClick()
             End Sub)
-        Dim crtez = Pokreni("SHOW tablicaro1")
+        Dim crtez = Kanali.Pokreni("SHOW tablicaro1")
         Assert.Equal(10, redovi.Length)
         Assert.StartsWith("RO2 100 0;0;0;250;ESS_KANAL_1 0;1.5707963", redovi(1))
         Assert.EndsWith(";90;250;ESS_KANAL_2", redovi(1))
@@ -148,17 +135,17 @@ Public Class OznakeTests
     <Fact>
     Public Sub LevelTypedAtAProfileMarkerGoesToTheManhole()
         Dim crtez = Kanali.DvaKanala()
-        crtez = Pokreni("CALL Module1.tekstokna_KT_I_KN", Rucka(crtez, "1000=RO2 "), "35,45")
-        crtez = Pokreni("CALL crtanje_uzduznog_module.crtaj_uzduzni", Rucka(crtez, "LINE layer=ESS_KANAL_1 ", "0,0,0"), "0,-100")
+        crtez = Kanali.Pokreni("CALL Module1.tekstokna_KT_I_KN", Kanali.Rucka(crtez, "1000=RO2 "), "35,45")
+        crtez = Kanali.Pokreni("CALL crtanje_uzduznog_module.crtaj_uzduzni", Kanali.Rucka(crtez, "LINE layer=ESS_KANAL_1 ", "0,0,0"), "0,-100")
         Dim oib = Kanali.Redovi(crtez, "1000=RO2 ")(0).Split({"1001=ESScad 1000="}, StringSplitOptions.None)(1).Split(" "c)(0)
-        Dim kt = Rucka(crtez, "block=ESSO_KT ", "1000=" & oib & " 1000=KT ")
+        Dim kt = Kanali.Rucka(crtez, "block=ESSO_KT ", "1000=" & oib & " 1000=KT ")
         Dim prije = Kanali.Redovi(crtez, kt & " INSERT")(0)
         FileDialogs.WhenShown(Function(f) f.GetType() Is GetType(Form) AndAlso f.Text = "ElneVo",
             Sub(f)
                 f.Controls.OfType(Of TextBox)().First().Text = "101.5"
                 f.Controls.OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick()
             End Sub)
-        crtez = Pokreni("CALL Module1.specifikacija_kota", kt)
+        crtez = Kanali.Pokreni("CALL Module1.specifikacija_kota", kt)
         Assert.Contains("1000=RO2 1000=100 1000=101.5 1000=50 1000=97.5 ", crtez)
         Assert.NotEqual(prije, Kanali.Redovi(crtez, kt & " INSERT")(0))
         Assert.Single(Kanali.Redovi(crtez, "text=KT=101.50 "))
