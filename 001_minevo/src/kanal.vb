@@ -11,8 +11,8 @@ Imports Teigha.Geometry
 ''' Crtaj runs the jig crtanje_kanala point by point until Enter or Esc. The first point may lie
 ''' on a manhole of another channel, which the new one then branches from. From the second point
 ''' on, the channel is made (its number, layers and records) and each point gets the pipe back to
-''' the last manhole, then its manhole (ro); the inverts fall by the slope along the pipes from
-''' the first manhole's, the cover levels come from the terrain.
+''' the last manhole, then its manhole (ro); the first manhole is the outlet, the inverts rise
+''' by the slope along the pipes from its, the cover levels come from the terrain.
 ''' </summary>
 Public Class kanal
 
@@ -83,7 +83,7 @@ Public Class kanal
             End If
 
             Dim duljina As Double = Math.Round(Math.Sqrt((tocka.X - zadnja_tocka.X) ^ 2 + (tocka.Y - zadnja_tocka.Y) ^ 2) / br_m, 2)
-            kn = Math.Round(kn - duljina * NumericUpDown1.Value / 100, 2)
+            kn = Math.Round(kn + duljina * NumericUpDown1.Value / 100, 2)
             redni += 1
             ' Each pipe runs from its new manhole back to the one before it.
             upisi_cijev(tocka, zadnja_tocka, podaci_cijevi(broj_s, redni))

@@ -25,14 +25,14 @@ Partial Class tablicaro1
                 ListView1.Items.Add(p(5))
                 ListBox1.Items.Add(tekst_u_broj(p(7)).ToString)
                 ListBox2.Items.Add(String.Join(";", {p(17), velicina, "-", "-", "-", blok, okno.Rotation.ToString, okno.Position.X.ToString, okno.Position.Y.ToString, tekst_u_broj(p(7)).ToString, tekst_u_broj(p(9)).ToString}))
-                ' The pipes after the manhole in its channels' lists leave it (c1, "0" when none
-                ' does), the ones before it come in.
+                ' The pipes before the manhole in its channels' lists leave it toward the outlet (c1,
+                ' "0" when none does), the ones after it come in.
                 Dim spojevi As New List(Of String)
                 For Each izlaz In {True, False}
                     If izlaz = False And spojevi.Count = 0 Then spojevi.Add("0")
                     For Each kanal As String In p(22).Split(";"c)
-                        Dim oib As String = crtanje_uzduznog_module.oib_cijevi_prije(p(1), kanal)
-                        If izlaz Then oib = crtanje_uzduznog_module.oib_cijevi_poslije(p(1), kanal)
+                        Dim oib As String = crtanje_uzduznog_module.oib_cijevi_poslije(p(1), kanal)
+                        If izlaz Then oib = crtanje_uzduznog_module.oib_cijevi_prije(p(1), kanal)
                         If nadi_objekt_kanala(oib) = Teigha.DatabaseServices.ObjectId.Null Then Continue For
                         Dim linija As Teigha.DatabaseServices.Line = tr.GetObject(nadi_objekt_kanala(oib), Teigha.DatabaseServices.OpenMode.ForRead)
                         Dim drugi = linija.EndPoint

@@ -35,18 +35,19 @@ Public Class AlatiTests
         Return Function() naslov
     End Function
 
-    ' ESS3d: a solid for each pipe and manhole. A pipe ends at the inlet level its end manhole keeps
-    ' for the pipe's channel: RO2 takes channel 1 at 97.30 (a drop below its 97.50 by the slope), the
-    ' branch's end manhole its single inlet at 97.10; the axis lies a bore radius (0.12) above.
+    ' ESS3d: a solid for each pipe and manhole, falling toward the outlet. A pipe starts at its
+    ' upstream manhole's invert and ends at the inlet level its downstream manhole keeps for the
+    ' pipe's channel: RO2 takes channel 1 at its invert 98.50, the branch with a drop at 98.70 (the
+    ' branch's end manhole lies at 98.90); the axis lies a bore radius (0.12) above.
     <Fact>
     Public Sub ESS3dSolidsAtTheManholesInletLevels()
-        DvaKanala(Function(l) l.Contains("1000=1;2 "), "1000=97.5;97.5", "1000=97.3;97.5")
+        DvaKanala(Function(l) l.Contains("1000=1;2 "), "1000=98.5;98.5", "1000=98.5;98.7")
         HostProgram.Input.Enqueue("ALL")
         HostProgram.Execute("ESS3d")
         Dim solidi = Kanali.Redovi(HostProgram.DumpText(), " 3DSOLID ")
         Assert.Equal(7, solidi.Length)
-        Assert.Single(solidi, Function(s) s.Contains("radius=0.125 ") AndAlso s.Contains("path=30,40,97.42"))
-        Assert.Single(solidi, Function(s) s.Contains("layer=ESS_KANAL_2 ") AndAlso s.Contains(",80,97.22"))
+        Assert.Single(solidi, Function(s) s.Contains("radius=0.125 ") AndAlso s.Contains("path=60,40,98.92 path=30,40,98.62"))
+        Assert.Single(solidi, Function(s) s.Contains("layer=ESS_KANAL_2 ") AndAlso s.Contains("path=30,80,99.02") AndAlso s.Contains("path=30,40,98.82"))
         Assert.Equal(4, solidi.Count(Function(s) s.Contains("radius=0.65 ")))
     End Sub
 

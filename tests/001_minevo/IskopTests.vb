@@ -58,32 +58,32 @@ Public Class IskopTests
         f.Button1.PerformClick()
     End Sub
 
-    ' Section RO1-RO2 by hand. Terrain 100 (field 7), inverts 98 and 97.5 (field 9), chainages 0
+    ' Section RO1-RO2 by hand. Terrain 100 (field 7), inverts 98 and 98.5 (field 9), chainages 0
     ' and 50 (field 8), bedding 0.1 (the pointer's field 3), DN 250 OD with a 5 mm wall (0.005
-    ' rounds to 0.00). Depths 100 - 98 + 0.1 = 2.1 and 100 - 97.5 + 0.1 = 2.6, mean 2.35; width
+    ' rounds to 0.00). Depths 100 - 98 + 0.1 = 2.1 and 100 - 98.5 + 0.1 = 1.6, mean 1.85; width
     ' max(0.9 by depth 1.75-4 m, 0.25 + 0.50 for DN 225-350 with walls over 60 degrees) = 0.9;
-    ' area 0.9 x 50 = 45; dig 45 x 2 = 90 and 45 x 0.35 = 15.75; bedding zone (0.25 + 0.30) x 45 =
-    ' 24.75; pipe 0.125^2 x pi x 50 = 2.45; 24.75 - 2.45 = 22.3; bed 0.1 x 45 = 4.5; backfill
-    ' 45 x 2.35 - 24.75 - 4.5 = 76.5; carted away 105.75 - 76.5 = 29.25.
+    ' area 0.9 x 50 = 45; dig 45 x 1.85 = 83.25, all of it up to 2 m; bedding zone (0.25 + 0.30)
+    ' x 45 = 24.75; pipe 0.125^2 x pi x 50 = 2.45; 24.75 - 2.45 = 22.3; bed 0.1 x 45 = 4.5;
+    ' backfill 83.25 - 24.75 - 4.5 = 54; carted away 83.25 - 54 = 29.25.
     <Fact>
     Public Sub ReportOfAChannelFollowsItsProfilesLevelsAndIsPlaced()
         Dim pointer = Profil()
         Dim okna = Kanali.Redovi(HostProgram.DumpText(), "1000=""REVIZIJSKO OKNO""")
         Assert.Contains("1000=RO1 1000=100 1000=100 1000=0 1000=98 ", okna(0))
-        Assert.Contains("1000=RO2 1000=100 1000=100 1000=50 1000=97.5 ", okna(1))
+        Assert.Contains("1000=RO2 1000=100 1000=100 1000=50 1000=98.5 ", okna(1))
         Dim redovi = Iskop(pointer, Sub(f) Postavke(f, 90, False),
             Sub(f)
                 HostProgram.Input.Enqueue("0,-80")
                 f.Button2.PerformClick()
             End Sub)
         Assert.Equal({"RO1", "2"}, redovi(0).Take(2))
-        Assert.Equal({"", "", "2.35", "2.35", "50", "250", "0.9", "45", "90", "15.75", "24.75", "2.45", "22.3", "4.5", "76.5", "", "29.25"}, redovi(1))
-        Assert.Equal({"RO2", "2.5"}, redovi(2).Take(2))
+        Assert.Equal({"", "", "1.85", "1.85", "50", "250", "0.9", "45", "83.25", "", "24.75", "2.45", "22.3", "4.5", "54", "", "29.25"}, redovi(1))
+        Assert.Equal({"RO2", "1.5"}, redovi(2).Take(2))
         Assert.Equal("SUMA", redovi(7)(0))
         Assert.Equal("80", redovi(7)(4))
         Dim tablica = HostProgram.DumpText()
         Assert.Single(Kanali.Redovi(tablica, "text=""ElneVo - Dokaznica zemljanih masa (HRN EN 1610) - Glavni"""))
-        Assert.Contains(Kanali.Redovi(tablica, " TEXT "), Function(l) l.Contains("text=76.5 ") AndAlso l.Contains(",-8"))
+        Assert.Contains(Kanali.Redovi(tablica, " TEXT "), Function(l) l.Contains("text=54 ") AndAlso l.Contains(",-8"))
     End Sub
 
     ' Odustani leaves preskoci_naredbu at 1: the command ends without asking for a pointer.
@@ -112,7 +112,7 @@ Public Class IskopTests
         For Each r In {redovi, ponovo}
             Assert.Equal("RO3", r(4)(0))
             For Each okno In {0, 2, 4}
-                Assert.Equal(Math.Round(CDbl(r(okno)(8)) + CDbl(r(okno)(9)), 2), CDbl(r(okno)(16)))
+                Assert.Equal(Math.Round(Val(r(okno)(8)) + Val(r(okno)(9)), 2), CDbl(r(okno)(16)))
             Next
             For Each dionica In {1, 3}
                 Assert.InRange(CDbl(r(dionica)(16)) - CDbl(redovi(dionica)(16)), -0.011, 0.011)

@@ -16,5 +16,11 @@ Public Class KanalTests
         Assert.Single(Kanali.Redovi(crtez, "1001=ESScad_KANAL_POSTAVKE_1 1000=Glavni"))
         ' The branch manhole belongs to both channels (field 22).
         Assert.Single(okna, Function(o) o.Contains("pos=30,40,0") AndAlso o.Contains("1000=1;2 "))
+        ' The inverts rise upstream from the outlet by the 1 % slope: 100 - 2 = 98 at RO1, 98.5 at
+        ' RO2 (50 m), 98.8 at RO3 (30 m); the branch from its junction's 98.5, 98.9 after 40 m.
+        Dim kote = {"1000=0 1000=98 ", "1000=50 1000=98.5 ", "1000=80 1000=98.8 ", "1000=40 1000=98.9 "}
+        For i = 0 To 3
+            Assert.Contains(kote(i), okna(i))
+        Next
     End Sub
 End Class

@@ -40,7 +40,7 @@ Public Class KanalUredjivanjeTests
         Assert.Equal(2, Kanali.Redovi(crtez, "LINE layer=ESS_KANAL_3 ").Count(Function(l) l.Contains("130,40,0")))
         Assert.Single(Kanali.Redovi(crtez, "1001=ESScad_KANAL 1000=3"))
         ' The copied branch manhole belongs to channel 3 only.
-        Assert.Contains("1000=3 1000=97.5 ", Kanali.Redovi(crtez, "pos=130,40,0 rot")(0))
+        Assert.Contains("1000=3 1000=98.5 ", Kanali.Redovi(crtez, "pos=130,40,0 rot")(0))
         Assert.Equal(5, Kanali.Redovi(crtez, "1001=ESScad_KANAL3 ")(0).Split(";"c).Length)
     End Sub
 
@@ -53,7 +53,7 @@ Public Class KanalUredjivanjeTests
         Assert.Empty(Kanali.Redovi(crtez, "KANAL2 "))
         Assert.Empty(Kanali.Redovi(crtez, "1001=ESScad_KANAL 1000=2"))
         Assert.Single(Kanali.Redovi(crtez, "1001=ESScad_KANAL 1000=1"))
-        Assert.Contains("1000=1 1000=97.5 ", Kanali.Redovi(crtez, "pos=30,40,0 rot")(0))
+        Assert.Contains("1000=1 1000=98.5 ", Kanali.Redovi(crtez, "pos=30,40,0 rot")(0))
     End Sub
 
     <Fact>

@@ -27,7 +27,7 @@ Public Class OznakeTests
         crtez = Kanali.Pokreni("CALL Module1.tekstokna_KT_I_KN", Kanali.Rucka(crtez, "1000=RO2 "), "35,45")
         Assert.Single(Kanali.Redovi(crtez, "start=30,40,0 end=35,45,0 1001=ESScad"))
         Assert.Single(Kanali.Redovi(crtez, "text=KT=100.00 "))
-        Assert.Single(Kanali.Redovi(crtez, "text=KN=97.50 "))
+        Assert.Single(Kanali.Redovi(crtez, "text=KN=98.50 "))
 
         ' ESStekstoic: RO3's erased name and chainage marker is drawn again; a pipe's labels
         ' are written anew.
@@ -89,7 +89,7 @@ Public Class OznakeTests
                 f.Close()
             End Sub)
         Kanali.Pokreni("CALL Module1.Specifikacija", ro2)
-        Assert.Equal("RO2 97.5 1;2 ESS_KANAL_1 1 3 True 100 97.5", vidjeno)
+        Assert.Equal("RO2 98.5 1;2 ESS_KANAL_1 1 3 True 100 98.5", vidjeno)
         Assert.Equal(ro2, Specifikacija_id.Handle.ToString())
 
         FileDialogs.WhenShown(Function(f) TypeOf f Is Form1,
@@ -101,8 +101,9 @@ Public Class OznakeTests
         Assert.Equal("CIJEV 250 0 5 False 250 5", vidjeno)
     End Sub
 
-    ' ESStablicaro: a row per manhole of the drawing, its outgoing pipe c1 ("0" at a channel's
-    ' end, its incoming one then c2), and Ispisi placing one page per 8 rows at the picked point.
+    ' ESStablicaro: a row per manhole of the drawing, its outgoing pipe c1 toward the outlet ("0"
+    ' at the outlet), then its incoming ones, a branch's among them; Ispisi places one page per 8
+    ' rows at the picked point.
     <Fact>
     Public Sub ManholeTableFromTheDrawingOnePagePerEightRows()
         Kanali.DvaKanala()
@@ -113,19 +114,22 @@ Public Class OznakeTests
         FileDialogs.WhenShown(Function(f) TypeOf f Is tablicaro1,
             Sub(f)
                 Dim t = CType(f, tablicaro1)
-                redovi = Enumerable.Range(0, t.ListView1.Items.Count).Select(Function(i) String.Join(" ", t.ListView1.Items(i).Text, t.ListBox1.Items(i), t.ListBox3.Items(i), t.ListBox4.Items(i))).ToArray()
+                redovi = Enumerable.Range(0, t.ListView1.Items.Count).Select(Function(i) String.Join(" ", t.ListView1.Items(i).Text, t.ListBox1.Items(i), t.ListBox3.Items(i), t.ListBox4.Items(i), t.ListBox5.Items(i))).ToArray()
                 HostProgram.Input.Enqueue("200,0")
                 t.Button2.PerformClick()
             End Sub)
         Dim crtez = Kanali.Pokreni("SHOW tablicaro1")
         Assert.Equal(10, redovi.Length)
-        Assert.StartsWith("RO2 100 0;0;0;250;ESS_KANAL_1 0;1.5707963", redovi(1))
+        Assert.StartsWith("RO1 100 0 0;0.927295218", redovi(0))
+        Assert.StartsWith("RO2 100 0;4.068887871", redovi(1))
+        Assert.Contains(";233;250;ESS_KANAL_1 0;0;0;250;ESS_KANAL_1 0;1.5707963", redovi(1))
         Assert.EndsWith(";90;250;ESS_KANAL_2", redovi(1))
-        Assert.StartsWith("RO3 100 0 0;3.14159265", redovi(2))
+        Assert.StartsWith("RO3 100 0;3.14159265", redovi(2))
+        Assert.EndsWith(";180;250;ESS_KANAL_1 0 0", redovi(2))
         Assert.Equal(2, Kanali.Redovi(crtez, "text=OZNAKA ").Length)
         Assert.Single(Kanali.Redovi(crtez, "text=OZNAKA "), Function(l) l.Contains("align=245.2"))
         Assert.Equal(10, Kanali.Redovi(crtez, "text=""H= ").Length)
-        Assert.Contains("text=""H= 2.5m""", crtez)
+        Assert.Contains("text=""H= 1.5m""", crtez)
         Assert.Contains("text=""y= 40""", crtez)
         Assert.Contains("text=""KP= 100.00""", crtez)
     End Sub
@@ -146,7 +150,7 @@ Public Class OznakeTests
                 f.Controls.OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick()
             End Sub)
         crtez = Kanali.Pokreni("CALL Module1.specifikacija_kota", kt)
-        Assert.Contains("1000=RO2 1000=100 1000=101.5 1000=50 1000=97.5 ", crtez)
+        Assert.Contains("1000=RO2 1000=100 1000=101.5 1000=50 1000=98.5 ", crtez)
         Assert.NotEqual(prije, Kanali.Redovi(crtez, kt & " INSERT")(0))
         Assert.Single(Kanali.Redovi(crtez, "text=KT=101.50 "))
     End Sub

@@ -74,10 +74,10 @@ Public Class PoprecniTests
         Assert.Equal(2, Kanali.Redovi(crtez, "TEXT layer=ESS_OZNAKA_POP_PROFILA").Length)
         Assert.Single(Kanali.Redovi(crtez, "LWPOLYLINE layer=0 color=3 closed=0 elev=0 v=100,7,0,0,0 v=116.67,7,0,0,0 v=137.5,7,0,0,0 v=150,7,0,0,0"))
         Dim redovi = Function(sloj As String) Kanali.Redovi(crtez, "TEXT layer=" & sloj & " ").Select(Function(l) l.Split({" text="}, StringSplitOptions.None)(1).Split({" height"}, StringSplitOptions.None)(0)).ToArray()
-        Assert.Equal({"""Sporedni DN250""", "0.00m", "100.00", "97.33"}, redovi("ESS_KANAL_2"))
-        Assert.Equal({"""Glavni DN250""", "20.83m", "100.00", "97.38"}, redovi("ESS_KANAL_1"))
+        Assert.Equal({"""Sporedni DN250""", "0.00m", "100.00", "98.67"}, redovi("ESS_KANAL_2"))
+        Assert.Equal({"""Glavni DN250""", "20.83m", "100.00", "98.62"}, redovi("ESS_KANAL_1"))
         Assert.Equal({"""vodovod DN110""", "19.04m", "100.00", "98.57", """vodovod DN110""", "-8.78m", "100.00", "98.80"}, redovi("CP_INST_vodovod"))
-        Assert.Single(Kanali.Redovi(crtez, "ELLIPSE layer=ESS_KANAL_2 color=256 center=116.67,4.453"), Function(l) l.Contains("major=0,0.12,0"))
+        Assert.Single(Kanali.Redovi(crtez, "ELLIPSE layer=ESS_KANAL_2 color=256 center=116.67,5.78"), Function(l) l.Contains("major=0,0.12,0"))
         Assert.Single(Kanali.Redovi(crtez, "ELLIPSE layer=CP_INST_vodovod color=256 center=107.89,5.85"))
     End Sub
 
@@ -114,7 +114,7 @@ Public Class PoprecniTests
         Instalacija(0, "10,60", "50,70", "ESC")
         Presjek(Rucka("LWPOLYLINE", "CP_INST_"))
         Dim pokazivac = Rucka("block=ESSO_POINTER")
-        For Each u In {Rucka("INSERT layer=ESS_KANAL_1 ", "pos=60,40,0"), pokazivac, "116.67,4.3333", "116.5,12", "137.5,7", "137.3,12", "ESC"}
+        For Each u In {Rucka("INSERT layer=ESS_KANAL_1 ", "pos=60,40,0"), pokazivac, "116.67,5.6667", "116.5,12", "137.5,7", "137.3,12", "ESC"}
             HostProgram.Input.Enqueue(u)
         Next
         HostProgram.Execute("CALL Module2.pop5_sub")
@@ -123,7 +123,7 @@ Public Class PoprecniTests
         Next
         HostProgram.Execute("CALL Module2.pop6_sub")
         Dim crtez = HostProgram.DumpText()
-        Assert.Single(Kanali.Redovi(crtez, "TEXT layer=0 color=7 pos=0,0,0 text=97.33 height=0.2 rot=1.57"), Function(l) l.Contains("align=116.3,12,0"))
+        Assert.Single(Kanali.Redovi(crtez, "TEXT layer=0 color=7 pos=0,0,0 text=98.67 height=0.2 rot=1.57"), Function(l) l.Contains("align=116.3,12,0"))
         Assert.Single(Kanali.Redovi(crtez, "TEXT layer=0 color=7 pos=0,0,0 text=100.00 height=0.2 rot=1.57"))
         Assert.Single(Kanali.Redovi(crtez, "TEXT layer=0 color=7 pos=0,0,0 text=""KN = 98.80"" height=0.15 rot=0 "))
         Assert.Single(Kanali.Redovi(crtez, "LINE layer=0 color=7 start=107.89,5.8,0 end=110,12,0"))

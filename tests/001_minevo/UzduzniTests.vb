@@ -6,7 +6,7 @@ Imports Xunit
 ' lines): drawing a channel's profile (ESSuzduzni), its settings and moving it (ESSposprof,
 ' ESSmicprof), erasing and redrawing it (ESSbrisprof, ESSPRSLIKE), recomputing and moving its
 ' levels (ESSrackota, ESSrackota1, ESSmicanjekota) and crossing installations (ESSinstu1/2).
-' Channel 1 of Kanali.DvaKanala: RO1 (0,0) 98.00, RO2 (30,40) 97.50, RO3 (60,40) 97.20, terrain
+' Channel 1 of Kanali.DvaKanala: RO1 (0,0) 98.00, RO2 (30,40) 98.50, RO3 (60,40) 98.80, terrain
 ' 100; its profile at (0,-50) is drawn 1:1 from level 95, so a level h lies at Y = h - 145.
 Public Class UzduzniTests
     ' ESSuzduzni's lines on the channel's pipe: the profile at tocka; returns the drawing.
@@ -45,10 +45,14 @@ Public Class UzduzniTests
         Dim crtez = Kanal1()
         Assert.Single(Kanali.Redovi(crtez, "block=ESSO_POINTER pos=0,-50,0 rot=0 scale=1 1001=ESS_KANAL_1_N 1000=95 1000=1 1000=0.1 1000=POINTER 1000=95"))
         Assert.Single(Kanali.Redovi(crtez, "1001=ESScad_U1 1000=ESS_KANAL_1"))
-        Assert.Equal({"98.00", "97.50", "97.20"}, {1, 2, 3}.Select(Function(o) Tekst(crtez, o, "TKN")))
-        Assert.Equal("2.50", Tekst(crtez, 2, "TDI"))
+        Assert.Equal({"98.00", "98.50", "98.80"}, {1, 2, 3}.Select(Function(o) Tekst(crtez, o, "TKN")))
+        Assert.Equal("1.50", Tekst(crtez, 2, "TDI"))
         Assert.Equal("0+080.00", Tekst(crtez, 3, "TST"))
-        Assert.Contains("pos=52,-47.5,0", Kanali.Redovi(crtez, Kota(crtez, 2, "KN") & " ")(0))
+        Assert.Contains("pos=52,-46.5,0", Kanali.Redovi(crtez, Kota(crtez, 2, "KN") & " ")(0))
+        ' The levels rise along the list: the slopes stay 1 % in the table, labels and records.
+        Assert.Equal(2, Kanali.Redovi(crtez, "1000=PC ").Count(Function(l) l.Contains("text=1 ")))
+        Assert.Equal(3, Kanali.Redovi(crtez, "text=1% ").Length)
+        Assert.Equal(3, Kanali.Redovi(crtez, "1000=PVC 1000=250 1000=8 1000=0 1000=1 ").Length)
         Assert.Single(Kanali.Redovi(crtez, "LINE layer=ESS_KANAL_1 color=3 start=2,-45,0 end=52,-45,0"))
         Assert.Equal(1, mypalleteWD.ListView1.Items(0).ImageIndex)
     End Sub
@@ -79,7 +83,7 @@ Public Class UzduzniTests
         HostProgram.Execute("CALL crtanje_uzduznog_module.mic_uzduzni")
         Dim crtez = HostProgram.DumpText()
         Assert.Single(Kanali.Redovi(crtez, "block=ESSO_POINTER pos=100,-20,0"))
-        Assert.Contains("pos=152,-17.5,0", Kanali.Redovi(crtez, Kota(crtez, 2, "KN") & " ")(0))
+        Assert.Contains("pos=152,-16.5,0", Kanali.Redovi(crtez, Kota(crtez, 2, "KN") & " ")(0))
         Assert.Empty(Kanali.Redovi(crtez, ",-50,0 end="))
     End Sub
 
@@ -109,31 +113,33 @@ Public Class UzduzniTests
         Dim crtez = Kanal1()
         Dim okno = Module2.nadi_objekt_kanala(Kanali.Redovi(crtez, "1000=RO3 ").First().Split({"1000="}, StringSplitOptions.None)(1).Trim())
         Using tr = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction()
-            Module2.upisi_podatak(tr.GetObject(okno, Teigha.DatabaseServices.OpenMode.ForWrite), "ESScad", 9, "96.8")
+            Module2.upisi_podatak(tr.GetObject(okno, Teigha.DatabaseServices.OpenMode.ForWrite), "ESScad", 9, "99.2")
             tr.Commit()
         End Using
         Bricscad.ApplicationServices.Application.SetSystemVariable("USERS1", "ELNEVO")
         Bricscad.ApplicationServices.Application.SetSystemVariable("USERS2", "1")
         HostProgram.Execute("ESSPRSLIKE")
         crtez = HostProgram.DumpText()
-        Assert.Equal({"98.00", "97.50", "96.80"}, {1, 2, 3}.Select(Function(o) Tekst(crtez, o, "TKN")))
+        Assert.Equal({"98.00", "98.50", "99.20"}, {1, 2, 3}.Select(Function(o) Tekst(crtez, o, "TKN")))
         Assert.Single(Kanali.Redovi(crtez, "block=ESSO_POINTER"))
     End Sub
 
-    ' RO1's KN to RO3's KU, the jig at level 96.50: RO2 on the new grade, the tooltip shows it.
+    ' RO1's KN to RO3's KU, the jig at level 99.20: RO2 on the new grade (98 + 1.2 x 50 / 80 =
+    ' 98.75), the tooltip shows it.
     <Fact>
     Public Sub ESSrackotaRecomputesTheLevelsBetweenTwoMarkers()
         Dim crtez = Kanal1()
         HostProgram.Input.Enqueue(Kota(crtez, 1, "KN"))
         HostProgram.Input.Enqueue(Kota(crtez, 3, "KU"))
-        HostProgram.Input.Enqueue("82,-48.5")
+        HostProgram.Input.Enqueue("82,-45.8")
         HostProgram.Output.Clear()
         HostProgram.Execute("CALL crtanje_uzduznog_module.racunanje_kota")
-        Assert.Contains("h= 96.5m", HostProgram.Output.ToString())
+        Assert.Contains("h= 99.2m", HostProgram.Output.ToString())
         crtez = HostProgram.DumpText()
-        Assert.Equal("97.06", Tekst(crtez, 2, "TKN"))
-        Assert.Contains("1000=RO3 1000=100 1000=100 1000=80 1000=96.50 ", crtez)
-        Assert.Contains("pos=52,-47.94,0", Kanali.Redovi(crtez, Kota(crtez, 2, "KN") & " ")(0))
+        Assert.Equal("98.75", Tekst(crtez, 2, "TKN"))
+        Assert.Contains("1000=RO3 1000=100 1000=100 1000=80 1000=99.20 ", crtez)
+        Assert.Contains("pos=52,-46.25,0", Kanali.Redovi(crtez, Kota(crtez, 2, "KN") & " ")(0))
+        Assert.Equal(2, Kanali.Redovi(crtez, "1000=PC ").Count(Function(l) l.Contains("text=1.5 ")))
     End Sub
 
     ' ESSrackota1 sets only the kind picked at the end: RO3's inflow, its outflow stays.
@@ -142,26 +148,27 @@ Public Class UzduzniTests
         Dim crtez = Kanal1()
         HostProgram.Input.Enqueue(Kota(crtez, 1, "KN"))
         HostProgram.Input.Enqueue(Kota(crtez, 3, "KU"))
-        HostProgram.Input.Enqueue("82,-48.5")
+        HostProgram.Input.Enqueue("82,-45.8")
         HostProgram.Execute("CALL crtanje_uzduznog_module.racunanje_kota1")
         crtez = HostProgram.DumpText()
-        Assert.Equal({"97.06", "97.20", "96.50"}, {Tekst(crtez, 2, "TKN"), Tekst(crtez, 3, "TKN"), Tekst(crtez, 3, "TKU")})
-        Assert.Contains("1000=1 1000=96.50 1000=97.2 ", Kanali.Redovi(crtez, "1000=RO3 ")(0))
+        Assert.Equal({"98.75", "98.80", "99.20"}, {Tekst(crtez, 2, "TKN"), Tekst(crtez, 3, "TKN"), Tekst(crtez, 3, "TKU")})
+        Assert.Contains("1000=1 1000=99.20 1000=98.8 ", Kanali.Redovi(crtez, "1000=RO3 ")(0))
     End Sub
 
-    ' RO2's outflow marker dragged to 97.00: its texts, the pipe before it and its record follow.
+    ' RO2's outflow marker dragged to 99.00: its texts, the pipe before it (now 2 % up from RO1's
+    ' 98.00) and its record follow.
     <Fact>
     Public Sub ESSmicanjekotaMovesALevelMarker()
         Dim crtez = Kanal1()
         HostProgram.Input.Enqueue(Kota(crtez, 2, "KN"))
-        HostProgram.Input.Enqueue("52,-48")
+        HostProgram.Input.Enqueue("52,-46")
         HostProgram.Execute("CALL crtanje_uzduznog_module.micanje_kota")
         crtez = HostProgram.DumpText()
-        Assert.Equal("97.00", Tekst(crtez, 2, "TKN"))
-        Assert.Contains("pos=52,-48,0", Kanali.Redovi(crtez, Kota(crtez, 2, "KN") & " ")(0))
-        Assert.Single(Kanali.Redovi(crtez, "start=2,-47,0 end=52,-48,0 1001=ESS_KANAL_1_P"))
-        Assert.Contains("1000=RO2 1000=100 1000=100 1000=50 1000=97.00 ", crtez)
-        Assert.Single(Kanali.Redovi(crtez, "text=-2% "))
+        Assert.Equal("99.00", Tekst(crtez, 2, "TKN"))
+        Assert.Contains("pos=52,-46,0", Kanali.Redovi(crtez, Kota(crtez, 2, "KN") & " ")(0))
+        Assert.Single(Kanali.Redovi(crtez, "start=2,-47,0 end=52,-46,0 1001=ESS_KANAL_1_P"))
+        Assert.Contains("1000=RO2 1000=100 1000=100 1000=50 1000=99.00 ", crtez)
+        Assert.Single(Kanali.Redovi(crtez, "text=2% "))
     End Sub
 
     ' ESSinstu1 with the palette's defaults (water pipe DN20, 120 cm cover) across RO2-RO3.
@@ -190,10 +197,10 @@ Public Class UzduzniTests
         HostProgram.Input.Enqueue("45,40")
         HostProgram.Execute("CALL Module2.inst2_uzduzni")
         crtez = HostProgram.DumpText()
-        ' Channel 3's invert at the crossing 97.80 + DN250/2 on channel 1's profile, and channel
-        ' 1's 97.35 + 0.125 at chainage 20 of channel 3's.
-        Assert.Equal(2, Kanali.Redovi(crtez, "ELLIPSE layer=ESS_KANAL_3 color=256 center=67,-47.08").Length)
-        Assert.Equal(2, Kanali.Redovi(crtez, "ELLIPSE layer=ESS_KANAL_1 color=256 center=22,-77.53").Length)
+        ' Channel 3's invert at the crossing 98.20 + DN250/2 on channel 1's profile, and channel
+        ' 1's 98.65 + 0.125 at chainage 20 of channel 3's.
+        Assert.Equal(2, Kanali.Redovi(crtez, "ELLIPSE layer=ESS_KANAL_3 color=256 center=67,-46.68").Length)
+        Assert.Equal(2, Kanali.Redovi(crtez, "ELLIPSE layer=ESS_KANAL_1 color=256 center=22,-76.2").Length)
         Assert.Single(Kanali.Redovi(crtez, "text=0+020.00 "))
     End Sub
 
