@@ -57,6 +57,7 @@ Public Class TerenTests
     ' corner at its point's height, and the height asked inside lying on the plane.
     <Theory>
     <InlineData("POINT", "ESSTriangulate_postojeci_teren", "CP_POSTOJECI_TEREN")>
+    <InlineData("POINT", "ESSTriangulate_uredeni_teren", "CP_UREDENI_TEREN")>
     <InlineData("TEXT", "ESSTriangulate_postojeci_teren_TEKST", "CP_POSTOJECI_TEREN")>
     <InlineData("TEXT", "ESSTriangulate_uredeni_teren_tekst", "CP_UREDENI_TEREN")>
     <InlineData("INSERT", "ESSTriangulate_postojeci_teren_blok", "CP_POSTOJECI_TEREN")>
