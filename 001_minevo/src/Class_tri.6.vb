@@ -34,8 +34,8 @@ Partial Public Class Class_tri
     End Sub
 
     ''' <summary>
-    ''' The faces of the selected polyface meshes, already triangulated by whoever made them, become
-    ''' the terrain's 3D faces on lejer, as the triangulations write theirs. The meshes stay.
+    ''' The faces of the selected polyface meshes become the terrain's 3D faces on lejer, as the
+    ''' triangulations write theirs; a face with four corners is split into two triangles. The meshes stay.
     ''' </summary>
     Private Shared Sub teren_pomocu_polyfacemesh(ByVal lejer As String, ByVal boja As Short)
         Dim dokument As Document = Application.DocumentManager.MdiActiveDocument
@@ -59,11 +59,22 @@ Partial Public Class Class_tri
                 Dim acDbObjColl As New DBObjectCollection
                 acPolyFaceMesh.Explode(acDbObjColl)
                 For Each acDbObj As DBObject In acDbObjColl
-                    Dim acEntity As Entity = acDbObj
-                    acEntity.SetDatabaseDefaults(baza)
-                    acEntity.Layer = lejer
-                    acBlkTblRec.AppendEntity(acEntity)
-                    TRansACC.AddNewlyCreatedDBObject(acEntity, True)
+                    Dim plohe As New List(Of Entity) From {acDbObj}
+                    Dim acFace As Face = TryCast(acDbObj, Face)
+                    ' a face with four corners becomes the triangles (1,2,3) and (1,3,4)
+                    If acFace IsNot Nothing AndAlso Not acFace.GetVertexAt(3).Equals(acFace.GetVertexAt(2)) Then
+                        Dim acFace2 As Face = acFace.Clone()
+                        acFace2.SetVertexAt(1, acFace.GetVertexAt(2))
+                        acFace2.SetVertexAt(2, acFace.GetVertexAt(3))
+                        acFace.SetVertexAt(3, acFace.GetVertexAt(2))
+                        plohe.Add(acFace2)
+                    End If
+                    For Each acEntity As Entity In plohe
+                        acEntity.SetDatabaseDefaults(baza)
+                        acEntity.Layer = lejer
+                        acBlkTblRec.AppendEntity(acEntity)
+                        TRansACC.AddNewlyCreatedDBObject(acEntity, True)
+                    Next
                 Next
             Next
             TRansACC.Commit()

@@ -145,6 +145,10 @@ Namespace Teigha.DatabaseServices
             Return Corners(index)
         End Function
 
+        Public Sub SetVertexAt(index As Short, point As Point3d)
+            Corners(index) = point
+        End Sub
+
         Public Overrides Sub TransformBy(transform As Matrix3d)
             Corners = Corners.Select(Function(p) transform.Apply(p)).ToArray()
         End Sub

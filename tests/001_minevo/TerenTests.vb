@@ -33,9 +33,9 @@ Public Class TerenTests
                 Case "POINT" : redovi.AddRange(tocke.Select(Function(t) "POINT pos=" & t))
                 Case "TEXT" : redovi.AddRange(tocke.Select(Function(t) Regex.Replace(t, "^(.*),(.*),(.*)$", "TEXT layer=KOTE pos=$1,$2,0 text=$3 height=1 rot=0")))
                 Case "INSERT" : redovi.AddRange(tocke.Select(Function(t) "INSERT block=KOTA pos=" & t & " rot=0 scale=1"))
-                Case "PFACE" ' two triangles a cell, vertices numbered from 1 down the columns
+                Case "PFACE" ' a four-corner face in each of the first four cells, two triangles in the others, vertices numbered from 1 down the columns
                     redovi.Add("PFACE " & String.Join(" ", tocke.Select(Function(t) "v=" & t)) & " " & String.Join(" ",
-                        From i In {1, 2, 3, 5, 6, 7, 9, 10, 11} From f In {$"{i},{i + 4},{i + 5},0", $"{i},{i + 5},{i + 1},0"} Select "f=" & f))
+                        From i In {1, 2, 3, 5, 6, 7, 9, 10, 11} From f In If(i < 6, {$"{i},{i + 4},{i + 5},{i + 1}"}, {$"{i},{i + 4},{i + 5},0", $"{i},{i + 5},{i + 1},0"}) Select "f=" & f))
             End Select
         Next
         Dim put = Path.Combine(dir, String.Join("_", vrste) & ".txt")
@@ -54,7 +54,8 @@ Public Class TerenTests
     End Function
 
     ' Each command's triangulation: the 18 triangles of the grid on its layer (in its colour), each
-    ' corner at its point's height, and the height asked inside lying on the plane.
+    ' corner at its point's height, and the height asked inside (for a mesh, in a four-corner face's
+    ' second triangle) lying on the plane.
     <Theory>
     <InlineData("POINT", "ESSTriangulate_postojeci_teren", "CP_POSTOJECI_TEREN")>
     <InlineData("POINT", "ESSTriangulate_uredeni_teren", "CP_UREDENI_TEREN")>
