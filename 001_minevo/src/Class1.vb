@@ -344,6 +344,7 @@ kraj:
 
             Pocetne_postavke()
             '-------------------------------
+            Class_tri.korigiraj_trokut()
             provjera_kanala_ESS()
             brojac_puta = brojac_puta + 1
         End If

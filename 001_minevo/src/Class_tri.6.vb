@@ -80,4 +80,68 @@ Partial Public Class Class_tri
             TRansACC.Commit()
         End Using
     End Sub
+
+    ''' <summary>
+    ''' ESSKORIGIRAJTROKUT: two picked faces of a terrain model (CP_POSTOJECI_TEREN or CP_UREDENI_TEREN)
+    ''' that share an edge become the two faces on the other diagonal of their quadrilateral; each keeps
+    ''' its layer, the corners their heights.
+    ''' </summary>
+    Public Shared Sub korigiraj_trokut()
+        Dim dokument As Document = Application.DocumentManager.MdiActiveDocument
+        Dim edita As Editor = dokument.Editor
+        Using TRansACC As Transaction = dokument.Database.TransactionManager.StartTransaction()
+            Dim plohe(1) As Face
+            For k As Integer = 0 To 1
+                Dim peo As New PromptEntityOptions(vbLf & If(k = 0, "Oznacite prvi trokut terena:", "Oznacite drugi trokut terena:"))
+                peo.SetRejectMessage("Niste oznacili dobar objekat:" & vbCrLf)
+                peo.AddAllowedClass(GetType(Face), True)
+                Dim per As PromptEntityResult = edita.GetEntity(peo)
+                If per.Status <> PromptStatus.OK Then Exit Sub
+                plohe(k) = TRansACC.GetObject(per.ObjectId, OpenMode.ForWrite)
+                If plohe(k).Layer <> "CP_POSTOJECI_TEREN" And plohe(k).Layer <> "CP_UREDENI_TEREN" Then
+                    MsgBox("Oznaceni objekt nije trokut digitalnog modela terena!", , "ESScad - Upozorenje")
+                    Exit Sub
+                End If
+            Next
+            Dim a As Integer = kut_izvan(plohe(0), plohe(1))
+            Dim b As Integer = kut_izvan(plohe(1), plohe(0))
+            If a < 0 Or b < 0 Then
+                MsgBox("Oznaceni trokuti nemaju zajednicku stranicu!", , "ESScad - Upozorenje")
+                Exit Sub
+            End If
+            ' the quadrilateral A, S1, B, S2 around the common edge S1-S2: the faces become A-S1-B and A-B-S2
+            Dim tA As Point3d = plohe(0).GetVertexAt(a)
+            Dim tS1 As Point3d = plohe(0).GetVertexAt((a + 1) Mod 3)
+            Dim tS2 As Point3d = plohe(0).GetVertexAt((a + 2) Mod 3)
+            Dim tB As Point3d = plohe(1).GetVertexAt(b)
+            Dim kutovi()() As Point3d = {New Point3d() {tA, tS1, tB, tB}, New Point3d() {tA, tB, tS2, tS2}}
+            For k As Integer = 0 To 1
+                For i As Short = 0 To 3
+                    plohe(k).SetVertexAt(i, kutovi(k)(i))
+                Next
+            Next
+            TRansACC.Commit()
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The corner (0 to 2) of face f that is not a corner of face g while its other two are; -1 when the
+    ''' faces share no edge (or are one face).
+    ''' </summary>
+    Private Shared Function kut_izvan(ByVal f As Face, ByVal g As Face) As Integer
+        Dim kut As Integer = -1
+        Dim izvan As Integer = 0
+        For i As Short = 0 To 2
+            Dim na_drugoj As Boolean = False
+            For j As Short = 0 To 2
+                If f.GetVertexAt(i).Equals(g.GetVertexAt(j)) Then na_drugoj = True
+            Next
+            If Not na_drugoj Then
+                kut = i
+                izvan = izvan + 1
+            End If
+        Next
+        If izvan <> 1 Then Return -1
+        Return kut
+    End Function
 End Class

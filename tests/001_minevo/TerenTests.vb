@@ -87,6 +87,39 @@ Public Class TerenTests
         End Using
     End Sub
 
+    ' ESSKORIGIRAJTROKUT: the two terrain faces of a square, on its diagonal (0,0)-(10,10), turn onto
+    ' the other diagonal, corners at their heights, and the heights asked follow. A face off the
+    ' terrain's layers, and two faces without a common edge, are refused with a warning: nothing changes.
+    <Fact>
+    Public Sub TwoTerrainFacesTurnedOntoTheOtherDiagonal()
+        Dim put = Path.Combine(dir, "trokuti.txt")
+        File.WriteAllLines(put, {
+            "3DFACE layer=CP_UREDENI_TEREN v=0,0,100 v=10,0,101 v=10,10,105 v=10,10,105",
+            "3DFACE layer=CP_UREDENI_TEREN v=0,0,100 v=10,10,105 v=0,10,102 v=0,10,102",
+            "3DFACE layer=0 v=10,0,101 v=20,0,101 v=10,10,105 v=10,10,105",
+            "3DFACE layer=CP_UREDENI_TEREN v=20,20,100 v=30,20,101 v=30,30,102 v=30,30,102"})
+        HostProgram.Open(put)
+        HostProgram.Execute("CALL Module1.Pocetne_postavke")
+        Dim prije = HostProgram.DumpText()
+        Dim r = Plohe().Select(Function(p) p.Split(" "c)(0)).ToArray()
+        Dim poruke As New List(Of String)
+        For Each drugi In {r(2), r(3)}
+            FileDialogs.WhenShown(Function(f) f.GetType().Name = "MessageBoxForm",
+                Sub(f)
+                    poruke.Add(f.Text)
+                    f.Close()
+                End Sub)
+            Kanali.Pokreni("CALL Class_tri.korigiraj_trokut", r(0), drugi)
+        Next
+        Assert.Equal({"ESScad - Upozorenje", "ESScad - Upozorenje"}, poruke)
+        Assert.Equal(prije, HostProgram.DumpText())
+        Kanali.Pokreni("CALL Class_tri.korigiraj_trokut", r(0), r(1))
+        Assert.Equal({"layer=CP_UREDENI_TEREN color=256 v=10,0,101 v=10,10,105 v=0,10,102 v=0,10,102",
+                      "layer=CP_UREDENI_TEREN color=256 v=10,0,101 v=0,10,102 v=0,0,100 v=0,0,100"},
+                     Plohe().Take(2).Select(Function(p) p.Substring(p.IndexOf("layer="))))
+        Assert.Equal(103.6, Class_tri.visina_uredenog_terena_3d(New Point3d(8, 8, 0)), 9)
+    End Sub
+
     ' ESSsakrijdtm, ESSprikazidtm and ESSobrisidtm on both terrains. After the erase, with the terrain
     ' on, Form_Progress reads the terrain into memory again: no height is left.
     <Fact>
