@@ -33,9 +33,9 @@ Public Class TerenTests
                 Case "POINT" : redovi.AddRange(tocke.Select(Function(t) "POINT pos=" & t))
                 Case "TEXT" : redovi.AddRange(tocke.Select(Function(t) Regex.Replace(t, "^(.*),(.*),(.*)$", "TEXT layer=KOTE pos=$1,$2,0 text=$3 height=1 rot=0")))
                 Case "INSERT" : redovi.AddRange(tocke.Select(Function(t) "INSERT block=KOTA pos=" & t & " rot=0 scale=1"))
-                Case "PFACE" ' two triangles a cell, vertices numbered from 1 down the columns
+                Case "PFACE" ' a four-corner face in each of the first four cells, two triangles in the others, vertices numbered from 1 down the columns
                     redovi.Add("PFACE " & String.Join(" ", tocke.Select(Function(t) "v=" & t)) & " " & String.Join(" ",
-                        From i In {1, 2, 3, 5, 6, 7, 9, 10, 11} From f In {$"{i},{i + 4},{i + 5},0", $"{i},{i + 5},{i + 1},0"} Select "f=" & f))
+                        From i In {1, 2, 3, 5, 6, 7, 9, 10, 11} From f In If(i < 6, {$"{i},{i + 4},{i + 5},{i + 1}"}, {$"{i},{i + 4},{i + 5},0", $"{i},{i + 5},{i + 1},0"}) Select "f=" & f))
             End Select
         Next
         Dim put = Path.Combine(dir, String.Join("_", vrste) & ".txt")
@@ -54,9 +54,11 @@ Public Class TerenTests
     End Function
 
     ' Each command's triangulation: the 18 triangles of the grid on its layer (in its colour), each
-    ' corner at its point's height, and the height asked inside lying on the plane.
+    ' corner at its point's height, and the height asked inside (for a mesh, in a four-corner face's
+    ' second triangle) lying on the plane.
     <Theory>
     <InlineData("POINT", "ESSTriangulate_postojeci_teren", "CP_POSTOJECI_TEREN")>
+    <InlineData("POINT", "ESSTriangulate_uredeni_teren", "CP_UREDENI_TEREN")>
     <InlineData("TEXT", "ESSTriangulate_postojeci_teren_TEKST", "CP_POSTOJECI_TEREN")>
     <InlineData("TEXT", "ESSTriangulate_uredeni_teren_tekst", "CP_UREDENI_TEREN")>
     <InlineData("INSERT", "ESSTriangulate_postojeci_teren_blok", "CP_POSTOJECI_TEREN")>
@@ -83,6 +85,39 @@ Public Class TerenTests
             Dim sloj As LayerTableRecord = tr.GetObject(CType(tr.GetObject(db.LayerTableId, OpenMode.ForRead), LayerTable)(lejer), OpenMode.ForRead)
             Assert.Equal(If(uredeni, "yellow", "green"), sloj.Color.ColorNameForDisplay)
         End Using
+    End Sub
+
+    ' ESSKORIGIRAJTROKUT: the two terrain faces of a square, on its diagonal (0,0)-(10,10), turn onto
+    ' the other diagonal, corners at their heights, and the heights asked follow. A face off the
+    ' terrain's layers, and two faces without a common edge, are refused with a warning: nothing changes.
+    <Fact>
+    Public Sub TwoTerrainFacesTurnedOntoTheOtherDiagonal()
+        Dim put = Path.Combine(dir, "trokuti.txt")
+        File.WriteAllLines(put, {
+            "3DFACE layer=CP_UREDENI_TEREN v=0,0,100 v=10,0,101 v=10,10,105 v=10,10,105",
+            "3DFACE layer=CP_UREDENI_TEREN v=0,0,100 v=10,10,105 v=0,10,102 v=0,10,102",
+            "3DFACE layer=0 v=10,0,101 v=20,0,101 v=10,10,105 v=10,10,105",
+            "3DFACE layer=CP_UREDENI_TEREN v=20,20,100 v=30,20,101 v=30,30,102 v=30,30,102"})
+        HostProgram.Open(put)
+        HostProgram.Execute("CALL Module1.Pocetne_postavke")
+        Dim prije = HostProgram.DumpText()
+        Dim r = Plohe().Select(Function(p) p.Split(" "c)(0)).ToArray()
+        Dim poruke As New List(Of String)
+        For Each drugi In {r(2), r(3)}
+            FileDialogs.WhenShown(Function(f) f.GetType().Name = "MessageBoxForm",
+                Sub(f)
+                    poruke.Add(f.Text)
+                    f.Close()
+                End Sub)
+            Kanali.Pokreni("CALL Class_tri.korigiraj_trokut", r(0), drugi)
+        Next
+        Assert.Equal({"ESScad - Upozorenje", "ESScad - Upozorenje"}, poruke)
+        Assert.Equal(prije, HostProgram.DumpText())
+        Kanali.Pokreni("CALL Class_tri.korigiraj_trokut", r(0), r(1))
+        Assert.Equal({"layer=CP_UREDENI_TEREN color=256 v=10,0,101 v=10,10,105 v=0,10,102 v=0,10,102",
+                      "layer=CP_UREDENI_TEREN color=256 v=10,0,101 v=0,10,102 v=0,0,100 v=0,0,100"},
+                     Plohe().Take(2).Select(Function(p) p.Substring(p.IndexOf("layer="))))
+        Assert.Equal(103.6, Class_tri.visina_uredenog_terena_3d(New Point3d(8, 8, 0)), 9)
     End Sub
 
     ' ESSsakrijdtm, ESSprikazidtm and ESSobrisidtm on both terrains. After the erase, with the terrain
