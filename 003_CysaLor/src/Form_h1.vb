@@ -32,12 +32,13 @@ Public Class Form_h1
     ''' <summary>
     ''' Each pipe carries the flow of its own area and of every area upstream (column 9):
     ''' Q = i * sum(A * c), and with tip_proracuna 1 also times the delay coefficient
-    ''' psi = A^(-1/n) of the summed area (at most 1).
+    ''' psi = A^(-1/n) of the summed area (at most 1). The list runs from the outlet upstream, so
+    ''' the sums run from its last pipe to its first.
     ''' </summary>
     Protected Overridable Sub racunaj_protoke()
         Dim A As Double = 0
         Dim Ac As Double = 0
-        For Each red As DataGridViewRow In DataGridView1.Rows
+        For Each red As DataGridViewRow In DataGridView1.Rows.Cast(Of DataGridViewRow).Reverse()
             A += broj(red.Cells(7).Value)
             Ac += broj(red.Cells(7).Value) * broj(red.Cells(8).Value)
             Dim psi As Double = 1

@@ -447,7 +447,7 @@ Partial Module Module1_h
 
         'default vrijednost
 
-        broj_uvleka = "0ElneVo0"
+        broj_uvleka = "0ESScad0"
 
         ' Start a transaction
 

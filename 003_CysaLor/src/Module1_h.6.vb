@@ -43,7 +43,7 @@ Partial Module Module1_h
                 aTypes1.SetValue(New TypedValue(DxfCode.Start, "Circle,"), 0)
                 ' Only circles that carry XData under this application name are picked up, so each
                 ' one found is a channel marker.
-                aTypes1.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo_KANAL"), 1)
+                aTypes1.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad_KANAL"), 1)
                 Dim sfilt As New Autodesk.AutoCAD.EditorInput.SelectionFilter(aTypes1)
                 Dim Etan As Autodesk.AutoCAD.EditorInput.Editor = Core.Application.DocumentManager.MdiActiveDocument.Editor
                 ' SelectAll searches the whole drawing without prompting the user. Any status
@@ -60,7 +60,7 @@ Partial Module Module1_h
                         Dim broj_uno As Integer = 0
                         ' Under this marker the XData is the application name at index 0 followed
                         ' by the channel value. That is why index 1 is read below.
-                        Dim xdK As ResultBuffer = objekt.GetXDataForApplication("ElneVo_KANAL")
+                        Dim xdK As ResultBuffer = objekt.GetXDataForApplication("ESScad_KANAL")
                         If xdK Is Nothing Then
                             ' Disposing the transaction before it is committed rolls back every
                             ' settings record created earlier in this run. The lists keep whatever
@@ -98,8 +98,8 @@ Partial Module Module1_h
                                 '2. parametar samā vrijednost
                                 aTypes22.SetValue(New TypedValue(DxfCode.Start, "Circle,"), 0)
                                 ' Each channel has its own application name. Channel "3" looks for
-                                ' "ElneVo_KANAL_POSTAVKE_3".
-                                aTypes22.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo_KANAL_POSTAVKE_" & stringX), 1)
+                                ' "ESScad_KANAL_POSTAVKE_3".
+                                aTypes22.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad_KANAL_POSTAVKE_" & stringX), 1)
                                 Dim sfilt22 As New Autodesk.AutoCAD.EditorInput.SelectionFilter(aTypes22)
                                 Dim Etan22 As Autodesk.AutoCAD.EditorInput.Editor = Core.Application.DocumentManager.MdiActiveDocument.Editor
                                 Dim rez22 As Autodesk.AutoCAD.EditorInput.PromptSelectionResult = Etan22.SelectAll(sfilt22)
@@ -115,7 +115,7 @@ Partial Module Module1_h
                                         ' name, 1 the channel name, 2 the type, 3 the size. If
                                         ' several settings circles exist for one channel, the last
                                         ' one read sets the values.
-                                        Dim xdK22 As ResultBuffer = objekt22.GetXDataForApplication("ElneVo_KANAL_POSTAVKE_" & stringX)
+                                        Dim xdK22 As ResultBuffer = objekt22.GetXDataForApplication("ESScad_KANAL_POSTAVKE_" & stringX)
                                         If xdK22 Is Nothing Then
                                             acTrans.Dispose() : Exit Sub
                                         End If
@@ -152,10 +152,10 @@ Partial Module Module1_h
                                     ' The application name must be registered before XData under
                                     ' it can be attached to an entity. UpgradeOpen is needed
                                     ' because the table was opened for read.
-                                    If rat2.Has("ElneVo_KANAL_POSTAVKE_" & stringX) = False Then
+                                    If rat2.Has("ESScad_KANAL_POSTAVKE_" & stringX) = False Then
                                         rat2.UpgradeOpen()
                                         Dim ratr2 As New RegAppTableRecord
-                                        ratr2.Name = "ElneVo_KANAL_POSTAVKE_" & stringX
+                                        ratr2.Name = "ESScad_KANAL_POSTAVKE_" & stringX
                                         rat2.Add(ratr2)
                                         acTrans.AddNewlyCreatedDBObject(ratr2, True)
                                     End If
@@ -176,7 +176,7 @@ Partial Module Module1_h
 
                                     'ovo je xdata veža sve ostalo
                                     Dim acXdTypedValueList2(0 To 3) As TypedValue
-                                    acXdTypedValueList2.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo_KANAL_POSTAVKE_" & stringX), 0)
+                                    acXdTypedValueList2.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad_KANAL_POSTAVKE_" & stringX), 0)
 
                                     acXdTypedValueList2.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ime_kanala), 1)
                                     acXdTypedValueList2.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, vrsta_kanala_string), 2)
@@ -213,9 +213,9 @@ Partial Module Module1_h
                                     '1. parametar UDxf
                                     '2. parametar samā vrijednost
                                     aTypesT1.SetValue(New TypedValue(DxfCode.Start, "Circle,"), 0)
-                                    ' Checks whether any circle carries XData under "ElneVo_U"
+                                    ' Checks whether any circle carries XData under "ESScad_U"
                                     ' plus the channel number. If one does, broj is set to 1.
-                                    aTypesT1.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo_U" & stringX), 1)
+                                    aTypesT1.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad_U" & stringX), 1)
                                     Dim sfiltT1 As New Autodesk.AutoCAD.EditorInput.SelectionFilter(aTypesT1)
                                     Dim EtanT1 As Autodesk.AutoCAD.EditorInput.Editor = Core.Application.DocumentManager.MdiActiveDocument.Editor
                                     Dim rezT1 As Autodesk.AutoCAD.EditorInput.PromptSelectionResult = Etan.SelectAll(sfiltT1)
@@ -278,7 +278,7 @@ Partial Module Module1_h
                                 aTypes22.SetValue(New TypedValue(DxfCode.Start, "Circle,"), 0)
                                 ' The settings application name is built from the single channel
                                 ' number, not from the whole "2;5" value.
-                                aTypes22.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo_KANAL_POSTAVKE_" & kanali_niz(indeks_kanala)), 1)
+                                aTypes22.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad_KANAL_POSTAVKE_" & kanali_niz(indeks_kanala)), 1)
                                 Dim sfilt22 As New Autodesk.AutoCAD.EditorInput.SelectionFilter(aTypes22)
                                 Dim Etan22 As Autodesk.AutoCAD.EditorInput.Editor = Core.Application.DocumentManager.MdiActiveDocument.Editor
                                 Dim rez22 As Autodesk.AutoCAD.EditorInput.PromptSelectionResult = Etan22.SelectAll(sfilt22)
@@ -292,7 +292,7 @@ Partial Module Module1_h
                                         Dim broj_uno2 As Integer = 0
                                         ' The same index layout applies as for a single channel: 1
                                         ' name, 2 type, 3 size.
-                                        Dim xdK22 As ResultBuffer = objekt22.GetXDataForApplication("ElneVo_KANAL_POSTAVKE_" & kanali_niz(indeks_kanala))
+                                        Dim xdK22 As ResultBuffer = objekt22.GetXDataForApplication("ESScad_KANAL_POSTAVKE_" & kanali_niz(indeks_kanala))
                                         If xdK22 Is Nothing Then
                                             ' Disposing the transaction here also rolls back every
                                             ' settings record created earlier in this run.
@@ -326,10 +326,10 @@ Partial Module Module1_h
                                     Dim rat2 As RegAppTable = acTrans.GetObject(db.RegAppTableId, OpenMode.ForRead)
                                     ' The name is registered before the XData below uses it, just
                                     ' as in the single-channel branch.
-                                    If rat2.Has("ElneVo_KANAL_POSTAVKE_" & kanali_niz(indeks_kanala)) = False Then
+                                    If rat2.Has("ESScad_KANAL_POSTAVKE_" & kanali_niz(indeks_kanala)) = False Then
                                         rat2.UpgradeOpen()
                                         Dim ratr2 As New RegAppTableRecord
-                                        ratr2.Name = "ElneVo_KANAL_POSTAVKE_" & kanali_niz(indeks_kanala)
+                                        ratr2.Name = "ESScad_KANAL_POSTAVKE_" & kanali_niz(indeks_kanala)
                                         rat2.Add(ratr2)
                                         acTrans.AddNewlyCreatedDBObject(ratr2, True)
                                     End If
@@ -349,7 +349,7 @@ Partial Module Module1_h
 
                                     'ovo je xdata veža sve ostalo
                                     Dim acXdTypedValueList2(0 To 3) As TypedValue
-                                    acXdTypedValueList2.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo_KANAL_POSTAVKE_" & kanali_niz(indeks_kanala)), 0)
+                                    acXdTypedValueList2.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad_KANAL_POSTAVKE_" & kanali_niz(indeks_kanala)), 0)
 
                                     acXdTypedValueList2.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ime_kanala), 1)
                                     acXdTypedValueList2.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, vrsta_kanala_string), 2)
@@ -379,7 +379,7 @@ Partial Module Module1_h
                                     aTypesT1.SetValue(New TypedValue(DxfCode.Start, "Circle,"), 0)
                                     ' Same presence check as in the single-channel branch, using
                                     ' only this channel's number.
-                                    aTypesT1.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo_U" & kanali_niz(indeks_kanala)), 1)
+                                    aTypesT1.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad_U" & kanali_niz(indeks_kanala)), 1)
                                     Dim sfiltT1 As New Autodesk.AutoCAD.EditorInput.SelectionFilter(aTypesT1)
                                     Dim EtanT1 As Autodesk.AutoCAD.EditorInput.Editor = Core.Application.DocumentManager.MdiActiveDocument.Editor
                                     Dim rezT1 As Autodesk.AutoCAD.EditorInput.PromptSelectionResult = Etan.SelectAll(sfiltT1)

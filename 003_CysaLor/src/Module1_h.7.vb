@@ -28,7 +28,7 @@ Partial Module Module1_h
     End Function
 
     ''' <summary>
-    ''' Returns the name of manhole oib (slot 5 of its "ElneVo" XData, slot 2 "REVIZIJSKO OKNO"), or
+    ''' Returns the name of manhole oib (slot 5 of its "ESScad" XData, slot 2 "REVIZIJSKO OKNO"), or
     ''' oib itself when no such manhole is found. broj_s, the channel, does not change the name.
     ''' </summary>
     Public Function SAZNAJ_IME_RO_A(ByVal oib As String, ByVal broj_s As String) As String
@@ -51,7 +51,7 @@ Partial Module Module1_h
     End Function
 
     ''' <summary>
-    ''' The "ElneVo" XData strings of the entity of type vrsta ("Line," or "INSERT") whose slot 1 is
+    ''' The "ESScad" XData strings of the entity of type vrsta ("Line," or "INSERT") whose slot 1 is
     ''' oib; an empty array when there is none. The entity's id is returned in id.
     ''' </summary>
     Function xdata_objekta(ByVal oib As String, ByVal vrsta As String, Optional ByRef id As ObjectId = Nothing) As String()
@@ -59,11 +59,11 @@ Partial Module Module1_h
         Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
             Dim filtar(1) As TypedValue
             filtar.SetValue(New TypedValue(DxfCode.Start, vrsta), 0)
-            filtar.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo"), 1)
+            filtar.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad"), 1)
             Dim rez As PromptSelectionResult = doc.Editor.SelectAll(New SelectionFilter(filtar))
             If rez.Status = PromptStatus.OK Then
                 For Each eid As ObjectId In rez.Value.GetObjectIds()
-                    Dim podaci As String() = xdata_niz(tr.GetObject(eid, OpenMode.ForRead), "ElneVo")
+                    Dim podaci As String() = xdata_niz(tr.GetObject(eid, OpenMode.ForRead), "ESScad")
                     If podaci.Length > 1 AndAlso podaci(1) = oib Then id = eid : Return podaci
                 Next
             End If
@@ -168,8 +168,9 @@ Partial Module Module1_h
     End Function
 
     ''' <summary>
-    ''' Sizes the pipes of tablica from upstream down with the flows in column 9 [l/s]: with
-    ''' automatic sizing each gets dimenzioniraj_cijev's size, never smaller than the one upstream
+    ''' Sizes the pipes of tablica from upstream down (from its last row: the list runs from the
+    ''' outlet upstream) with the flows in column 9 [l/s]: with automatic sizing each gets
+    ''' dimenzioniraj_cijev's size, never smaller than the one upstream
     ''' (MINIMALNI_PROFIL_CIJEVI starts at MINIMALNI_PROFIL_CIJEVI_POCETNI and follows the chosen
     ''' sizes); otherwise the DN in column 10 stays. Columns 11 and 12 get fill and velocity, marked
     ''' "!" outside the limits. The size and its wall are written into the pipe's XData (slots 5
@@ -177,7 +178,7 @@ Partial Module Module1_h
     ''' </summary>
     Public Sub dimenzioniraj_kanal(ByVal tablica As DataGridView)
         MINIMALNI_PROFIL_CIJEVI = MINIMALNI_PROFIL_CIJEVI_POCETNI
-        For Each red As DataGridViewRow In tablica.Rows
+        For Each red As DataGridViewRow In tablica.Rows.Cast(Of DataGridViewRow).Reverse()
             If red.IsNewRow Then Continue For
             Dim oib As String = red.Cells(0).Value
             Dim materijal As String = red.Cells(3).Value
@@ -199,7 +200,7 @@ Partial Module Module1_h
     End Sub
 
     ''' <summary>
-    ''' Writes size profil and its wall thickness into pipe oib's "ElneVo" XData (slots 5 and 29)
+    ''' Writes size profil and its wall thickness into pipe oib's "ESScad" XData (slots 5 and 29)
     ''' and into the longitudinal profile of layer sloj.
     ''' </summary>
     Public Sub zapisi_profil_cijevi(ByVal oib As String, ByVal sloj As String, ByVal profil As String, ByVal dn_id As String, ByVal materijal As String)
@@ -214,7 +215,7 @@ Partial Module Module1_h
             Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
                 Dim cijev As Entity = tr.GetObject(id, OpenMode.ForWrite)
                 Dim vrijednosti(podaci.Length - 1) As TypedValue
-                vrijednosti(0) = New TypedValue(DxfCode.ExtendedDataRegAppName, "ElneVo")
+                vrijednosti(0) = New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad")
                 For i As Integer = 1 To podaci.Length - 1
                     vrijednosti(i) = New TypedValue(DxfCode.ExtendedDataAsciiString, podaci(i))
                 Next

@@ -14,8 +14,9 @@ Public Class Form_h1
     End Sub
 
     ''' <summary>
-    ''' Each pipe carries what its own stretch and everything upstream gives. Population: the
-    ''' whole H_BROJ_STANOVNIKA spread over the channel by pipe length, or H_GUSTOCA_ST per hectare.
+    ''' Each pipe carries what its own stretch and everything upstream gives (the list's later
+    ''' pipes: it runs from the outlet upstream). Population: the whole H_BROJ_STANOVNIKA spread
+    ''' over the channel by pipe length, or H_GUSTOCA_ST per hectare.
     ''' Q = P * specific consumption / 86400 * k + Qind * k_ind + foreign water, where k is
     ''' koeficijent_neravnomjernosti or, automatic, Harmon's 1 + 14 / (4 + sqrt(P / 1000)), and the
     ''' foreign water is a percentage of the mean waste water or a flow per hectare.
@@ -36,7 +37,7 @@ Public Class Form_h1
         Dim L As Double = 0
         Dim A As Double = 0
         Dim Qind As Double = 0
-        For Each red As DataGridViewRow In DataGridView1.Rows
+        For Each red As DataGridViewRow In DataGridView1.Rows.Cast(Of DataGridViewRow).Reverse()
             L += broj(red.Cells(5).Value)
             A += broj(red.Cells(7).Value)
             If Not mjesovita Then Qind += broj(red.Cells(8).Value)
