@@ -11,7 +11,8 @@ Imports Autodesk.AutoCAD.EditorInput
 Public Class Form_pos
     Private Sub Button1_Click(sender As System.Object, e As System.EventArgs) Handles Button1.Click
         ' Hides rather than closes. The instance stays alive with its control values, and none of
-        ' the shared settings are written on this path.
+        ' the hydraulic settings are written on this path; H_OB_SAN ends here too.
+        mjesovita = False
         Me.Hide()
     End Sub
 

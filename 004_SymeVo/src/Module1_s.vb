@@ -34,13 +34,14 @@ Public Class Naredbe_s
 
     ''' <summary>
     ''' Combined sewer (the palette's h_ob_san): CysaLor's step 1 stores the stormwater settings,
-    ''' then the sanitary steps size the channel with both flows (Form_h1).
+    ''' then the sanitary steps size the channel with both flows (Form_h1). Zatvori in step 1
+    ''' clears mjesovita and ends it there.
     ''' </summary>
     <CommandMethod("H_OB_SAN")>
     Public Shared Sub H_OB_SAN()
         mjesovita = True
         Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(frm_HP)
-        Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(frm_HS)
+        If mjesovita Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(frm_HS)
         mjesovita = False
     End Sub
 

@@ -66,4 +66,22 @@ Public Class SanitarnaTests
                                    End Sub, {"0.3", "0.4", "0.5"}, {"0.9", "0.7", "0.8"}, "H_OB_SAN")
         Assert.Equal({"138.35", "99.05", "58.25"}, redovi.Select(Function(r) r(0)))
     End Sub
+
+    ' Zatvori in the stormwater step 1 ends H_OB_SAN: the sanitary step 1 shows only when H_SAN
+    ' runs after it.
+    <Fact>
+    Public Sub ClosingTheStormwaterStepEndsTheCombinedSewer()
+        Dim prikazan = False
+        FileDialogs.WhenShown(Function(f) TypeOf f Is CysaLor.Form_pos, Sub(f) DirectCast(f, CysaLor.Form_pos).Button1.PerformClick())
+        FileDialogs.WhenShown(Function(f) TypeOf f Is Form_pos,
+            Sub(f)
+                prikazan = True
+                DirectCast(f, Form_pos).Button1.PerformClick()
+            End Sub)
+        HostProgram.Execute("H_OB_SAN")
+        Dim u_H_OB_SAN = prikazan
+        If Not prikazan Then HostProgram.Execute("H_SAN")
+        Assert.False(u_H_OB_SAN)
+        Assert.True(prikazan)
+    End Sub
 End Class
