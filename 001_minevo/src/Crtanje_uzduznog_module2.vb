@@ -583,7 +583,7 @@ Partial Module crtanje_uzduznog_module
                             PLOSNA_FI1 = 0
                             PLOSNA_FI2 = 0
                             ' Za okna donjega okna
-                            If cot < 2 Then
+                            If cot <= 2 Then
                                 If kut_beta = 90 Then
                                     ' Vertical walls: volume is plan area × depth. Example: 48.00
                                     ' × 1.50 = 72.00 m3.
@@ -669,9 +669,7 @@ Partial Module crtanje_uzduznog_module
                             End If
 
                             ' Depths over 2 m are split: the first 2 m go to cell 8 and the rest
-                            ' to cell 9. When cot is exactly 2, neither this branch nor the one
-                            ' above runs, so cells 8 and 9 stay empty and both PLOSNA values stay
-                            ' 0.
+                            ' to cell 9; a depth of exactly 2 is all in cell 8 (the branch above).
                             If cot > 2 Then
                                 Dim pl_Fi_Fi As Double
                                 pl_Fi_Fi = 0

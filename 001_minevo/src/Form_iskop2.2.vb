@@ -63,7 +63,7 @@ Partial Public Class Form_iskop2
                 Dim Ukupno_B As Double = 0
                 Dim Količina_nasipnog As Double = 0
 
-                If iiiii < 2 Then   ' <2m nema nasipne
+                If iiiii <= 2 Then   ' <=2m nema nasipne
 
                     ' Only an angle of exactly 90 takes the vertical-wall path; any other
                     ' value is treated as sloped.
@@ -168,8 +168,6 @@ Partial Public Class Form_iskop2
                 End If
 
 
-                ' A depth of exactly 2 satisfies neither this test nor the one above, so cells
-                ' 8 and 9 of that row are not written.
                 If iiiii > 2 Then
 
                     Dim oblaganja_stepenica_upola_zidovi As Double = 0

@@ -60,10 +60,8 @@ Partial Public Class Form_iskop2
             Dim volumen_iskopa As Double = 0
             Dim volumen_iskopa_bez_pro As Double = 0
             ' Column 8 takes the volume over the first 2 of duzina and column 9 the rest.
-            ' Shorter sections put everything in column 8 and 0 in column 9. When duzina is
-            ' exactly 2, neither this branch nor the one below runs, so columns 8 and 9 keep
-            ' what they held.
-            If duzina < 2 Then
+            ' Sections up to 2 put everything in column 8 and 0 in column 9.
+            If duzina <= 2 Then
                 ' A kut_beta of 90 takes the vertical-wall formulas. Any other value is used
                 ' as a slope angle in degrees.
                 If kut_beta = 90 Then

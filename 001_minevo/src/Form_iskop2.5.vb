@@ -66,7 +66,7 @@ Partial Class Form_iskop2
             Dim broj6 As Double = 0
 
             'pravokutna obloga
-            If broj3 < 2 Then
+            If broj3 <= 2 Then
                 ' Only exactly 90 takes the vertical-wall formulas. At 90 the sloped formulas
                 ' would give the same result, because tan 0 = 0.
                 If kut_beta = 90 Then
@@ -190,9 +190,7 @@ Partial Class Form_iskop2
             'povratna obloga
             If broj3 > 2 Then
                 ' A depth above 2 is split: cell 8 takes the first 2 of depth and cell 9 the rest.
-                ' Example: area 12 and depth 3.5 give 24 and 18. A depth of exactly 2 matches
-                ' neither this branch nor the one for depth below 2, so cells 8 and 9 keep their
-                ' earlier values.
+                ' Example: area 12 and depth 3.5 give 24 and 18.
                 Dim broj10 As Double = 0
                 If kut_beta = 90 Then
 

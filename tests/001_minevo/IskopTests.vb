@@ -86,6 +86,32 @@ Public Class IskopTests
         Assert.Contains(Kanali.Redovi(tablica, " TEXT "), Function(l) l.Contains("text=54 ") AndAlso l.Contains(",-8"))
     End Sub
 
+    ' RO1's terrain (fields 6 and 7) raised to 100.3: depths 2.4 and 1.6, mean exactly 2.00, all
+    ' of it up to 2 m: dig 45 x 2 = 90, backfill 90 - 24.75 - 4.5 = 60.75, carted away 29.25; RO1's
+    ' pit: (1 + 1)^2 x 2 - 0.9^2 x 2 = 6.38. The same when the report recomputes (RadioButton2).
+    <Fact>
+    Public Sub TrenchExactly2mDeepIsDug()
+        Dim pointer = Profil()
+        Dim okno = Module2.nadi_objekt_kanala(Kanali.Redovi(HostProgram.DumpText(), "1000=RO1 ").First().Split({"1000="}, StringSplitOptions.None)(1).Trim())
+        Using tr = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction()
+            For Each polje In {6, 7}
+                Module2.upisi_podatak(tr.GetObject(okno, Teigha.DatabaseServices.OpenMode.ForWrite), "ESScad", polje, "100.3")
+            Next
+            tr.Commit()
+        End Using
+        Dim ponovo As String()() = Nothing
+        Dim redovi = Iskop(pointer, Sub(f) Postavke(f, 90, True),
+            Sub(f)
+                f.RadioButton2.Checked = True
+                ponovo = Celije(f)
+                f.Close()
+            End Sub)
+        For Each r In {redovi, ponovo}
+            Assert.Equal({"2", "90", "60.75", "29.25"}, {r(1)(2), r(1)(8), r(1)(14), r(1)(16)})
+            Assert.Equal({"6.38", "6.38"}, {r(0)(8), r(0)(16)})
+        Next
+    End Sub
+
     ' Odustani leaves preskoci_naredbu at 1: the command ends without asking for a pointer.
     <Fact>
     Public Sub CancellingTheOptionsEndsTheCommand()
