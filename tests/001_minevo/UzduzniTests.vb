@@ -58,12 +58,25 @@ Public Class UzduzniTests
     End Sub
 
     ' Forma_spec1 answered with scale 1:2 and 0.3 m below the pipe; the profile is drawn again.
+    ' An empty scale is refused first: a warning, the form stays open, the profile as it was.
     <Fact>
     Public Sub ESSposprofRedrawsTheProfileWithTheFormsSettings()
-        Dim pointer = Ruka(Kanal1(), "block=ESSO_POINTER")
+        Dim prije = Kanal1()
+        Dim pointer = Ruka(prije, "block=ESSO_POINTER")
+        Dim naslov As String = Nothing
         FileDialogs.WhenShown(Function(f) TypeOf f Is Forma_spec1,
             Sub(f)
                 Assert.Equal("1", frm_spec1.TextBox1.Text)
+                FileDialogs.WhenShown(Function(p) p.GetType().Name = "MessageBoxForm",
+                    Sub(p)
+                        naslov = p.Text
+                        p.Close()
+                    End Sub)
+                frm_spec1.TextBox1.Text = ""
+                frm_spec1.Button1.PerformClick()
+                Assert.Equal("ESScad - Upozorenje", naslov)
+                Assert.True(frm_spec1.Visible)
+                Assert.Equal(prije, HostProgram.DumpText())
                 frm_spec1.TextBox1.Text = "2"
                 frm_spec1.TextBox2.Text = "0.3"
                 frm_spec1.Button1.PerformClick()
