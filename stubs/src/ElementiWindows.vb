@@ -39,8 +39,17 @@ Namespace Bricscad.Windows
             End Set
         End Property
 
-        ''' <summary>The palette's control fills the window.</summary>
+        ''' <summary>The palette's control fills the window. Mono scales the control's children with its
+        ''' font (AutoScaleMode Font) but not its maximum size, which then holds the control smaller than
+        ''' they need: the control and the window grow to hold them, with the margins of their left and top.</summary>
         Public Sub Add(name As String, control As System.Windows.Forms.Control)
+            Dim children = control.Controls.Cast(Of System.Windows.Forms.Control)()
+            If children.Any() Then
+                Dim fit As New System.Drawing.Size(Math.Max(control.Width, children.Max(Function(c) c.Right) + children.Min(Function(c) c.Left)),
+                                                   Math.Max(control.Height, children.Max(Function(c) c.Bottom) + children.Min(Function(c) c.Top)))
+                If Not control.MaximumSize.IsEmpty Then control.MaximumSize = fit
+                form.ClientSize = New System.Drawing.Size(Math.Max(form.ClientSize.Width, fit.Width), Math.Max(form.ClientSize.Height, fit.Height))
+            End If
             control.Dock = System.Windows.Forms.DockStyle.Fill
             form.Controls.Add(control)
         End Sub
