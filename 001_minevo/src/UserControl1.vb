@@ -38,9 +38,10 @@ Partial Public Class UserControl1
 
     ''' <summary>
     ''' Checked is not tested here, so this runs both when RadioButton1 becomes checked and when it
-    ''' is cleared. With this option only NumericUpDown3 can be edited.
+    ''' is cleared. With this option only NumericUpDown3 can be edited. RadioButton4 (Cvor, a round
+    ''' manhole as crtanje_kanala.vb reads it) takes the same.
     ''' </summary>
-    Private Sub RadioButton1_CheckedChanged(sender As Object, e As System.EventArgs) Handles RadioButton1.CheckedChanged
+    Private Sub RadioButton1_CheckedChanged(sender As Object, e As System.EventArgs) Handles RadioButton1.CheckedChanged, RadioButton4.CheckedChanged
         ' Focus goes back to the main CAD window so that typed input reaches the command line, not
         ' the radio button.
         SetFocus(Application.MainWindow.Handle)
@@ -93,7 +94,8 @@ Partial Public Class UserControl1
 
     End Sub
 
-    Private Sub UserControl1_MouseLeave(sender As Object, e As System.EventArgs) Handles Me.MouseLeave
+    ' CheckBox6 (Tekst), read nowhere, gives the focus back as the other options do.
+    Private Sub UserControl1_MouseLeave(sender As Object, e As System.EventArgs) Handles Me.MouseLeave, CheckBox6.CheckedChanged
         SetFocus(Application.MainWindow.Handle)
     End Sub
 
@@ -559,20 +561,20 @@ Partial Public Class UserControl1
     ''' buttons inside the group box would keep the first text written. Button49 and Button57 are
     ''' left as they are here.
     ''' </summary>
-    Private Sub GroupBox4_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles GroupBox4.MouseMove
+    Private Sub GroupBox4_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles GroupBox4.MouseMove, RadioButton4.MouseMove
         alat_int = 1
         Label1.Visible = False
     End Sub
 
 
-    Private Sub GroupBox1_Enter(sender As System.Object, e As System.EventArgs) Handles GroupBox1.Enter
+    Private Sub GroupBox1_Enter(sender As System.Object, e As System.EventArgs) Handles GroupBox1.Enter, GroupBox2.Enter, GroupBox3.Enter
 
     End Sub
 
     ''' <summary>
-    ''' Same latch reset as GroupBox4, for the buttons placed inside GroupBox1.
+    ''' Same latch reset as GroupBox4, for the buttons placed inside GroupBox1, 2, 3 and 8.
     ''' </summary>
-    Private Sub GroupBox1_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles GroupBox1.MouseMove
+    Private Sub GroupBox1_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles GroupBox1.MouseMove, GroupBox2.MouseMove, GroupBox3.MouseMove, GroupBox8.MouseMove
         alat_int = 1
         Label1.Visible = False
     End Sub
@@ -1317,6 +1319,11 @@ Partial Public Class UserControl1
             Button49.Visible = True
             Button57.Visible = True
         End If
+    End Sub
+
+    ' The list's menu acts on the picked channel: with no row picked it does not open.
+    Private Sub ContextMenuStrip1_Opening(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles ContextMenuStrip1.Opening
+        e.Cancel = ListView1.SelectedItems.Count = 0
     End Sub
 
     Private Sub IzradiKanalToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles IzradiKanalToolStripMenuItem.Click

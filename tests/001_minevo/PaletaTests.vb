@@ -30,6 +30,30 @@ Public Class PaletaTests
         Assert.Contains("1001=ESScad_KANAL_POSTAVKE_3 1000=Kanal_3", HostProgram.DumpText())
     End Sub
 
+    ' The list's menu acts on the picked channel: it opens on a picked row, and not once a refresh
+    ' has left no row picked.
+    <Fact>
+    Public Sub TheListsMenuOpensOnlyWithAPickedChannel()
+        HostProgram.Execute("ESScad")
+        mypalleteWD.ListView1.Items(0).Selected = True
+        mypalleteWD.ContextMenuStrip1.Show(mypalleteWD.ListView1, New Drawing.Point(5, 5))
+        Assert.True(mypalleteWD.ContextMenuStrip1.Visible)
+        mypalleteWD.ContextMenuStrip1.Close()
+        HostProgram.Execute("ESScad")
+        mypalleteWD.ContextMenuStrip1.Show(mypalleteWD.ListView1, New Drawing.Point(5, 5))
+        Assert.False(mypalleteWD.ContextMenuStrip1.Visible)
+    End Sub
+
+    ' Cvor (RadioButton4), a round manhole, leaves only NumericUpDown3 editable, as RadioButton1 does.
+    <Fact>
+    Public Sub CvorTakesTheRoundManholesSizes()
+        HostProgram.Execute("ESScad")
+        mypalleteWD.RadioButton2.Checked = True
+        mypalleteWD.RadioButton4.Checked = True
+        Assert.False(mypalleteWD.NumericUpDown4.Enabled)
+        mypalleteWD.RadioButton1.Checked = True
+    End Sub
+
     ' Vikona (Button72) hides the palette for part 005's; a palette command then does nothing.
     <Fact>
     Public Sub ButtonsRunTheirCommandsAndCommandsNeedThePalette()
