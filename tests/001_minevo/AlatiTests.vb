@@ -1,6 +1,4 @@
 Imports System.IO
-Imports System.Net
-Imports System.Net.Sockets
 Imports System.Windows.Forms
 Imports Bricscad.Host
 Imports minevo
@@ -109,7 +107,7 @@ Public Class AlatiTests
     Public Sub ESSregOMailsTheRequestToTheServerOfTheSettings()
         HostProgram.NewDocument()
         HostProgram.Execute("ESScad")
-        Using posluzitelj As New PostaServer
+        Using posluzitelj As New Servers.PostaServer
             SaveSetting("ESScad", "Registracija", "SMTP", "127.0.0.1")
             SaveSetting("ESScad", "Registracija", "SMTPport", posluzitelj.Port.ToString())
             SaveSetting("ESScad", "Registracija", "Adresa", "registracija@ess.example")
@@ -171,59 +169,4 @@ Public Class AlatiTests
         Assert.Single(Kanali.Redovi(crtez, "TEXT layer=ESS_KN color=256 pos=10.5,19.98,99.8 text=99.80 "))
         Assert.Contains("Uvezeno tocaka: 2", HostProgram.Output.ToString())
     End Sub
-
-    ' A stand-in mail server on this machine: it takes one client, answers each SMTP command, and
-    ' keeps what it received.
-    Private Class PostaServer
-        Implements IDisposable
-        Private ReadOnly slusac As New TcpListener(IPAddress.Loopback, 0)
-        Private ReadOnly nit As Threading.Thread
-        Private ReadOnly tekst As New Text.StringBuilder
-        Public ReadOnly Port As Integer
-
-        Public Sub New()
-            slusac.Start()
-            Port = CType(slusac.LocalEndpoint, IPEndPoint).Port
-            nit = New Threading.Thread(AddressOf Primi) With {.IsBackground = True}
-            nit.Start()
-        End Sub
-
-        Private Sub Primi()
-            Try
-                Using klijent = slusac.AcceptTcpClient()
-                    klijent.ReceiveTimeout = 10000
-                    Dim citac As New StreamReader(klijent.GetStream(), Text.Encoding.ASCII)
-                    Dim pisac As New StreamWriter(klijent.GetStream(), Text.Encoding.ASCII) With {.AutoFlush = True, .NewLine = vbCrLf}
-                    pisac.WriteLine("220 stand-in")
-                    Dim podaci = False
-                    Dim red = citac.ReadLine()
-                    While red IsNot Nothing
-                        tekst.AppendLine(red)
-                        If podaci Then
-                            If red = "." Then podaci = False : pisac.WriteLine("250 OK")
-                        ElseIf red.StartsWith("DATA") Then
-                            podaci = True : pisac.WriteLine("354 Go on")
-                        ElseIf red.StartsWith("QUIT") Then
-                            pisac.WriteLine("221 Bye")
-                            Exit While
-                        Else
-                            pisac.WriteLine("250 OK")
-                        End If
-                        red = citac.ReadLine()
-                    End While
-                End Using
-            Catch ex As Exception ' stopped, or the client went silent
-            End Try
-        End Sub
-
-        Public Function Primljeno() As String
-            nit.Join(10000)
-            Return tekst.ToString()
-        End Function
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            slusac.Stop()
-            nit.Join(10000)
-        End Sub
-    End Class
 End Class

@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Net
 Imports System.Text.RegularExpressions
 Imports Bricscad.ApplicationServices
 Imports Bricscad.Host
@@ -103,54 +102,6 @@ Public Class TerenTests
         Assert.Equal(0.0, Class_tri.visina_POSTOJECEG_terena_3d(New Point3d(7, 3, 0)))
     End Sub
 
-    ' A WMS server on 127.0.0.1 while a test runs, answering at most five requests: GetMap of its
-    ' layer "ortofoto" gets a PNG of the asked size, anything else a service exception (XML).
-    Private Class WmsServer
-        Implements IDisposable
-        Private ReadOnly slusac As New HttpListener
-        Public ReadOnly Adresa As String
-        Public ReadOnly Zahtjevi As New Concurrent.ConcurrentQueue(Of String)
-
-        Public Sub New()
-            Dim slobodan As New Sockets.TcpListener(IPAddress.Loopback, 0)
-            slobodan.Start()
-            Dim port = CType(slobodan.LocalEndpoint, IPEndPoint).Port
-            slobodan.Stop()
-            Adresa = "http://127.0.0.1:" & port & "/wms"
-            slusac.Prefixes.Add("http://127.0.0.1:" & port & "/")
-            slusac.Start()
-            slusac.BeginGetContext(AddressOf Odgovori, Nothing)
-        End Sub
-
-        Private Sub Odgovori(rezultat As IAsyncResult)
-            Dim zahtjev As HttpListenerContext
-            Try
-                zahtjev = slusac.EndGetContext(rezultat)
-            Catch ex As Exception
-                Return ' closed
-            End Try
-            Dim q = zahtjev.Request.QueryString
-            Zahtjevi.Enqueue(zahtjev.Request.Url.Query)
-            Dim podaci = Text.Encoding.UTF8.GetBytes("<ServiceExceptionReport><ServiceException code=""LayerNotDefined""/></ServiceExceptionReport>")
-            zahtjev.Response.ContentType = "application/vnd.ogc.se_xml"
-            If q("REQUEST") = "GetMap" AndAlso q("LAYERS") = "ortofoto" Then
-                Using slika As New Drawing.Bitmap(CInt(q("WIDTH")), CInt(q("HEIGHT"))), tok As New MemoryStream
-                    Drawing.Graphics.FromImage(slika).Clear(Drawing.Color.ForestGreen)
-                    slika.Save(tok, Drawing.Imaging.ImageFormat.Png)
-                    podaci = tok.ToArray()
-                End Using
-                zahtjev.Response.ContentType = "image/png"
-            End If
-            zahtjev.Response.OutputStream.Write(podaci, 0, podaci.Length)
-            zahtjev.Response.Close()
-            If Zahtjevi.Count < 5 Then slusac.BeginGetContext(AddressOf Odgovori, Nothing)
-        End Sub
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            slusac.Close()
-        End Sub
-    End Class
-
     ' Form_wms filled in and Ucitaj clicked, then the area's corners given (the second by the jig).
     Private Shared Sub Wms(adresa As String, sloj As String)
         HostProgram.Input.Enqueue("0,0")
@@ -172,7 +123,7 @@ Public Class TerenTests
     Public Sub WmsMapPutUnderTheGivenArea()
         Crtez("POINT")
         Dim naslov As String = Nothing
-        Using server As New WmsServer
+        Using server As New Servers.WmsServer
             Wms(server.Adresa, "ortofoto")
             Assert.Contains("REQUEST=GetMap&LAYERS=ortofoto&STYLES=&SRS=EPSG%3A3765&BBOX=0,0,40,20&WIDTH=200&HEIGHT=100&", server.Zahtjevi.Single())
             FileDialogs.WhenShown(Function(f) f.GetType().Name = "MessageBoxForm",
