@@ -66,4 +66,25 @@ Public Class PaletaTests
         HostProgram.Execute("ESScopy")
         Assert.Equal(prije, HostProgram.DumpText())
     End Sub
+
+    ' A licensed command from the palette: ESSkanal (Button1) finds no dongle and no licence
+    ' server here, shows its message and stops: no form, the drawing as it was (with the settings
+    ' that it writes first where the drawing has none).
+    <Fact>
+    Public Sub ALicensedCommandStopsAtItsLicenceMessage()
+        HostProgram.Execute("ESScad")
+        HostProgram.Execute("CALL Module1.PROVJERI_POSTAVKE_ESSCAD")
+        Dim prije = HostProgram.DumpText()
+        Dim naslov As String = Nothing
+        FileDialogs.WhenShown(Function(f) f.GetType().Name = "MessageBoxForm",
+            Sub(f)
+                naslov = f.Text
+                f.Close()
+            End Sub)
+        mypalleteWD.Button1.PerformClick()
+        HostProgram.Execute("")
+        Assert.Equal("ESScad - Upozorenje", naslov)
+        Assert.False(frm_kanal.Visible)
+        Assert.Equal(prije, HostProgram.DumpText())
+    End Sub
 End Class
