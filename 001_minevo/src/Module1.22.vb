@@ -10,8 +10,9 @@ Partial Module Module1
     ''' points; every object on the channel's list ("ESScad_KANAL" and the number) is copied by
     ''' the distance between them onto a new channel, numbered after the highest one in use. The
     ''' copies get new ids (the old id's letter, Timedate and their place in the
-    ''' list); manholes belong to the new channel only (field 22, and field 23 keeps the inflow
-    ''' level of the copied channel). The new channel gets its list and its palette marker.
+    ''' list); manholes and pipes belong to the new channel only (field 22; a manhole's field 23
+    ''' keeps the inflow level of the copied channel). The new channel gets its list and its
+    ''' palette marker.
     ''' </summary>
     Public Sub kopiranjekanala()
         Dim doc As Document = Application.DocumentManager.MdiActiveDocument
@@ -96,6 +97,7 @@ Partial Module Module1
                 tr.AddNewlyCreatedDBObject(kopija, True)
 
                 upisi_podatak(kopija, "ESScad", 1, novi_oibovi(i))
+                upisi_podatak(kopija, "ESScad", 22, novi_broj.ToString)
                 If podatak(2) = "REVIZIJSKO OKNO" Then
                     Dim kota_uljeva As String = podatak(23)
                     If InStr(1, podatak(23), ";") <> 0 Then
@@ -105,7 +107,6 @@ Partial Module Module1
                             If kanali(j) = broj_s And j <= UBound(kote) Then kota_uljeva = kote(j)
                         Next
                     End If
-                    upisi_podatak(kopija, "ESScad", 22, novi_broj.ToString)
                     upisi_podatak(kopija, "ESScad", 23, kota_uljeva)
                 End If
                 ' The copy leaves the old id's own data group and gets one under its new id.

@@ -38,6 +38,8 @@ Public Class KanalUredjivanjeTests
         crtez = Izvrsi("CALL Module1.kopiranjekanala", Handle(crtez, "LINE layer=ESS_KANAL_1 "), "0,0", "100,0")
         Assert.Equal(3, Kanali.Redovi(crtez, "layer=ESS_KANAL_3 ").Count(Function(l) l.Contains("REVIZIJSKO OKNO")))
         Assert.Equal(2, Kanali.Redovi(crtez, "LINE layer=ESS_KANAL_3 ").Count(Function(l) l.Contains("130,40,0")))
+        ' Its pipes too carry channel 3 (field 22).
+        Assert.All(Kanali.Redovi(crtez, "LINE layer=ESS_KANAL_3 "), Sub(l) Assert.Contains(" 1000=3 1000=# 1000=# 1000=# 1000=# 1000=# 1000=# 1000=", l))
         Assert.Single(Kanali.Redovi(crtez, "1001=ESScad_KANAL 1000=3"))
         ' The copied branch manhole belongs to channel 3 only.
         Assert.Contains("1000=3 1000=98.5 ", Kanali.Redovi(crtez, "pos=130,40,0 rot")(0))
