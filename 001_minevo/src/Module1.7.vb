@@ -853,7 +853,9 @@ Partial Module Module1
                             Dim dy2 As Double = ((blok_u.Position.Y - CDbl(pozicija_str(1))) * (1 / br_m)) ^ 2
                             Dim udaljenost As Double = Math.Sqrt(dx2 + dy2)
                             Dim udaljenost_r As Double = Math.Round(udaljenost, 2)
-                            Dim stacionaza As Double = CDbl(pozicija_str(2)) + udaljenost_r
+                            ' The previous shaft's chainage on this channel: a branch's first
+                            ' shaft, on the main channel too, counts 0 here.
+                            Dim stacionaza As Double = Module2.vrati_STACIONAZu_okna(oib_prije, blok_u.Layer) + udaljenost_r
                             ' The shaft's own chainage is written before the loop below,
                             ' because that loop starts from oib_okna and reads its stored
                             ' chainage. The block is erased only after the loop, so oib_okna

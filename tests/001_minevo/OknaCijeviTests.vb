@@ -74,6 +74,10 @@ Public Class OknaCijeviTests
         Assert.Empty(Kanali.Redovi(crtez, "pos=60,40,0"))
         Assert.Empty(Kanali.Redovi(crtez, "start=60,40,0"))
         Assert.Equal(3, Kanali.Redovi(crtez, "1001=ESScad_KANAL1 ")(0).Split(";"c).Length)
+        ' On a branch the manhole after the erased one counts from 0 at the junction (30,40).
+        crtez = Kanali.Crtaj("Treci", "30,40", "30,90", "60,140")
+        crtez = Kanali.Pokreni("CALL Module1.brisanje_okna", Kanali.Rucka(crtez, "pos=30,90,0", """REVIZIJSKO OKNO"""))
+        Assert.Single(Kanali.Redovi(crtez, "pos=60,140,0"), Function(l) l.Contains(" 1000=104.4 "))
     End Sub
 
     <Fact>
