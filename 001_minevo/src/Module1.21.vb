@@ -221,7 +221,7 @@ Partial Module Module1
     ''' from stacionaza: each pipe adds its plan length in metres, each manhole gets the sum in
     ''' field 8 and in its chainage text (promjena_TEKST_RO). When the objects pass from channel
     ''' broj_s_stari to broj_s, the pipes' field 22 and the manholes' entry in field 22 follow,
-    ''' and the manholes' texts go to the layers of channel broj_s.
+    ''' and the manholes' and pipes' texts go to the layers of channel broj_s.
     ''' </summary>
     Public Sub mjenjaj_podatke_stacionaze_i_tro_desnim_oibovima(ByVal stacionaza As String, ByVal oibovi As String, ByVal broj_s As String, ByVal broj_s_stari As String)
         Dim db As Database = Application.DocumentManager.MdiActiveDocument.Database
@@ -238,7 +238,10 @@ Partial Module Module1
                 If TypeOf ent Is Line Then
                     Dim cijev As Line = ent
                     s = s + Math.Round(Math.Sqrt((cijev.EndPoint.X - cijev.StartPoint.X) ^ 2 + (cijev.EndPoint.Y - cijev.StartPoint.Y) ^ 2) / br_m, 2)
-                    If broj_s <> broj_s_stari Then Module2.upisi_podatak(ent, "ESScad", 22, broj_s)
+                    If broj_s <> broj_s_stari Then
+                        Module2.upisi_podatak(ent, "ESScad", 22, broj_s)
+                        mjenjaj_lejer_tekst_ro1_rekonekt(oib, broj_s_stari, broj_s, "_T_CIJEVI")
+                    End If
                 Else
                     Module2.upisi_podatak(ent, "ESScad", 8, s.ToString)
                     If broj_s <> broj_s_stari Then
@@ -661,14 +664,14 @@ Partial Module Module1
 
     ''' <summary>
     ''' Moves manhole oib's KT/KN label ("TEKST RO1 …") from channel broj_s_stari's "_T_RO1"
-    ''' layer to channel broj_s's.
+    ''' layer to channel broj_s's; with nastavak "_T_CIJEVI", pipe oib's labels.
     ''' </summary>
-    Public Sub mjenjaj_lejer_tekst_ro1_rekonekt(ByVal oib As String, ByVal broj_s_stari As String, ByVal broj_s As String)
-        kreiraj_lejer("ESS_KANAL_" & broj_s & "_T_RO1")
+    Public Sub mjenjaj_lejer_tekst_ro1_rekonekt(ByVal oib As String, ByVal broj_s_stari As String, ByVal broj_s As String, Optional ByVal nastavak As String = "_T_RO1")
+        kreiraj_lejer("ESS_KANAL_" & broj_s & nastavak)
         Using tr As Transaction = Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction()
-            For Each id As ObjectId In selektiraj_sve(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad"), New TypedValue(DxfCode.LayerName, "ESS_KANAL_" & broj_s_stari & "_T_RO1"))
+            For Each id As ObjectId In selektiraj_sve(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad"), New TypedValue(DxfCode.LayerName, "ESS_KANAL_" & broj_s_stari & nastavak))
                 Dim ent As Entity = tr.GetObject(id, OpenMode.ForWrite)
-                If Module2.procitaj_xdata(ent, "ESScad")(1) = oib Then ent.Layer = "ESS_KANAL_" & broj_s & "_T_RO1"
+                If Module2.procitaj_xdata(ent, "ESScad")(1) = oib Then ent.Layer = "ESS_KANAL_" & broj_s & nastavak
             Next
             tr.Commit()
         End Using

@@ -99,6 +99,11 @@ Public Class OknaCijeviTests
         ' Channel 2's palette marker goes, channel 1's stays.
         Assert.Equal({"1001=ESScad_KANAL 1000=1"}, Kanali.Redovi(crtez, "1001=ESScad_KANAL 1000=").Select(Function(l) l.Substring(l.IndexOf("1001="))).ToArray())
         Assert.Single(Kanali.Redovi(crtez, "pos=30,80,0"), Function(l) l.Contains("1000=130 "))
+        ' A branch of two pipes joins channel 1 at (30,80): the pipe after the reconnected one
+        ' takes its labels along to channel 1's layers.
+        crtez = Kanali.Crtaj("Treci", "60,40", "90,40", "90,80")
+        crtez = Kanali.Pokreni("CALL Module1.rekonekt_okna", Kanali.Rucka(crtez, "start=90,40,0 end=60,40,0"), Kanali.Rucka(crtez, "pos=30,80,0", """REVIZIJSKO OKNO"""))
+        Assert.Empty(Kanali.Redovi(crtez, "ESS_KANAL_3"))
     End Sub
 
     <Fact>
