@@ -454,7 +454,8 @@ Partial Module Module1
     ''' Erases the invisible record circles left without a channel: the channel lists, settings,
     ''' profile and switched-off markers of a channel with nothing left on its layer
     ''' "ESS_KANAL_n", and takes such channels off the palette markers ("ESScad_KANAL";
-    ''' a marker left with none is erased). The palette list is filled again.
+    ''' a marker left with none is erased), and the pipe labels the edits hid. The palette list
+    ''' is filled again.
     ''' </summary>
     Public Sub brisanje_nevidljivih_objekata()
         Dim doc As Document = Application.DocumentManager.MdiActiveDocument
@@ -499,6 +500,14 @@ Partial Module Module1
                 tr.Commit()
             End Using
         End If
+        ' The pipe labels that the edits hide (brisanje_okna) go too.
+        Using tr As Transaction = db.TransactionManager.StartTransaction
+            For Each id As ObjectId In selektiraj_sve(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad"))
+                Dim ent As Entity = tr.GetObject(id, OpenMode.ForWrite)
+                If ent.Visible = False AndAlso procitaj_xdata(ent, "ESScad")(2) = "TEKST CIJEVI" Then ent.Erase()
+            Next
+            tr.Commit()
+        End Using
 
         ispuni_listview_kanalima()
     End Sub

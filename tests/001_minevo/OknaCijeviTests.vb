@@ -78,6 +78,10 @@ Public Class OknaCijeviTests
         crtez = Kanali.Crtaj("Treci", "30,40", "30,90", "60,140")
         crtez = Kanali.Pokreni("CALL Module1.brisanje_okna", Kanali.Rucka(crtez, "pos=30,90,0", """REVIZIJSKO OKNO"""))
         Assert.Single(Kanali.Redovi(crtez, "pos=60,140,0"), Function(l) l.Contains(" 1000=104.4 "))
+        ' ESSbrisokna's brisanje_nevidljivih_objekata then erases the labels it hid.
+        Assert.NotEmpty(Kanali.Redovi(crtez, "_T_CIJEVI color=256 visible=0 "))
+        crtez = Kanali.Pokreni("CALL Module1.brisanje_nevidljivih_objekata")
+        Assert.Empty(Kanali.Redovi(crtez, "_T_CIJEVI color=256 visible=0 "))
     End Sub
 
     <Fact>
