@@ -12,7 +12,8 @@ Partial Public Class Form1
     ''' manufacturer, material, DN, SN, type, slope, unit, wall and ID/OD. ESScijev1 goes on from
     ''' each end to the next until Esc. Spremi (ESSspec on a pipe): the pipe's record takes the
     ''' same values, the rest kept, its labels are drawn again and its profiles follow. The SN and
-    ''' type stay in G_PODATAK_4_CI and G_PODATAK_5_CI, the label choices go to the palette.
+    ''' type stay in G_PODATAK_4_CI and G_PODATAK_5_CI; when drawing, the label choices go to the
+    ''' palette.
     ''' </summary>
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
         If Not IsNumeric(ComboBox3.Text) Then
@@ -29,9 +30,11 @@ Partial Public Class Form1
         If RadioButton5.Checked = True Then refID = "OD"
         G_PODATAK_4_CI = NumericUpDown1.Value.ToString
         G_PODATAK_5_CI = tip
-        mypalleteWD.CheckBox3.Checked = CheckBox1.Checked
-        mypalleteWD.CheckBox4.Checked = CheckBox2.Checked
-        mypalleteWD.CheckBox5.Checked = CheckBox3.Checked
+        If b_crtanje_cijevi = True Then
+            mypalleteWD.CheckBox3.Checked = CheckBox1.Checked
+            mypalleteWD.CheckBox4.Checked = CheckBox2.Checked
+            mypalleteWD.CheckBox5.Checked = CheckBox3.Checked
+        End If
         Me.Hide()
 
         Dim doc As Document = Application.DocumentManager.MdiActiveDocument

@@ -79,6 +79,9 @@ Partial Public Class Form1
         End If
 
         If b_crtanje_cijevi = False Then
+            ' The pipe's DN/ID or DN/OD (field 30), before its type fills the catalogue lists.
+            If podatak30_c = "ID" Then RadioButton4.Checked = True
+            If podatak30_c = "OD" Then RadioButton5.Checked = True
 
             NumericUpDown2.Value = CDec(podatak8_c)
             NumericUpDown1.Value = CInt(podatak6_c)

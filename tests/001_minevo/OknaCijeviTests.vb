@@ -12,13 +12,20 @@ Public Class OknaCijeviTests
         Kanali.DvaKanala()
         b_crtanje_cijevi = True
         b_crtanje_cijevi_1 = True
+        ' Form1 is one for the session; from DN/ID (where an edit may leave it) it takes the
+        ' palette's DN/OD and its list.
+        frm_cijev.RadioButton4.Checked = True
         FileDialogs.WhenShown(Function(f) TypeOf f Is Form1, Sub(f) frm_cijev.Button1.PerformClick())
         Dim crtez = Kanali.Pokreni("SHOW Module1.frm_cijev", "100,0", "130,0", "130,20", "ESC")
         Dim cijev = Kanali.Rucka(crtez, "start=100,0,0 end=130,0,0", "1000=CIJEV")
         Assert.Contains("1000=""PE-HD KOR"" 1000=160 1000=8 1000=0 1000=1 1000=m 1000=#", Kanali.Redovi(crtez, cijev & " LINE")(0))
         Assert.Single(Kanali.Redovi(crtez, "start=130,0,0 end=130,20,0"))
 
-        ' Spremi (ESSspec on the pipe): the new DN goes into its record.
+        ' Spremi (ESSspec on the pipe): the new DN goes into its record; its DN/OD stays, though
+        ' the form was left at DN/ID (by an earlier edit), and so does the palette's "Ispisuj
+        ' profil cijevi", which the drawing's unticked box had unticked and the user ticked again.
+        frm_cijev.RadioButton4.Checked = True
+        mypalleteWD.CheckBox3.Checked = True
         FileDialogs.WhenShown(Function(f) TypeOf f Is Form1 AndAlso f.Text.StartsWith("Postavke"),
             Sub(f)
                 frm_cijev.ComboBox3.Text = "200"
@@ -26,8 +33,8 @@ Public Class OknaCijeviTests
             End Sub)
         crtez = Kanali.Pokreni("CALL Module1.Specifikacija", cijev)
         Assert.Contains("1000=CIJEV 1000=VARGON 1000=""PE-HD KOR"" 1000=200 ", Kanali.Redovi(crtez, cijev & " LINE")(0))
-        ' Form1's unticked "Ispisuj profil cijevi" unticked the palette's pipe labels; ticked again.
-        mypalleteWD.CheckBox3.Checked = True
+        Assert.Contains(" 1000=OD 1001=", Kanali.Redovi(crtez, cijev & " LINE")(0))
+        Assert.True(mypalleteWD.CheckBox3.Checked)
     End Sub
 
     <Fact>
