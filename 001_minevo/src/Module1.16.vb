@@ -159,6 +159,8 @@ Partial Module Module1
                 m_ObjectIdCollection = New ObjectIdCollection(ss.GetObjectIds)
 
                 For Each m_objid As ObjectId In m_ObjectIdCollection
+                    ' A pipe's label lines, selected too, are gone once that pipe was relabelled.
+                    If m_objid.IsErased Then Continue For
 
                     Dim dbobjsel As Teigha.DatabaseServices.Entity = CType(Trans.GetObject(m_objid, OpenMode.ForWrite), Teigha.DatabaseServices.Entity)
 

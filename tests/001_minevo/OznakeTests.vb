@@ -45,7 +45,8 @@ Public Class OznakeTests
         Assert.NotEqual(duljina, Kanali.Rucka(crtez, "text=L=30.00m "))
         Assert.Single(Kanali.Redovi(crtez, "text=L=30.00m "))
 
-        ' ESStekstoic2 on two pipes, with the palette's Tekst ticked and then not (labels erased).
+        ' ESStekstoic2 on two pipes, with the palette's Tekst ticked, then on ALL, label lines
+        ' selected too, with it not ticked (labels erased).
         Try
             mypalleteWD.CheckBox3.Checked = True
             crtez = Kanali.Pokreni("CALL Module1.tekst_vise_cijevi", Kanali.Rucka(crtez, "LINE layer=ESS_KANAL_1 ", "0,0,0") & " " & Kanali.Rucka(crtez, "LINE layer=ESS_KANAL_2 ", "30,80,0"))
@@ -53,8 +54,8 @@ Public Class OznakeTests
             Assert.Single(Kanali.Redovi(crtez, "text=L=40.00m "))
             Assert.Equal(3, Kanali.Redovi(crtez, "text=DN250 ").Length)
             mypalleteWD.CheckBox3.Checked = False
-            crtez = Kanali.Pokreni("CALL Module1.tekst_vise_cijevi", Kanali.Rucka(crtez, "LINE layer=ESS_KANAL_1 ", "0,0,0"))
-            Assert.Empty(Kanali.Redovi(crtez, "text=L=50.00m "))
+            crtez = Kanali.Pokreni("CALL Module1.tekst_vise_cijevi", "ALL")
+            Assert.Empty(Kanali.Redovi(crtez, "_T_CIJEVI"))
         Finally
             ' As ESScad set it, for the tests after this one.
             mypalleteWD.CheckBox3.Checked = True
