@@ -445,8 +445,9 @@ Partial Module Module1
     End Function
 
     ''' <summary>
-    ''' Opens the entity for write in its own transaction. When called inside another transaction it
-    ''' nests, so the change is saved only when the outer one also commits.
+    ''' Puts an ESS3d solid on layer strLejer with the ESScad record ("3D") by which the next ESS3d
+    ''' erases it. Opens the entity for write in its own transaction. When called inside another
+    ''' transaction it nests, so the change is saved only when the outer one also commits.
     ''' </summary>
     Public Sub izmjena_lejer_solida(object_id As ObjectId, strLejer As String)
         Dim acDoc As Bricscad.ApplicationServices.Document = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
@@ -461,6 +462,7 @@ Partial Module Module1
                 ent = acTrans.GetObject(object_id, OpenMode.ForWrite)
 
                 ent.Layer = strLejer
+                ent.XData = New ResultBuffer(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad"), New TypedValue(DxfCode.ExtendedDataAsciiString, "#"), New TypedValue(DxfCode.ExtendedDataAsciiString, "3D"))
                 acTrans.Commit()
                 acTrans.Dispose()
             End Using

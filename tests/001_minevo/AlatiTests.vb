@@ -49,6 +49,10 @@ Public Class AlatiTests
         Assert.Single(solidi, Function(s) s.Contains("radius=0.125 ") AndAlso s.Contains("path=60,40,98.92 path=30,40,98.62"))
         Assert.Single(solidi, Function(s) s.Contains("layer=ESS_KANAL_2 ") AndAlso s.Contains("path=30,80,99.02") AndAlso s.Contains("path=30,40,98.82"))
         Assert.Equal(4, solidi.Count(Function(s) s.Contains("radius=0.65 ")))
+        ' Run again, it erases the solids it made before.
+        HostProgram.Input.Enqueue("ALL")
+        HostProgram.Execute("ESS3d")
+        Assert.Equal(7, Kanali.Redovi(HostProgram.DumpText(), " 3DSOLID ").Length)
     End Sub
 
     ' ESSPOLY: the pipes as polylines tagged for the zones, as wide as the pipe's outside (DN 250 by
