@@ -12,13 +12,20 @@ Public Class OknaCijeviTests
         Kanali.DvaKanala()
         b_crtanje_cijevi = True
         b_crtanje_cijevi_1 = True
+        ' Form1 is one for the session; from DN/ID (where an edit may leave it) it takes the
+        ' palette's DN/OD and its list.
+        frm_cijev.RadioButton4.Checked = True
         FileDialogs.WhenShown(Function(f) TypeOf f Is Form1, Sub(f) frm_cijev.Button1.PerformClick())
         Dim crtez = Kanali.Pokreni("SHOW Module1.frm_cijev", "100,0", "130,0", "130,20", "ESC")
         Dim cijev = Kanali.Rucka(crtez, "start=100,0,0 end=130,0,0", "1000=CIJEV")
         Assert.Contains("1000=""PE-HD KOR"" 1000=160 1000=8 1000=0 1000=1 1000=m 1000=#", Kanali.Redovi(crtez, cijev & " LINE")(0))
         Assert.Single(Kanali.Redovi(crtez, "start=130,0,0 end=130,20,0"))
 
-        ' Spremi (ESSspec on the pipe): the new DN goes into its record.
+        ' Spremi (ESSspec on the pipe): the new DN goes into its record; its DN/OD stays, though
+        ' the form was left at DN/ID (by an earlier edit), and so does the palette's "Ispisuj
+        ' profil cijevi", which the drawing's unticked box had unticked and the user ticked again.
+        frm_cijev.RadioButton4.Checked = True
+        mypalleteWD.CheckBox3.Checked = True
         FileDialogs.WhenShown(Function(f) TypeOf f Is Form1 AndAlso f.Text.StartsWith("Postavke"),
             Sub(f)
                 frm_cijev.ComboBox3.Text = "200"
@@ -26,8 +33,8 @@ Public Class OknaCijeviTests
             End Sub)
         crtez = Kanali.Pokreni("CALL Module1.Specifikacija", cijev)
         Assert.Contains("1000=CIJEV 1000=VARGON 1000=""PE-HD KOR"" 1000=200 ", Kanali.Redovi(crtez, cijev & " LINE")(0))
-        ' Form1's unticked "Ispisuj profil cijevi" unticked the palette's pipe labels; ticked again.
-        mypalleteWD.CheckBox3.Checked = True
+        Assert.Contains(" 1000=OD 1001=", Kanali.Redovi(crtez, cijev & " LINE")(0))
+        Assert.True(mypalleteWD.CheckBox3.Checked)
     End Sub
 
     <Fact>
@@ -74,6 +81,14 @@ Public Class OknaCijeviTests
         Assert.Empty(Kanali.Redovi(crtez, "pos=60,40,0"))
         Assert.Empty(Kanali.Redovi(crtez, "start=60,40,0"))
         Assert.Equal(3, Kanali.Redovi(crtez, "1001=ESScad_KANAL1 ")(0).Split(";"c).Length)
+        ' On a branch the manhole after the erased one counts from 0 at the junction (30,40).
+        crtez = Kanali.Crtaj("Treci", "30,40", "30,90", "60,140")
+        crtez = Kanali.Pokreni("CALL Module1.brisanje_okna", Kanali.Rucka(crtez, "pos=30,90,0", """REVIZIJSKO OKNO"""))
+        Assert.Single(Kanali.Redovi(crtez, "pos=60,140,0"), Function(l) l.Contains(" 1000=104.4 "))
+        ' ESSbrisokna's brisanje_nevidljivih_objekata then erases the labels it hid.
+        Assert.NotEmpty(Kanali.Redovi(crtez, "_T_CIJEVI color=256 visible=0 "))
+        crtez = Kanali.Pokreni("CALL Module1.brisanje_nevidljivih_objekata")
+        Assert.Empty(Kanali.Redovi(crtez, "_T_CIJEVI color=256 visible=0 "))
     End Sub
 
     <Fact>
@@ -95,6 +110,11 @@ Public Class OknaCijeviTests
         ' Channel 2's palette marker goes, channel 1's stays.
         Assert.Equal({"1001=ESScad_KANAL 1000=1"}, Kanali.Redovi(crtez, "1001=ESScad_KANAL 1000=").Select(Function(l) l.Substring(l.IndexOf("1001="))).ToArray())
         Assert.Single(Kanali.Redovi(crtez, "pos=30,80,0"), Function(l) l.Contains("1000=130 "))
+        ' A branch of two pipes joins channel 1 at (30,80): the pipe after the reconnected one
+        ' takes its labels along to channel 1's layers.
+        crtez = Kanali.Crtaj("Treci", "60,40", "90,40", "90,80")
+        crtez = Kanali.Pokreni("CALL Module1.rekonekt_okna", Kanali.Rucka(crtez, "start=90,40,0 end=60,40,0"), Kanali.Rucka(crtez, "pos=30,80,0", """REVIZIJSKO OKNO"""))
+        Assert.Empty(Kanali.Redovi(crtez, "ESS_KANAL_3"))
     End Sub
 
     <Fact>
