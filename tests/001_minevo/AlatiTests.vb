@@ -22,17 +22,6 @@ Public Class AlatiTests
         HostProgram.Open(put)
     End Sub
 
-    ' Runs the action on the next message box and closes it; gives its title.
-    Private Shared Function Poruka() As Func(Of String)
-        Dim naslov As String = Nothing
-        FileDialogs.WhenShown(Function(f) f.GetType().Name = "MessageBoxForm",
-            Sub(f)
-                naslov = f.Text
-                f.Close()
-            End Sub)
-        Return Function() naslov
-    End Function
-
     ' ESS3d: a solid for each pipe and manhole, falling toward the outlet. A pipe starts at its
     ' upstream manhole's invert and ends at the inlet level its downstream manhole keeps for the
     ' pipe's channel: RO2 takes channel 1 at its invert 98.50, the branch with a drop at 98.70 (the
@@ -122,12 +111,12 @@ Public Class AlatiTests
                     Sub(f)
                         Dim forma = CType(f, Form_mail)
                         forma.TextBox1.Text = "Ivan Horvat"
-                        Dim upozorenje = Poruka()
+                        Dim upozorenje = Kanali.Poruka()
                         forma.Button1.PerformClick()
                         naslovi.Add(upozorenje())
                         forma.TextBox3.Text = "ivan@vodovod.example"
                         forma.TextBox5.Text = "Dva korisnika"
-                        Dim poslano = Poruka()
+                        Dim poslano = Kanali.Poruka()
                         forma.Button1.PerformClick()
                         naslovi.Add(poslano())
                     End Sub)
@@ -157,7 +146,7 @@ Public Class AlatiTests
                 Dim forma = CType(f, frm_import_kt)
                 For Each datoteka In {"", Path.Combine(dir, "nema.txt")}
                     forma.TextBox1.Text = datoteka
-                    Dim naslov = Poruka()
+                    Dim naslov = Kanali.Poruka()
                     forma.Button2.PerformClick()
                     naslovi.Add(naslov())
                 Next

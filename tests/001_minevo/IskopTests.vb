@@ -58,6 +58,19 @@ Public Class IskopTests
         f.Button1.PerformClick()
     End Sub
 
+    ' The report with walls at kut degrees and pits widened, and again after it recomputes from the
+    ' other depths (RadioButton2).
+    Private Shared Function IskopIPonovo(pointer As String, kut As Integer) As String()()()
+        Dim ponovo As String()() = Nothing
+        Dim redovi = Iskop(pointer, Sub(f) Postavke(f, kut, True),
+            Sub(f)
+                f.RadioButton2.Checked = True
+                ponovo = Celije(f)
+                f.Close()
+            End Sub)
+        Return {redovi, ponovo}
+    End Function
+
     ' Section RO1-RO2 by hand. Terrain 100 (field 7), inverts 98 and 98.5 (field 9), chainages 0
     ' and 50 (field 8), bedding 0.1 (the pointer's field 3), DN 250 OD with a 5 mm wall (0.005
     ' rounds to 0.00). Depths 100 - 98 + 0.1 = 2.1 and 100 - 98.5 + 0.1 = 1.6, mean 1.85; width
@@ -99,14 +112,7 @@ Public Class IskopTests
             Next
             tr.Commit()
         End Using
-        Dim ponovo As String()() = Nothing
-        Dim redovi = Iskop(pointer, Sub(f) Postavke(f, 90, True),
-            Sub(f)
-                f.RadioButton2.Checked = True
-                ponovo = Celije(f)
-                f.Close()
-            End Sub)
-        For Each r In {redovi, ponovo}
+        For Each r In IskopIPonovo(pointer, 90)
             Assert.Equal({"2", "90", "60.75", "29.25"}, {r(1)(2), r(1)(8), r(1)(14), r(1)(16)})
             Assert.Equal({"6.38", "6.38"}, {r(0)(8), r(0)(16)})
         Next
@@ -128,20 +134,14 @@ Public Class IskopTests
     <Fact>
     Public Sub SlopedTrenchWithPitsKeepsItsVolumesWhenRecomputed()
         Dim pointer = Profil()
-        Dim ponovo As String()() = Nothing
-        Dim redovi = Iskop(pointer, Sub(f) Postavke(f, 60, True),
-            Sub(f)
-                f.RadioButton2.Checked = True
-                ponovo = Celije(f)
-                f.Close()
-            End Sub)
-        For Each r In {redovi, ponovo}
+        Dim oba = IskopIPonovo(pointer, 60)
+        For Each r In oba
             Assert.Equal("RO3", r(4)(0))
             For Each okno In {0, 2, 4}
                 Assert.Equal(Math.Round(Val(r(okno)(8)) + Val(r(okno)(9)), 2), CDbl(r(okno)(16)))
             Next
             For Each dionica In {1, 3}
-                Assert.InRange(CDbl(r(dionica)(16)) - CDbl(redovi(dionica)(16)), -0.011, 0.011)
+                Assert.InRange(CDbl(r(dionica)(16)) - CDbl(oba(0)(dionica)(16)), -0.011, 0.011)
             Next
         Next
     End Sub

@@ -12,11 +12,6 @@ Imports Xunit
 ' ESSprovjera/1, the USERS commands ESSZOOMK/GASIK/PALIK/ZOOMU and ESSuvoz.
 Public Class KanalUredjivanjeTests
 
-    ' The handle of the first entity whose DUMP line carries the text.
-    Private Shared Function Handle(crtez As String, sadrzi As String) As String
-        Return Kanali.Redovi(crtez, sadrzi)(0).Split(" "c)(0)
-    End Function
-
     Private Shared Function Lejer(ime As String) As LayerTableRecord
         Dim db = CadApp.DocumentManager.MdiActiveDocument.Database
         Using tr = db.TransactionManager.StartTransaction()
@@ -24,18 +19,10 @@ Public Class KanalUredjivanjeTests
         End Using
     End Function
 
-    Private Shared Function Izvrsi(naredba As String, ParamArray odgovori As String()) As String
-        For Each o In odgovori
-            HostProgram.Input.Enqueue(o)
-        Next
-        HostProgram.Execute(naredba)
-        Return HostProgram.DumpText()
-    End Function
-
     <Fact>
     Public Sub ESScopyCopiesAChannelOntoANewOne()
         Dim crtez = Kanali.DvaKanala()
-        crtez = Izvrsi("CALL Module1.kopiranjekanala", Handle(crtez, "LINE layer=ESS_KANAL_1 "), "0,0", "100,0")
+        crtez = Kanali.Pokreni("CALL Module1.kopiranjekanala", Kanali.Rucka(crtez, "LINE layer=ESS_KANAL_1 "), "0,0", "100,0")
         Assert.Equal(3, Kanali.Redovi(crtez, "layer=ESS_KANAL_3 ").Count(Function(l) l.Contains("REVIZIJSKO OKNO")))
         Assert.Equal(2, Kanali.Redovi(crtez, "LINE layer=ESS_KANAL_3 ").Count(Function(l) l.Contains("130,40,0")))
         ' Its pipes too carry channel 3 (field 22).
@@ -49,8 +36,8 @@ Public Class KanalUredjivanjeTests
     <Fact>
     Public Sub ESSkanalbrisErasesTheChannelAndItsRecordsButNotTheSharedManhole()
         Dim crtez = Kanali.DvaKanala()
-        Izvrsi("CALL Module1.bris_kanal", Handle(crtez, "LINE layer=ESS_KANAL_2 "))
-        crtez = Izvrsi("CALL Module1.brisanje_nevidljivih_objekata")
+        Kanali.Pokreni("CALL Module1.bris_kanal", Kanali.Rucka(crtez, "LINE layer=ESS_KANAL_2 "))
+        crtez = Kanali.Pokreni("CALL Module1.brisanje_nevidljivih_objekata")
         Assert.Empty(Kanali.Redovi(crtez, "ESS_KANAL_2"))
         Assert.Empty(Kanali.Redovi(crtez, "KANAL2 "))
         Assert.Empty(Kanali.Redovi(crtez, "1001=ESScad_KANAL 1000=2"))
@@ -64,7 +51,7 @@ Public Class KanalUredjivanjeTests
         Dim lista = Kanali.Redovi(crtez, "1001=ESScad_KANAL1 ")(0)
         lista = lista.Substring(lista.LastIndexOf("=") + 1)
         FileDialogs.WhenShown(Function(f) TypeOf f Is Form_zakreni_kan, Sub(f) CType(f, Form_zakreni_kan).Button1.PerformClick())
-        crtez = Izvrsi("CALL Module1.zakreni_kanal", Handle(crtez, "LINE layer=ESS_KANAL_1 "))
+        crtez = Kanali.Pokreni("CALL Module1.zakreni_kanal", Kanali.Rucka(crtez, "LINE layer=ESS_KANAL_1 "))
         Assert.EndsWith("=" & String.Join(";", lista.Split(";"c).Reverse()), Kanali.Redovi(crtez, "1001=ESScad_KANAL1 ")(0))
         Assert.Single(Kanali.Redovi(crtez, "1001=ESScad_KANAL_POSTAVKE_1 1000=Glavni 1000=Mjesoviti 1000=1"))
         ' Chainage (field 8) now runs from the manhole at (60,40).
@@ -80,7 +67,7 @@ Public Class KanalUredjivanjeTests
                 CType(f, Bricscad.Windows.ColorDialog).Color = Teigha.Colors.Color.FromColorIndex(Teigha.Colors.ColorMethod.ByAci, 3)
                 f.DialogResult = DialogResult.OK
             End Sub)
-        Izvrsi("CALL Module1.mjenjaj_boju_kanala", Handle(crtez, "LINE layer=ESS_KANAL_2 "))
+        Kanali.Pokreni("CALL Module1.mjenjaj_boju_kanala", Kanali.Rucka(crtez, "LINE layer=ESS_KANAL_2 "))
         Assert.Equal("green", Lejer("ESS_KANAL_2").Color.ColorNameForDisplay)
         Assert.NotEqual("green", Lejer("ESS_KANAL_1").Color.ColorNameForDisplay)
 
@@ -89,7 +76,7 @@ Public Class KanalUredjivanjeTests
                 f.Controls.OfType(Of TextBox)().First().Text = "Sporedni B"
                 f.Controls.OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick()
             End Sub)
-        crtez = Izvrsi("CALL Module1.mjenjaj_opis_kanala", Handle(crtez, "LINE layer=ESS_KANAL_2 "))
+        crtez = Kanali.Pokreni("CALL Module1.mjenjaj_opis_kanala", Kanali.Rucka(crtez, "LINE layer=ESS_KANAL_2 "))
         Assert.Single(Kanali.Redovi(crtez, "1001=ESScad_KANAL_POSTAVKE_2 1000=""Sporedni B"""))
         Assert.Contains("2 Sporedni B", mypalleteWD.ListView1.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text & " " & i.SubItems(1).Text))
     End Sub
@@ -129,7 +116,7 @@ Public Class KanalUredjivanjeTests
                     zatvori()
                     CType(f, FIX).Button1.PerformClick()
                 End Sub)
-            crtez = Izvrsi("ESSfixkanal")
+            crtez = Kanali.Pokreni("ESSfixkanal")
             Assert.Equal(ispravna, Kanali.Redovi(crtez, "1001=ESScad_KANAL1 ")(0))
             Assert.Equal({"ESScad - Upozorenje", "Kanal 1", "ESScad"}, poruke)
             HostProgram.Execute("CALL Module2.provjera_kanala_ESS")
@@ -175,7 +162,7 @@ Public Class KanalUredjivanjeTests
 
         mypalleteWD.ListView1.Items(0).Selected = True
         mypalleteWD.PaligasiKanalToolStripMenuItem.PerformClick()
-        Dim crtez = Izvrsi("")
+        Dim crtez = Kanali.Pokreni("")
         Assert.True(Lejer("ESS_KANAL_1").IsOff)
         Assert.True(Lejer("ESS_KANAL_1_T_CIJEVI").IsOff)
         Assert.False(Lejer("ESS_KANAL_2").IsOff)
@@ -183,14 +170,14 @@ Public Class KanalUredjivanjeTests
 
         CadApp.SetSystemVariable("USERS1", "ESSCAD")
         CadApp.SetSystemVariable("USERS3", "1")
-        crtez = Izvrsi("ESSPALIK")
+        crtez = Kanali.Pokreni("ESSPALIK")
         Assert.False(Lejer("ESS_KANAL_1").IsOff)
         Assert.Empty(Kanali.Redovi(crtez, "ElneVo_UGASEN"))
 
         ' A channel with no objects: the view and the drawing stay as they are.
         CadApp.SetSystemVariable("USERS1", "ESSCAD")
         CadApp.SetSystemVariable("USERS3", "9")
-        Assert.Equal(crtez, Izvrsi("ESSGASIK"))
+        Assert.Equal(crtez, Kanali.Pokreni("ESSGASIK"))
         HostProgram.Execute("ESSZOOMU")
         Assert.Equal(New Teigha.Geometry.Point2d(30, 60), ed.GetCurrentView().CenterPoint)
     End Sub
@@ -206,7 +193,7 @@ Public Class KanalUredjivanjeTests
         Kanali.Crtaj("Stari", "500,0", "500,50")
         FileDialogs.WhenShown(Function(f) TypeOf f Is Forma_uvoz, Sub(f) CType(f, Forma_uvoz).Button2.PerformClick())
         FileDialogs.AnswerNext(put)
-        Dim crtez = Izvrsi("SHOW Forma_uvoz")
+        Dim crtez = Kanali.Pokreni("SHOW Forma_uvoz")
         Assert.DoesNotContain("1001", Kanali.Redovi(crtez, "LINE layer=ESS_KANAL_1 ").Single(Function(l) l.Contains("500,50,0")))
         Assert.DoesNotContain("pos=500,", crtez)
         Assert.Equal(Kanali.Redovi(izvor, "1001=").Length, Kanali.Redovi(crtez, "1001=").Length)

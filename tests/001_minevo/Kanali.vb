@@ -48,4 +48,15 @@ Public Module Kanali
         HostProgram.Execute(redovi(0))
         Return HostProgram.DumpText()
     End Function
+
+    ' Closes the next message box; gives its title.
+    Public Function Poruka() As Func(Of String)
+        Dim naslov As String = Nothing
+        FileDialogs.WhenShown(Function(f) f.GetType().Name = "MessageBoxForm",
+            Sub(f)
+                naslov = f.Text
+                f.Close()
+            End Sub)
+        Return Function() naslov
+    End Function
 End Module

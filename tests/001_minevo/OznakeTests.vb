@@ -108,8 +108,6 @@ Public Class OznakeTests
     <Fact>
     Public Sub ManholeTableFromTheDrawingOnePagePerEightRows()
         Kanali.DvaKanala()
-        ' The ids of a channel's objects are the time to the second and their place (Timedate).
-        Threading.Thread.Sleep(1000)
         Kanali.Crtaj("Treci", "100,0", "110,0", "120,0", "130,0", "140,0", "150,0")
         Dim redovi As String() = Nothing
         FileDialogs.WhenShown(Function(f) TypeOf f Is tablicaro1,

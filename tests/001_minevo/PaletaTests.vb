@@ -75,15 +75,10 @@ Public Class PaletaTests
         HostProgram.Execute("ESScad")
         HostProgram.Execute("CALL Module1.PROVJERI_POSTAVKE_ESSCAD")
         Dim prije = HostProgram.DumpText()
-        Dim naslov As String = Nothing
-        FileDialogs.WhenShown(Function(f) f.GetType().Name = "MessageBoxForm",
-            Sub(f)
-                naslov = f.Text
-                f.Close()
-            End Sub)
+        Dim naslov = Poruka()
         mypalleteWD.Button1.PerformClick()
         HostProgram.Execute("")
-        Assert.Equal("ESScad - Upozorenje", naslov)
+        Assert.Equal("ESScad - Upozorenje", naslov())
         Assert.False(frm_kanal.Visible)
         Assert.Equal(prije, HostProgram.DumpText())
     End Sub

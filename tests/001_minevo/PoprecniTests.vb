@@ -23,16 +23,11 @@ Public Class PoprecniTests
         HostProgram.Execute("SHOW Module1.frm_pop1")
     End Sub
 
-    ' The handle of the first DUMP line holding every given text.
-    Private Shared Function Rucka(ParamArray sadrzi As String()) As String
-        Return HostProgram.DumpText().Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).First(Function(l) sadrzi.All(Function(s) l.Contains(s))).Split(" "c)(0)
-    End Function
-
     ' ESSpop4's lines after its check: section 1 through channel 2's pipe (the zero station), channel
     ' 1's second pipe and the installations given.
     Private Shared Function Presjek(ParamArray instalacije As String()) As String
-        Dim sporedna = Rucka("LINE layer=ESS_KANAL_2 ", "1000=CIJEV")
-        For Each u In {"1", sporedna, String.Join(" ", {Rucka("LINE layer=ESS_KANAL_1 ", "1000=CIJEV", "60,40,0"), sporedna}.Concat(instalacije)), "20,70", "50,30", "100,0"}
+        Dim sporedna = Kanali.Rucka(HostProgram.DumpText(), "LINE layer=ESS_KANAL_2 ", "1000=CIJEV")
+        For Each u In {"1", sporedna, String.Join(" ", {Kanali.Rucka(HostProgram.DumpText(), "LINE layer=ESS_KANAL_1 ", "1000=CIJEV", "60,40,0"), sporedna}.Concat(instalacije)), "20,70", "50,30", "100,0"}
             HostProgram.Input.Enqueue(u)
         Next
         HostProgram.Execute("CALL Module1.Pocetne_postavke")
@@ -66,7 +61,7 @@ Public Class PoprecniTests
         Kanali.DvaKanala()
         Instalacija(0, "10,60", "50,70", "ESC")
         Instalacija(1, "30,30,98", "50,50,99")
-        Dim crtez = Presjek(Rucka("LWPOLYLINE", "CP_INST_"), Rucka(" LINE layer=CP_INST_"))
+        Dim crtez = Presjek(Kanali.Rucka(HostProgram.DumpText(), "LWPOLYLINE", "CP_INST_"), Kanali.Rucka(HostProgram.DumpText(), " LINE layer=CP_INST_"))
         Assert.Single(Kanali.Redovi(crtez, "text=""Poprecni presjek: 1-1"""))
         Assert.Equal(8, Kanali.Redovi(crtez, " color=50 ").Count(Function(l) l.Contains(" hmode=2 ")))
         Assert.Single(Kanali.Redovi(crtez, "block=ESSO_POINTER pos=96.0000"), Function(l) l.EndsWith("1001=ElneVo_POP_POINTER 1000=93 1000=1 1000=0 1000=POINTER 1000=93 1000=0"))
@@ -96,7 +91,7 @@ Public Class PoprecniTests
         ESS_3D_TEREN = 1
         spremi_postavke()
         HostProgram.Execute("SHOW Form_Progress")
-        Dim crtez = Presjek(Rucka("LWPOLYLINE", "CP_INST_"))
+        Dim crtez = Presjek(Kanali.Rucka(HostProgram.DumpText(), "LWPOLYLINE", "CP_INST_"))
         ESS_3D_TEREN = 0
         Dim teren = Assert.Single(Kanali.Redovi(crtez, "LWPOLYLINE layer=0 color=3 "))
         Assert.Equal(101, teren.Split({" v="}, StringSplitOptions.None).Length - 1)
@@ -112,9 +107,9 @@ Public Class PoprecniTests
     Public Sub CrossingsLabelledFromTheSectionsPointer()
         Kanali.DvaKanala()
         Instalacija(0, "10,60", "50,70", "ESC")
-        Presjek(Rucka("LWPOLYLINE", "CP_INST_"))
-        Dim pokazivac = Rucka("block=ESSO_POINTER")
-        For Each u In {Rucka("INSERT layer=ESS_KANAL_1 ", "pos=60,40,0"), pokazivac, "116.67,5.6667", "116.5,12", "137.5,7", "137.3,12", "ESC"}
+        Presjek(Kanali.Rucka(HostProgram.DumpText(), "LWPOLYLINE", "CP_INST_"))
+        Dim pokazivac = Kanali.Rucka(HostProgram.DumpText(), "block=ESSO_POINTER")
+        For Each u In {Kanali.Rucka(HostProgram.DumpText(), "INSERT layer=ESS_KANAL_1 ", "pos=60,40,0"), pokazivac, "116.67,5.6667", "116.5,12", "137.5,7", "137.3,12", "ESC"}
             HostProgram.Input.Enqueue(u)
         Next
         HostProgram.Execute("CALL Module2.pop5_sub")

@@ -19,20 +19,16 @@ Public Class UzduzniTests
         Return HostProgram.DumpText()
     End Function
 
-    Private Shared Function Ruka(crtez As String, ParamArray sadrzi As String()) As String
-        Return Kanali.Redovi(crtez, "").Single(Function(l) sadrzi.All(Function(s) l.Contains(s))).Split(" "c)(0)
-    End Function
-
     ' Channel 1's profile on the two-channel drawing; returns the drawing.
     Private Shared Function Kanal1() As String
         Dim crtez = Kanali.DvaKanala()
-        Return Profil(Ruka(crtez, "1000=CIJEV", "=60,40,0 "), "0,-50")
+        Return Profil(Kanali.Rucka(crtez, "1000=CIJEV", "=60,40,0 "), "0,-50")
     End Function
 
     ' The level marker (KN, KU, KD, KT) of manhole RO1/RO2/RO3 of channel 1.
     Private Shared Function Kota(crtez As String, okno As Integer, vrsta As String) As String
         Dim oib = Kanali.Redovi(crtez, "1000=RO" & okno & " ").First().Split({"1000="}, StringSplitOptions.None)(1).Trim()
-        Return Ruka(crtez, "1001=ESS_KANAL_1_P 1000=" & oib & " 1000=" & vrsta & " ", "INSERT")
+        Return Kanali.Rucka(crtez, "1001=ESS_KANAL_1_P 1000=" & oib & " 1000=" & vrsta & " ", "INSERT")
     End Function
 
     Private Shared Function Tekst(crtez As String, okno As Integer, oznaka As String) As String
@@ -62,7 +58,7 @@ Public Class UzduzniTests
     <Fact>
     Public Sub ESSposprofRedrawsTheProfileWithTheFormsSettings()
         Dim prije = Kanal1()
-        Dim pointer = Ruka(prije, "block=ESSO_POINTER")
+        Dim pointer = Kanali.Rucka(prije, "block=ESSO_POINTER")
         Dim naslov As String = Nothing
         FileDialogs.WhenShown(Function(f) TypeOf f Is Forma_spec1,
             Sub(f)
@@ -90,7 +86,7 @@ Public Class UzduzniTests
 
     <Fact>
     Public Sub ESSmicprofMovesTheProfileToThePointGiven()
-        Dim pointer = Ruka(Kanal1(), "block=ESSO_POINTER")
+        Dim pointer = Kanali.Rucka(Kanal1(), "block=ESSO_POINTER")
         HostProgram.Input.Enqueue(pointer)
         HostProgram.Input.Enqueue("100,-20")
         HostProgram.Execute("CALL crtanje_uzduznog_module.mic_uzduzni")
@@ -188,7 +184,7 @@ Public Class UzduzniTests
     <Fact>
     Public Sub ESSinstu1DrawsACrossingInstallationIntoTheProfile()
         Dim crtez = Kanal1()
-        HostProgram.Input.Enqueue(Ruka(crtez, "1000=CIJEV", "=60,40,0 "))
+        HostProgram.Input.Enqueue(Kanali.Rucka(crtez, "1000=CIJEV", "=60,40,0 "))
         HostProgram.Input.Enqueue("45,40")
         HostProgram.Execute("CALL crtanje_uzduznog_module.inst1_uzduzni")
         crtez = HostProgram.DumpText()
@@ -200,13 +196,10 @@ Public Class UzduzniTests
     <Fact>
     Public Sub ESSinstu2DrawsTwoCrossingPipesIntoEachOthersProfile()
         Kanal1()
-        ' Ids are made of the time to the second and a count: a third channel drawn within the
-        ' same second as the first would get the first one's ids.
-        Threading.Thread.Sleep(1000)
         Dim crtez = Kanali.Crtaj("Treci", "45,20", "45,60")
-        crtez = Profil(Ruka(crtez, "1000=CIJEV", "layer=ESS_KANAL_3 "), "0,-80")
-        HostProgram.Input.Enqueue(Ruka(crtez, "1000=CIJEV", "=60,40,0 "))
-        HostProgram.Input.Enqueue(Ruka(crtez, "1000=CIJEV", "layer=ESS_KANAL_3 "))
+        crtez = Profil(Kanali.Rucka(crtez, "1000=CIJEV", "layer=ESS_KANAL_3 "), "0,-80")
+        HostProgram.Input.Enqueue(Kanali.Rucka(crtez, "1000=CIJEV", "=60,40,0 "))
+        HostProgram.Input.Enqueue(Kanali.Rucka(crtez, "1000=CIJEV", "layer=ESS_KANAL_3 "))
         HostProgram.Input.Enqueue("45,40")
         HostProgram.Execute("CALL Module2.inst2_uzduzni")
         crtez = HostProgram.DumpText()
@@ -222,13 +215,13 @@ Public Class UzduzniTests
     <Fact>
     Public Sub PickingSomethingElseThanTheCommandAsksForChangesNothing()
         Dim crtez = Kanal1()
-        HostProgram.Input.Enqueue(Ruka(crtez, "1000=RO2 "))
+        HostProgram.Input.Enqueue(Kanali.Rucka(crtez, "1000=RO2 "))
         HostProgram.Execute("CALL crtanje_uzduznog_module.spec_uzduzni")
         HostProgram.Input.Enqueue(Kota(crtez, 1, "KD"))
         HostProgram.Execute("CALL crtanje_uzduznog_module.racunanje_kota")
         HostProgram.Input.Enqueue(Kota(crtez, 2, "KT"))
         HostProgram.Execute("CALL crtanje_uzduznog_module.micanje_kota")
-        HostProgram.Input.Enqueue(Ruka(crtez, "block=ESSO_POINTER"))
+        HostProgram.Input.Enqueue(Kanali.Rucka(crtez, "block=ESSO_POINTER"))
         HostProgram.Input.Enqueue("ESC")
         HostProgram.Execute("CALL crtanje_uzduznog_module.inst1_uzduzni")
         Assert.Equal(crtez, HostProgram.DumpText())
