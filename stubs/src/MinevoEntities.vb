@@ -53,6 +53,13 @@ Namespace Teigha.DatabaseServices
             Next
         End Sub
 
+        Friend Function Append(v As Vertex, keep As Action) As ObjectId
+            If Db Is Nothing Then Throw New Runtime.Exception("eNoDatabase")
+            Db.TransactionManager.Touch(Me)
+            keep()
+            Return Db.AddObject(v, ObjectId)
+        End Function
+
         Private Shared Function OnSegment(s As Double, segment As Integer, count As Integer, extend As Boolean) As Boolean
             Const eps = 0.000000001
             Return (s >= -eps OrElse (extend AndAlso segment = 0)) AndAlso (s <= 1 + eps OrElse (extend AndAlso segment = count - 1))
@@ -235,13 +242,6 @@ Namespace Teigha.DatabaseServices
             Return Append(faceRecord, Sub() Faces.Add(faceRecord))
         End Function
 
-        Private Function Append(v As Vertex, keep As Action) As ObjectId
-            If Db Is Nothing Then Throw New Runtime.Exception("eNoDatabase")
-            Db.TransactionManager.Touch(Me)
-            keep()
-            Return Db.AddObject(v, ObjectId)
-        End Function
-
         ''' <summary>One 3D face per face record, on the record's layer and colour, not in the drawing.</summary>
         Public Sub Explode(entitySet As DBObjectCollection)
             For Each r In Faces
@@ -290,10 +290,7 @@ Namespace Teigha.DatabaseServices
         Friend Vertices As New List(Of Point3d)
 
         Public Function AppendVertex(vertexToAppend As PolylineVertex3d) As ObjectId
-            If Db Is Nothing Then Throw New Runtime.Exception("eNoDatabase")
-            Db.TransactionManager.Touch(Me)
-            Vertices.Add(vertexToAppend.Point)
-            Return Db.AddObject(vertexToAppend, ObjectId)
+            Return Append(vertexToAppend, Sub() Vertices.Add(vertexToAppend.Point))
         End Function
 
         ''' <summary>Turns the polyline into the cubic B-spline whose control frame its vertices are: the
