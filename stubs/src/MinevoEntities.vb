@@ -254,9 +254,7 @@ Namespace Teigha.DatabaseServices
         End Sub
 
         Public Overrides Sub TransformBy(transform As Matrix3d)
-            For i = 0 To Points.Count - 1
-                Points(i) = transform.Apply(Points(i))
-            Next
+            Points = Points.Select(Function(p) transform.Apply(p)).ToList()
         End Sub
 
         Friend Overrides ReadOnly Property DxfName As String
@@ -320,9 +318,7 @@ Namespace Teigha.DatabaseServices
         End Function
 
         Public Overrides Sub TransformBy(transform As Matrix3d)
-            For i = 0 To Vertices.Count - 1
-                Vertices(i) = transform.Apply(Vertices(i))
-            Next
+            Vertices = Vertices.Select(Function(p) transform.Apply(p)).ToList()
         End Sub
 
         Friend Overrides ReadOnly Property DxfName As String
