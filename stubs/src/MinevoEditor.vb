@@ -33,33 +33,6 @@ Namespace Teigha.GraphicsInterface
 End Namespace
 
 #If ACAD Then
-Namespace Autodesk.AutoCAD.DatabaseServices
-#Else
-Namespace Teigha.DatabaseServices
-#End If
-
-    Public Structure SubentityId
-        Public ReadOnly Property Index As Long
-    End Structure
-
-    ''' <summary>The path to one picked entity of the model space (no nesting here: one id).</summary>
-    Partial Public Class FullSubentityPath
-        Private ReadOnly ids As ObjectId()
-
-        Friend Sub New(id As ObjectId)
-            ids = {id}
-        End Sub
-
-        Public Function GetObjectIds() As ObjectId()
-            Return CType(ids.Clone(), ObjectId())
-        End Function
-
-        Public ReadOnly Property SubentId As SubentityId
-    End Class
-
-End Namespace
-
-#If ACAD Then
 Namespace Autodesk.AutoCAD.EditorInput
 #Else
 Namespace Bricscad.EditorInput
@@ -165,6 +138,25 @@ Namespace Autodesk.AutoCAD.DatabaseServices
 #Else
 Namespace Teigha.DatabaseServices
 #End If
+
+    Public Structure SubentityId
+        Public ReadOnly Property Index As Long
+    End Structure
+
+    ''' <summary>The path to one picked entity of the model space (no nesting here: one id).</summary>
+    Partial Public Class FullSubentityPath
+        Private ReadOnly ids As ObjectId()
+
+        Friend Sub New(id As ObjectId)
+            ids = {id}
+        End Sub
+
+        Public Function GetObjectIds() As ObjectId()
+            Return CType(ids.Clone(), ObjectId())
+        End Function
+
+        Public ReadOnly Property SubentId As SubentityId
+    End Class
 
     ''' <summary>How far an entity lies from a point in plan (the pick box of the point monitor).</summary>
     Partial Public MustInherit Class Entity
