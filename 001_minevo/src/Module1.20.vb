@@ -131,23 +131,7 @@ Partial Module Module1
     ''' several joined by ';'), as the palette lists them.
     ''' </summary>
     Public Function provjera_kanala() As Integer
-        Dim kanali As New List(Of String)
-        Dim acDoc As Document = Application.DocumentManager.MdiActiveDocument
-        Dim filList(1) As TypedValue
-        filList(0) = New TypedValue(DxfCode.Start, "Circle,")
-        filList(1) = New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad_KANAL")
-        Dim acPSR As PromptSelectionResult = acDoc.Editor.SelectAll(New SelectionFilter(filList))
-        If acPSR.Status = PromptStatus.OK Then
-            Using acTrans As Transaction = acDoc.Database.TransactionManager.StartTransaction
-                For Each id As ObjectId In acPSR.Value.GetObjectIds()
-                    Dim v As TypedValue() = CType(acTrans.GetObject(id, OpenMode.ForRead), Entity).GetXDataForApplication("ESScad_KANAL").AsArray
-                    For Each broj As String In v(1).Value.ToString.Split(";"c)
-                        If broj <> "" And Not kanali.Contains(broj) Then kanali.Add(broj)
-                    Next
-                Next
-            End Using
-        End If
-        Return kanali.Count
+        Return brojevi_kanala().Count
     End Function
 
     ''' <summary>

@@ -19,16 +19,7 @@ Partial Module Module1
         Dim db As Database = doc.Database
         Dim ed As Editor = doc.Editor
 
-        Dim peo As New PromptEntityOptions(vbLf & "Oznacite objekt kanala koji zelite kopirati :")
-        Dim per As PromptEntityResult = ed.GetEntity(peo)
-        If per.Status <> PromptStatus.OK Then Exit Sub
-        Dim lejer As String = ""
-        Using tr As Transaction = db.TransactionManager.StartTransaction
-            Dim ent As Entity = tr.GetObject(per.ObjectId, OpenMode.ForRead)
-            Dim podatak() As String = procitaj_xdata(ent, "ESScad")
-            If podatak IsNot Nothing AndAlso (podatak(2) = "REVIZIJSKO OKNO" Or podatak(2) = "CIJEV") Then lejer = ent.Layer
-            tr.Commit()
-        End Using
+        Dim lejer As String = lejer_objekta_kanala(vbLf & "Oznacite objekt kanala koji zelite kopirati :")
         If lejer = "" Then Exit Sub
 
         Dim broj_s As String = Right(lejer, lejer.Length - 10)
@@ -45,23 +36,7 @@ Partial Module Module1
         If ppr2.Status <> PromptStatus.OK Then Exit Sub
         Dim pomak As Vector3d = ppr.Value.GetVectorTo(ppr2.Value)
 
-        ' The new channel takes the number after the highest one in use, on a channel layer
-        ' "ESS_KANAL_n" or a palette marker.
-        Dim novi_broj As Integer = 0
-        For Each broj As String In brojevi_kanala()
-            If IsNumeric(broj) AndAlso CInt(broj) > novi_broj Then novi_broj = CInt(broj)
-        Next
-        Using tr As Transaction = db.TransactionManager.StartTransaction
-            Dim lt As LayerTable = tr.GetObject(db.LayerTableId, OpenMode.ForRead)
-            For Each id As ObjectId In lt
-                Dim ltr As LayerTableRecord = tr.GetObject(id, OpenMode.ForRead)
-                If Left(ltr.Name, 10) = "ESS_KANAL_" AndAlso IsNumeric(Mid(ltr.Name, 11)) Then
-                    If CInt(Mid(ltr.Name, 11)) > novi_broj Then novi_broj = CInt(Mid(ltr.Name, 11))
-                End If
-            Next
-            tr.Commit()
-        End Using
-        novi_broj = novi_broj + 1
+        Dim novi_broj As String = nadi_broj_s2_i_napravi_krug_za_njega()
         Dim novi_lejer As String = "ESS_KANAL_" & novi_broj
         kreiraj_lejer(novi_lejer)
 
@@ -74,19 +49,12 @@ Partial Module Module1
         Using tr As Transaction = db.TransactionManager.StartTransaction
             Dim bt As BlockTable = tr.GetObject(db.BlockTableId, OpenMode.ForRead)
             Dim btr As BlockTableRecord = tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
-            Dim rat As RegAppTable = tr.GetObject(db.RegAppTableId, OpenMode.ForRead)
 
             For i = 0 To UBound(oibovi)
                 Dim id As ObjectId = nadi_objekt_kanala(oibovi(i))
                 If id = ObjectId.Null Then Continue For
 
-                If rat.Has(novi_oibovi(i)) = False Then
-                    rat.UpgradeOpen()
-                    Dim ratr As New RegAppTableRecord
-                    ratr.Name = novi_oibovi(i)
-                    rat.Add(ratr)
-                    tr.AddNewlyCreatedDBObject(ratr, True)
-                End If
+                registriraj_aplikaciju(tr, novi_oibovi(i))
 
                 Dim ent As Entity = tr.GetObject(id, OpenMode.ForRead)
                 Dim podatak() As String = procitaj_xdata(ent, "ESScad")
@@ -97,7 +65,7 @@ Partial Module Module1
                 tr.AddNewlyCreatedDBObject(kopija, True)
 
                 upisi_podatak(kopija, "ESScad", 1, novi_oibovi(i))
-                upisi_podatak(kopija, "ESScad", 22, novi_broj.ToString)
+                upisi_podatak(kopija, "ESScad", 22, novi_broj)
                 If podatak(2) = "REVIZIJSKO OKNO" Then
                     Dim kota_uljeva As String = podatak(23)
                     If InStr(1, podatak(23), ";") <> 0 Then
@@ -118,11 +86,9 @@ Partial Module Module1
                 novi(1) = New TypedValue(1000, novi_oibovi(i))
                 kopija.XData = New ResultBuffer(novi)
             Next
-
-            krug_s_podacima(tr, "ESScad_KANAL" & novi_broj, {String.Join(";", novi_oibovi)})
-            krug_s_podacima(tr, "ESScad_KANAL", {novi_broj.ToString})
             tr.Commit()
         End Using
+        promjeni_podatke_u_krugu_rekonekt(novi_broj, String.Join(";", novi_oibovi))
 
         ispuni_listview_kanalima()
     End Sub
@@ -317,16 +283,8 @@ Partial Module Module1
     End Sub
 
     Private Sub dodaj_tekst_ro1(ByVal tr As Transaction, ByVal btr As BlockTableRecord, ByVal ent As Entity, ByVal lejer As String, ByVal oib As String, ByVal oznaka As String)
-        Dim db As Database = Application.DocumentManager.MdiActiveDocument.Database
-        Dim rat As RegAppTable = tr.GetObject(db.RegAppTableId, OpenMode.ForRead)
-        If rat.Has("ESScad") = False Then
-            rat.UpgradeOpen()
-            Dim ratr As New RegAppTableRecord
-            ratr.Name = "ESScad"
-            rat.Add(ratr)
-            tr.AddNewlyCreatedDBObject(ratr, True)
-        End If
-        ent.SetDatabaseDefaults(db)
+        registriraj_aplikaciju(tr, "ESScad")
+        ent.SetDatabaseDefaults(Application.DocumentManager.MdiActiveDocument.Database)
         ent.Layer = lejer & "_T_RO1"
         btr.AppendEntity(ent)
         tr.AddNewlyCreatedDBObject(ent, True)
@@ -395,16 +353,7 @@ Partial Module Module1
         Dim db As Database = doc.Database
         Dim ed As Editor = doc.Editor
 
-        Dim peo As New PromptEntityOptions(vbLf & "Oznacite objekt kanala koji zelite obrisati :")
-        Dim per As PromptEntityResult = ed.GetEntity(peo)
-        If per.Status <> PromptStatus.OK Then Exit Sub
-        Dim lejer As String = ""
-        Using tr As Transaction = db.TransactionManager.StartTransaction
-            Dim ent As Entity = tr.GetObject(per.ObjectId, OpenMode.ForRead)
-            Dim podatak() As String = procitaj_xdata(ent, "ESScad")
-            If podatak IsNot Nothing AndAlso (podatak(2) = "REVIZIJSKO OKNO" Or podatak(2) = "CIJEV") Then lejer = ent.Layer
-            tr.Commit()
-        End Using
+        Dim lejer As String = lejer_objekta_kanala(vbLf & "Oznacite objekt kanala koji zelite obrisati :")
         If lejer = "" Then Exit Sub
         Dim broj_s As String = Right(lejer, lejer.Length - 10)
 
@@ -449,6 +398,23 @@ Partial Module Module1
             tr.Commit()
         End Using
     End Sub
+
+    ''' <summary>
+    ''' The layer of the manhole or pipe the user picks (prompt poruka); "" for any other pick.
+    ''' </summary>
+    Private Function lejer_objekta_kanala(ByVal poruka As String) As String
+        Dim doc As Document = Application.DocumentManager.MdiActiveDocument
+        Dim per As PromptEntityResult = doc.Editor.GetEntity(New PromptEntityOptions(poruka))
+        If per.Status <> PromptStatus.OK Then Return ""
+        Dim lejer As String = ""
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction
+            Dim ent As Entity = tr.GetObject(per.ObjectId, OpenMode.ForRead)
+            Dim podatak() As String = procitaj_xdata(ent, "ESScad")
+            If podatak IsNot Nothing AndAlso (podatak(2) = "REVIZIJSKO OKNO" Or podatak(2) = "CIJEV") Then lejer = ent.Layer
+            tr.Commit()
+        End Using
+        Return lejer
+    End Function
 
     ''' <summary>
     ''' Erases the invisible record circles left without a channel: the channel lists, settings,
@@ -678,16 +644,6 @@ Partial Module Module1
         frm_insro.NumericUpDown5.Value = CDec(tekst_u_broj(podatak(9)))
         Application.ShowModalDialog(frm_insro)
     End Sub
-
-    ''' <summary>
-    ''' A stored number with the current culture's decimal separator, as the readers of the
-    ''' records convert fields 2 to 30. Text without a separator is left as it is.
-    ''' </summary>
-    Private Function pretvori_separator(ByVal tekst As String) As String
-        Dim pom_decimalni As Double = 0.6
-        If Mid(pom_decimalni.ToString, 2, 1) = "." Then Return tekst.Replace(",", ".")
-        Return tekst.Replace(".", ",")
-    End Function
 
     ''' <summary>
     ''' ESSprovjera: checks the channel records. Each channel named on a palette marker

@@ -297,10 +297,17 @@ Partial Module Module2
     ''' separator (the 0.6 test the readers of the records use).
     ''' </summary>
     Public Function tekst_u_broj(ByVal tekst As String) As Double
+        Return CDbl(pretvori_separator(tekst))
+    End Function
+
+    ''' <summary>
+    ''' The text with the current culture's decimal separator in place of the other one.
+    ''' </summary>
+    Public Function pretvori_separator(ByVal tekst As String) As String
         Dim pom_decimalni As Double = 0.6
         If Mid(pom_decimalni.ToString, 2, 1) = "." Then tekst = tekst.Replace(",", ".")
         If Mid(pom_decimalni.ToString, 2, 1) = "," Then tekst = tekst.Replace(".", ",")
-        Return CDbl(tekst)
+        Return tekst
     End Function
 
 End Module
