@@ -21,14 +21,7 @@ Public Class ESSbim
     Private Shared Sub klasificiraj(ByVal id As ObjectId, ByVal tip_elementa As Integer, ByVal naziv As String, ByVal opis As String)
         Dim db As Database = Application.DocumentManager.MdiActiveDocument.Database
         Using tr As Transaction = db.TransactionManager.StartTransaction
-            Dim rat As RegAppTable = tr.GetObject(db.RegAppTableId, OpenMode.ForRead)
-            If rat.Has("ESSbim") = False Then
-                rat.UpgradeOpen()
-                Dim ratr As New RegAppTableRecord
-                ratr.Name = "ESSbim"
-                rat.Add(ratr)
-                tr.AddNewlyCreatedDBObject(ratr, True)
-            End If
+            registriraj_aplikaciju(tr, "ESSbim")
             Dim solid As Entity = tr.GetObject(id, OpenMode.ForWrite)
             Dim vrijednosti(3) As TypedValue
             vrijednosti(0) = New TypedValue(1001, "ESSbim")

@@ -77,15 +77,7 @@ Public Class Form_pop1
             End If
 
             If instalacija IsNot Nothing Then
-                Dim regapp As RegAppTable = tr.GetObject(db.RegAppTableId, OpenMode.ForRead)
-                If Not regapp.Has("ESScad_INSTALACIJE") Then
-                    regapp.UpgradeOpen()
-                    Dim regapp_rec As New RegAppTableRecord
-                    regapp_rec.Name = "ESScad_INSTALACIJE"
-                    regapp.Add(regapp_rec)
-                    tr.AddNewlyCreatedDBObject(regapp_rec, True)
-                End If
-
+                registriraj_aplikaciju(tr, "ESScad_INSTALACIJE")
                 instalacija.Layer = ime_lejera
                 If TypeOf instalacija Is Polyline Then CType(instalacija, Polyline).Elevation = -NumericUpDown1.Value / 100
                 If nova = True Then

@@ -72,28 +72,8 @@ Partial Module Module1
         Dim krugovi As ObjectId() = krugovi_postavki()
         Using acDocLck As DocumentLock = acDoc.LockDocument
             Using acTrans As Transaction = acCurDb.TransactionManager.StartTransaction
-                Dim acRegAppTbl As RegAppTable = acTrans.GetObject(acCurDb.RegAppTableId, OpenMode.ForRead)
-                If acRegAppTbl.Has("ESScad_POSTAVKE") = False Then
-                    acRegAppTbl.UpgradeOpen()
-                    Dim acRegAppTblRec As New RegAppTableRecord
-                    acRegAppTblRec.Name = "ESScad_POSTAVKE"
-                    acRegAppTbl.Add(acRegAppTblRec)
-                    acTrans.AddNewlyCreatedDBObject(acRegAppTblRec, True)
-                End If
-
-                If krugovi.Length = 0 Then
-                    Dim acBlkTbl As BlockTable = acTrans.GetObject(acCurDb.BlockTableId, OpenMode.ForRead)
-                    Dim CurSpace As BlockTableRecord = acTrans.GetObject(acBlkTbl(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
-                    Dim oCircle As New Circle
-                    oCircle.SetDatabaseDefaults(acCurDb)
-                    oCircle.Center = New Point3d(0, 0, 0)
-                    oCircle.Radius = 2
-                    oCircle.Visible = False
-                    oCircle.Layer = "0"
-                    CurSpace.AppendEntity(oCircle)
-                    acTrans.AddNewlyCreatedDBObject(oCircle, True)
-                    krugovi = New ObjectId() {oCircle.ObjectId}
-                End If
+                registriraj_aplikaciju(acTrans, "ESScad_POSTAVKE")
+                If krugovi.Length = 0 Then krugovi = New ObjectId() {Module2.nevidljivi_krug(acTrans, "0").ObjectId}
 
                 For Each id As ObjectId In krugovi
                     CType(acTrans.GetObject(id, OpenMode.ForWrite), Entity).XData = New ResultBuffer(

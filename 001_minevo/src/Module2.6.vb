@@ -244,27 +244,9 @@ Partial Module Module2
     ''' application name is registered first.
     ''' </summary>
     Public Sub krug_s_podacima(ByVal Tr_ As Transaction, ByVal app As String, ByVal vrijednosti() As String)
-        Dim mydb As Database = Application.DocumentManager.MdiActiveDocument.Database
-        Dim acRegAppTbl As RegAppTable = Tr_.GetObject(mydb.RegAppTableId, OpenMode.ForRead)
-        If acRegAppTbl.Has(app) = False Then
-            acRegAppTbl.UpgradeOpen()
-            Dim acRegAppTblRec As New RegAppTableRecord
-            acRegAppTblRec.Name = app
-            acRegAppTbl.Add(acRegAppTblRec)
-            Tr_.AddNewlyCreatedDBObject(acRegAppTblRec, True)
-        End If
-
+        registriraj_aplikaciju(Tr_, app)
         kreiraj_lejer("ESS_RO")
-        Dim acBlkTbl As BlockTable = Tr_.GetObject(mydb.BlockTableId, OpenMode.ForRead)
-        Dim CurSpace As BlockTableRecord = Tr_.GetObject(acBlkTbl(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
-        Dim oCircle As New Circle
-        oCircle.SetDatabaseDefaults(mydb)
-        oCircle.Center = New Point3d(0, 0, 0)
-        oCircle.Radius = 2
-        oCircle.Visible = False
-        oCircle.Layer = "ESS_RO"
-        CurSpace.AppendEntity(oCircle)
-        Tr_.AddNewlyCreatedDBObject(oCircle, True)
+        Dim oCircle As Circle = nevidljivi_krug(Tr_, "ESS_RO")
 
         Dim typedValue1(vrijednosti.Length) As TypedValue
         typedValue1.SetValue(New TypedValue(1001, app), 0)
@@ -273,6 +255,25 @@ Partial Module Module2
         Next
         oCircle.XData = New ResultBuffer(typedValue1)
     End Sub
+
+    ''' <summary>
+    ''' An invisible circle (0,0, radius 2) added to model space on layer lejer, the carrier of a
+    ''' record circle's data.
+    ''' </summary>
+    Public Function nevidljivi_krug(ByVal Tr_ As Transaction, ByVal lejer As String) As Circle
+        Dim mydb As Database = Application.DocumentManager.MdiActiveDocument.Database
+        Dim acBlkTbl As BlockTable = Tr_.GetObject(mydb.BlockTableId, OpenMode.ForRead)
+        Dim CurSpace As BlockTableRecord = Tr_.GetObject(acBlkTbl(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
+        Dim oCircle As New Circle
+        oCircle.SetDatabaseDefaults(mydb)
+        oCircle.Center = New Point3d(0, 0, 0)
+        oCircle.Radius = 2
+        oCircle.Visible = False
+        oCircle.Layer = lejer
+        CurSpace.AppendEntity(oCircle)
+        Tr_.AddNewlyCreatedDBObject(oCircle, True)
+        Return oCircle
+    End Function
 
     ''' <summary>
     ''' Writes vrijednost into field indeks of the entity's data under app (index 0 is the

@@ -206,16 +206,8 @@ Public Class kanal
         Dim oib As String = podatak(1)
         Dim db As Database = Application.DocumentManager.MdiActiveDocument.Database
         Using tr As Transaction = db.TransactionManager.StartTransaction()
-            Dim rat As RegAppTable = tr.GetObject(db.RegAppTableId, OpenMode.ForRead)
-            For Each app As String In {"ESScad", oib}
-                If Not rat.Has(app) Then
-                    rat.UpgradeOpen()
-                    Dim ratr As New RegAppTableRecord
-                    ratr.Name = app
-                    rat.Add(ratr)
-                    tr.AddNewlyCreatedDBObject(ratr, True)
-                End If
-            Next
+            registriraj_aplikaciju(tr, "ESScad")
+            registriraj_aplikaciju(tr, oib)
             Dim bt As BlockTable = tr.GetObject(db.BlockTableId, OpenMode.ForRead)
             Dim ms As BlockTableRecord = tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
             Dim cijev As New Line(tocka_p, tocka_k)
