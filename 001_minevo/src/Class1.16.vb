@@ -303,11 +303,7 @@ Public Class AU_DrawJig
     End Function
 
     Protected Overrides Function Sampler(prompts As JigPrompts) As SamplerStatus
-        Dim res As PromptPointResult = prompts.AcquirePoint(New JigPromptPointOptions("Nova pozicija :"))
-        If res.Value.IsEqualTo(BasePt, New Tolerance(0.01, 0.01)) Then Return SamplerStatus.NoChange
-        BasePt = res.Value
-        vrati_tocku_move = BasePt
-        Return SamplerStatus.OK
+        Return tocka_jiga(prompts, "Nova pozicija :", BasePt, vrati_tocku_move)
     End Function
 
     Protected Overrides Function WorldDraw(draw As WorldDraw) As Boolean
@@ -545,11 +541,7 @@ Public Class ISkop_DrawJig
     End Function
 
     Protected Overrides Function Sampler(prompts As JigPrompts) As SamplerStatus
-        Dim res As PromptPointResult = prompts.AcquirePoint(New JigPromptPointOptions("Tocka ubacaja :"))
-        If res.Value.IsEqualTo(BasePt, New Tolerance(0.01, 0.01)) Then Return SamplerStatus.NoChange
-        BasePt = res.Value
-        VRATI_TOCKU_ISKOPA = BasePt
-        Return SamplerStatus.OK
+        Return tocka_jiga(prompts, "Tocka ubacaja :", BasePt, VRATI_TOCKU_ISKOPA)
     End Function
 
     Protected Overrides Function WorldDraw(draw As WorldDraw) As Boolean
@@ -610,11 +602,7 @@ Public Class Tablica_ro_DrawJig
     End Function
 
     Protected Overrides Function Sampler(prompts As JigPrompts) As SamplerStatus
-        Dim res As PromptPointResult = prompts.AcquirePoint(New JigPromptPointOptions("Tocka ubacaja :"))
-        If res.Value.IsEqualTo(BasePt, New Tolerance(0.01, 0.01)) Then Return SamplerStatus.NoChange
-        BasePt = res.Value
-        VRATI_TOCKU_ISKOPA = BasePt
-        Return SamplerStatus.OK
+        Return tocka_jiga(prompts, "Tocka ubacaja :", BasePt, VRATI_TOCKU_ISKOPA)
     End Function
 
     Protected Overrides Function WorldDraw(draw As WorldDraw) As Boolean

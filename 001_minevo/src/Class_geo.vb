@@ -27,11 +27,7 @@ Partial Public Class Class_geo
     End Function
 
     Protected Overrides Function Sampler(prompts As JigPrompts) As SamplerStatus
-        Dim res As PromptPointResult = prompts.AcquirePoint(New JigPromptPointOptions("Druga tocka :"))
-        If res.Value.IsEqualTo(BasePt, New Tolerance(0.01, 0.01)) Then Return SamplerStatus.NoChange
-        BasePt = res.Value
-        vrati_tocku_kvadrat = BasePt
-        Return SamplerStatus.OK
+        Return tocka_jiga(prompts, "Druga tocka :", BasePt, vrati_tocku_kvadrat)
     End Function
 
     Protected Overrides Function WorldDraw(ByVal draw As WorldDraw) As Boolean 

@@ -685,6 +685,18 @@ Partial Module Module1
         Return rez.Value.GetObjectIds()
     End Function
 
+    ''' <summary>
+    ''' A jig's Sampler for a point: the point given at prompt poruka becomes BasePt and tocka;
+    ''' one less than 0.01 from BasePt is no change.
+    ''' </summary>
+    Friend Function tocka_jiga(ByVal prompts As JigPrompts, ByVal poruka As String, ByRef BasePt As Point3d, ByRef tocka As Point3d) As SamplerStatus
+        Dim res As PromptPointResult = prompts.AcquirePoint(New JigPromptPointOptions(poruka))
+        If res.Value.IsEqualTo(BasePt, New Tolerance(0.01, 0.01)) Then Return SamplerStatus.NoChange
+        BasePt = res.Value
+        tocka = BasePt
+        Return SamplerStatus.OK
+    End Function
+
     Friend Sub registriraj_aplikaciju(ByVal tr As Transaction, ByVal ime As String)
         Dim rat As RegAppTable = tr.GetObject(Application.DocumentManager.MdiActiveDocument.Database.RegAppTableId, OpenMode.ForRead)
         If Not rat.Has(ime) Then

@@ -31,11 +31,7 @@ Public Class crtanje_uzduznog_draw_jig
     End Function
 
     Protected Overrides Function Sampler(prompts As JigPrompts) As SamplerStatus
-        Dim res As PromptPointResult = prompts.AcquirePoint(New JigPromptPointOptions("Tocka ubacaja uzduznog profila :"))
-        If res.Value.IsEqualTo(BasePt, New Tolerance(0.01, 0.01)) Then Return SamplerStatus.NoChange
-        BasePt = res.Value
-        Base.vrati_tocku_uzduzni = BasePt
-        Return SamplerStatus.OK
+        Return tocka_jiga(prompts, "Tocka ubacaja uzduznog profila :", BasePt, Base.vrati_tocku_uzduzni)
     End Function
 
     ''' <summary>

@@ -46,11 +46,7 @@ Public Class micanje_kota_draw_jig
     End Function
 
     Protected Overrides Function Sampler(prompts As JigPrompts) As SamplerStatus
-        Dim res As PromptPointResult = prompts.AcquirePoint(New JigPromptPointOptions("Nova pozicija kote :"))
-        If res.Value.IsEqualTo(BasePt, New Tolerance(0.01, 0.01)) Then Return SamplerStatus.NoChange
-        BasePt = res.Value
-        vrati_tocku_micanje_kota = BasePt
-        Return SamplerStatus.OK
+        Return tocka_jiga(prompts, "Nova pozicija kote :", BasePt, vrati_tocku_micanje_kota)
     End Function
 
     ''' <summary>

@@ -32,11 +32,7 @@ Public Class racunanje_kota_draw_jig
 
 
    Protected Overrides Function Sampler(prompts As JigPrompts) As SamplerStatus
-       Dim res As PromptPointResult = prompts.AcquirePoint(New JigPromptPointOptions("Druga kota :"))
-       If res.Value.IsEqualTo(BasePt, New Tolerance(0.01, 0.01)) Then Return SamplerStatus.NoChange
-       BasePt = res.Value
-       vrati_tocku_racunanje_kota = BasePt
-       Return SamplerStatus.OK
+       Return tocka_jiga(prompts, "Druga kota :", BasePt, vrati_tocku_racunanje_kota)
    End Function
 
    Protected Overrides Function WorldDraw(ByVal draw As WorldDraw) As Boolean
