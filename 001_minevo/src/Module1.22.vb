@@ -258,25 +258,8 @@ Partial Module Module1
             dodaj_tekst_ro1(tr, btr, New Line(pozicija, tocka), lejer, podatak(1), "TEKST RO1 LINIJA1")
             dodaj_tekst_ro1(tr, btr, New Line(tocka, New Point3d(tocka.X + smjer * duljina, tocka.Y, tocka.Z)), lejer, podatak(1), "TEKST RO1 LINIJA2")
 
-            Dim tekst1 As New DBText()
-            tekst1.SetDatabaseDefaults(db)
-            tekst1.HorizontalMode = TextHorizontalMode.TextCenter
-            tekst1.VerticalMode = TextVerticalMode.TextBottom
-            tekst1.AlignmentPoint = New Point3d(sredina.X, sredina.Y + 0.2 * visina, sredina.Z)
-            tekst1.Height = visina
-            tekst1.WidthFactor = 0.8
-            tekst1.TextString = tekst_KT
-            dodaj_tekst_ro1(tr, btr, tekst1, lejer, podatak(1), "TEKST RO1 TEKST1")
-
-            Dim tekst2 As New DBText()
-            tekst2.SetDatabaseDefaults(db)
-            tekst2.HorizontalMode = TextHorizontalMode.TextCenter
-            tekst2.VerticalMode = TextVerticalMode.TextTop
-            tekst2.AlignmentPoint = New Point3d(sredina.X, sredina.Y - 0.2 * visina, sredina.Z)
-            tekst2.Height = visina
-            tekst2.WidthFactor = 0.8
-            tekst2.TextString = tekst_KN
-            dodaj_tekst_ro1(tr, btr, tekst2, lejer, podatak(1), "TEKST RO1 TEKST2")
+            dodaj_tekst_ro1(tr, btr, tekst_cijevi(tekst_KT, New Point3d(sredina.X, sredina.Y + 0.2 * visina, sredina.Z), 0, visina, TextVerticalMode.TextBottom), lejer, podatak(1), "TEKST RO1 TEKST1")
+            dodaj_tekst_ro1(tr, btr, tekst_cijevi(tekst_KN, New Point3d(sredina.X, sredina.Y - 0.2 * visina, sredina.Z), 0, visina, TextVerticalMode.TextTop), lejer, podatak(1), "TEKST RO1 TEKST2")
 
             tr.Commit()
         End Using
