@@ -1,5 +1,4 @@
 Imports Teigha.DatabaseServices
-Imports Teigha.Geometry
 Imports Teigha.Colors
 Imports Bricscad.ApplicationServices
 Imports Bricscad.EditorInput
