@@ -1,5 +1,4 @@
 Imports Teigha.DatabaseServices
-Imports Teigha.Geometry
 Imports Teigha.Colors
 Imports Bricscad.ApplicationServices
 Imports Bricscad.EditorInput
@@ -72,28 +71,8 @@ Partial Module Module1
         Dim krugovi As ObjectId() = krugovi_postavki()
         Using acDocLck As DocumentLock = acDoc.LockDocument
             Using acTrans As Transaction = acCurDb.TransactionManager.StartTransaction
-                Dim acRegAppTbl As RegAppTable = acTrans.GetObject(acCurDb.RegAppTableId, OpenMode.ForRead)
-                If acRegAppTbl.Has("ESScad_POSTAVKE") = False Then
-                    acRegAppTbl.UpgradeOpen()
-                    Dim acRegAppTblRec As New RegAppTableRecord
-                    acRegAppTblRec.Name = "ESScad_POSTAVKE"
-                    acRegAppTbl.Add(acRegAppTblRec)
-                    acTrans.AddNewlyCreatedDBObject(acRegAppTblRec, True)
-                End If
-
-                If krugovi.Length = 0 Then
-                    Dim acBlkTbl As BlockTable = acTrans.GetObject(acCurDb.BlockTableId, OpenMode.ForRead)
-                    Dim CurSpace As BlockTableRecord = acTrans.GetObject(acBlkTbl(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
-                    Dim oCircle As New Circle
-                    oCircle.SetDatabaseDefaults(acCurDb)
-                    oCircle.Center = New Point3d(0, 0, 0)
-                    oCircle.Radius = 2
-                    oCircle.Visible = False
-                    oCircle.Layer = "0"
-                    CurSpace.AppendEntity(oCircle)
-                    acTrans.AddNewlyCreatedDBObject(oCircle, True)
-                    krugovi = New ObjectId() {oCircle.ObjectId}
-                End If
+                registriraj_aplikaciju(acTrans, "ESScad_POSTAVKE")
+                If krugovi.Length = 0 Then krugovi = New ObjectId() {Module2.nevidljivi_krug(acTrans, "0").ObjectId}
 
                 For Each id As ObjectId In krugovi
                     CType(acTrans.GetObject(id, OpenMode.ForWrite), Entity).XData = New ResultBuffer(
@@ -131,23 +110,7 @@ Partial Module Module1
     ''' several joined by ';'), as the palette lists them.
     ''' </summary>
     Public Function provjera_kanala() As Integer
-        Dim kanali As New List(Of String)
-        Dim acDoc As Document = Application.DocumentManager.MdiActiveDocument
-        Dim filList(1) As TypedValue
-        filList(0) = New TypedValue(DxfCode.Start, "Circle,")
-        filList(1) = New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad_KANAL")
-        Dim acPSR As PromptSelectionResult = acDoc.Editor.SelectAll(New SelectionFilter(filList))
-        If acPSR.Status = PromptStatus.OK Then
-            Using acTrans As Transaction = acDoc.Database.TransactionManager.StartTransaction
-                For Each id As ObjectId In acPSR.Value.GetObjectIds()
-                    Dim v As TypedValue() = CType(acTrans.GetObject(id, OpenMode.ForRead), Entity).GetXDataForApplication("ESScad_KANAL").AsArray
-                    For Each broj As String In v(1).Value.ToString.Split(";"c)
-                        If broj <> "" And Not kanali.Contains(broj) Then kanali.Add(broj)
-                    Next
-                Next
-            End Using
-        End If
-        Return kanali.Count
+        Return brojevi_kanala().Count
     End Function
 
     ''' <summary>
