@@ -133,18 +133,23 @@ Public Class UzduzniTests
         Assert.Single(Kanali.Redovi(crtez, "block=ESSO_POINTER"))
     End Sub
 
-    ' RO1's KN to RO3's KU, the jig at level 99.20: RO2 on the new grade (98 + 1.2 x 50 / 80 =
-    ' 98.75), the tooltip shows it.
-    <Fact>
-    Public Sub ESSrackotaRecomputesTheLevelsBetweenTwoMarkers()
+    ' The routine (racunanje_kota or racunanje_kota1) from RO1's KN to RO3's KU, the jig at level
+    ' 99.20; returns the drawing.
+    Private Shared Function Racunaj(rutina As String) As String
         Dim crtez = Kanal1()
         HostProgram.Input.Enqueue(Kota(crtez, 1, "KN"))
         HostProgram.Input.Enqueue(Kota(crtez, 3, "KU"))
         HostProgram.Input.Enqueue("82,-45.8")
         HostProgram.Output.Clear()
-        HostProgram.Execute("CALL crtanje_uzduznog_module.racunanje_kota")
+        HostProgram.Execute("CALL crtanje_uzduznog_module." & rutina)
+        Return HostProgram.DumpText()
+    End Function
+
+    ' RO2 on the new grade (98 + 1.2 x 50 / 80 = 98.75), the tooltip shows it.
+    <Fact>
+    Public Sub ESSrackotaRecomputesTheLevelsBetweenTwoMarkers()
+        Dim crtez = Racunaj("racunanje_kota")
         Assert.Contains("h= 99.2m", HostProgram.Output.ToString())
-        crtez = HostProgram.DumpText()
         Assert.Equal("98.75", Tekst(crtez, 2, "TKN"))
         Assert.Contains("1000=RO3 1000=100 1000=100 1000=80 1000=99.20 ", crtez)
         Assert.Contains("pos=52,-46.25,0", Kanali.Redovi(crtez, Kota(crtez, 2, "KN") & " ")(0))
@@ -154,12 +159,7 @@ Public Class UzduzniTests
     ' ESSrackota1 sets only the kind picked at the end: RO3's inflow, its outflow stays.
     <Fact>
     Public Sub ESSrackota1RecomputesTheLevelsUpToThePickedInflow()
-        Dim crtez = Kanal1()
-        HostProgram.Input.Enqueue(Kota(crtez, 1, "KN"))
-        HostProgram.Input.Enqueue(Kota(crtez, 3, "KU"))
-        HostProgram.Input.Enqueue("82,-45.8")
-        HostProgram.Execute("CALL crtanje_uzduznog_module.racunanje_kota1")
-        crtez = HostProgram.DumpText()
+        Dim crtez = Racunaj("racunanje_kota1")
         Assert.Equal({"98.75", "98.80", "99.20"}, {Tekst(crtez, 2, "TKN"), Tekst(crtez, 3, "TKN"), Tekst(crtez, 3, "TKU")})
         Assert.Contains("1000=1 1000=99.20 1000=98.8 ", Kanali.Redovi(crtez, "1000=RO3 ")(0))
     End Sub
