@@ -35,6 +35,11 @@ Public Module Kanali
         Return crtez.Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Where(Function(l) l.Contains(sadrzi)).ToArray()
     End Function
 
+    ' The DUMP line of the entity with the given handle (other lines may end a record's id with it).
+    Public Function Red(crtez As String, rucka As String) As String
+        Return Redovi(crtez, rucka & " ").First(Function(l) l.StartsWith(rucka & " "))
+    End Function
+
     ' The handle of the first DUMP line that carries every given text.
     Public Function Rucka(crtez As String, ParamArray sadrzi As String()) As String
         Return Redovi(crtez, sadrzi(0)).First(Function(l) sadrzi.All(Function(s) l.Contains(s))).Split(" "c)(0)

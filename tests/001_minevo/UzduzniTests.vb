@@ -44,7 +44,7 @@ Public Class UzduzniTests
         Assert.Equal({"98.00", "98.50", "98.80"}, {1, 2, 3}.Select(Function(o) Tekst(crtez, o, "TKN")))
         Assert.Equal("1.50", Tekst(crtez, 2, "TDI"))
         Assert.Equal("0+080.00", Tekst(crtez, 3, "TST"))
-        Assert.Contains("pos=52,-46.5,0", Kanali.Redovi(crtez, Kota(crtez, 2, "KN") & " ")(0))
+        Assert.Contains("pos=52,-46.5,0", Kanali.Red(crtez, Kota(crtez, 2, "KN")))
         ' The levels rise along the list: the slopes stay 1 % in the table, labels and records.
         Assert.Equal(2, Kanali.Redovi(crtez, "1000=PC ").Count(Function(l) l.Contains("text=1 ")))
         Assert.Equal(3, Kanali.Redovi(crtez, "text=1% ").Length)
@@ -92,7 +92,7 @@ Public Class UzduzniTests
         HostProgram.Execute("CALL crtanje_uzduznog_module.mic_uzduzni")
         Dim crtez = HostProgram.DumpText()
         Assert.Single(Kanali.Redovi(crtez, "block=ESSO_POINTER pos=100,-20,0"))
-        Assert.Contains("pos=152,-16.5,0", Kanali.Redovi(crtez, Kota(crtez, 2, "KN") & " ")(0))
+        Assert.Contains("pos=152,-16.5,0", Kanali.Red(crtez, Kota(crtez, 2, "KN")))
         Assert.Empty(Kanali.Redovi(crtez, ",-50,0 end="))
     End Sub
 
@@ -152,7 +152,7 @@ Public Class UzduzniTests
         Assert.Contains("h= 99.2m", HostProgram.Output.ToString())
         Assert.Equal("98.75", Tekst(crtez, 2, "TKN"))
         Assert.Contains("1000=RO3 1000=100 1000=100 1000=80 1000=99.20 ", crtez)
-        Assert.Contains("pos=52,-46.25,0", Kanali.Redovi(crtez, Kota(crtez, 2, "KN") & " ")(0))
+        Assert.Contains("pos=52,-46.25,0", Kanali.Red(crtez, Kota(crtez, 2, "KN")))
         Assert.Equal(2, Kanali.Redovi(crtez, "1000=PC ").Count(Function(l) l.Contains("text=1.5 ")))
     End Sub
 
@@ -174,7 +174,7 @@ Public Class UzduzniTests
         HostProgram.Execute("CALL crtanje_uzduznog_module.micanje_kota")
         crtez = HostProgram.DumpText()
         Assert.Equal("99.00", Tekst(crtez, 2, "TKN"))
-        Assert.Contains("pos=52,-46,0", Kanali.Redovi(crtez, Kota(crtez, 2, "KN") & " ")(0))
+        Assert.Contains("pos=52,-46,0", Kanali.Red(crtez, Kota(crtez, 2, "KN")))
         Assert.Single(Kanali.Redovi(crtez, "start=2,-47,0 end=52,-46,0 1001=ESS_KANAL_1_P"))
         Assert.Contains("1000=RO2 1000=100 1000=100 1000=50 1000=99.00 ", crtez)
         Assert.Single(Kanali.Redovi(crtez, "text=2% "))
