@@ -31,10 +31,9 @@ Partial Class tablicaro1
                 For Each izlaz In {True, False}
                     If izlaz = False And spojevi.Count = 0 Then spojevi.Add("0")
                     For Each kanal As String In p(22).Split(";"c)
-                        Dim oib As String = crtanje_uzduznog_module.oib_cijevi_poslije(p(1), kanal)
-                        If izlaz Then oib = crtanje_uzduznog_module.oib_cijevi_prije(p(1), kanal)
-                        If nadi_objekt_kanala(oib) = Teigha.DatabaseServices.ObjectId.Null Then Continue For
-                        Dim linija As Teigha.DatabaseServices.Line = tr.GetObject(nadi_objekt_kanala(oib), Teigha.DatabaseServices.OpenMode.ForRead)
+                        Dim cijev_id = nadi_objekt_kanala(If(izlaz, crtanje_uzduznog_module.oib_cijevi_prije(p(1), kanal), crtanje_uzduznog_module.oib_cijevi_poslije(p(1), kanal)))
+                        If cijev_id = Teigha.DatabaseServices.ObjectId.Null Then Continue For
+                        Dim linija As Teigha.DatabaseServices.Line = tr.GetObject(cijev_id, Teigha.DatabaseServices.OpenMode.ForRead)
                         Dim drugi = linija.EndPoint
                         If linija.EndPoint.DistanceTo(okno.Position) < linija.StartPoint.DistanceTo(okno.Position) Then drugi = linija.StartPoint
                         Dim kut As Double = New Teigha.Geometry.Point2d(okno.Position.X, okno.Position.Y).GetVectorTo(New Teigha.Geometry.Point2d(drugi.X, drugi.Y)).Angle
