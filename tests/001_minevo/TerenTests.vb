@@ -103,12 +103,9 @@ Public Class TerenTests
         Dim r = Plohe().Select(Function(p) p.Split(" "c)(0)).ToArray()
         Dim poruke As New List(Of String)
         For Each drugi In {r(2), r(3)}
-            FileDialogs.WhenShown(Function(f) f.GetType().Name = "MessageBoxForm",
-                Sub(f)
-                    poruke.Add(f.Text)
-                    f.Close()
-                End Sub)
+            Dim poruka = Kanali.Poruka()
             Kanali.Pokreni("CALL Class_tri.korigiraj_trokut", r(0), drugi)
+            poruke.Add(poruka())
         Next
         Assert.Equal({"ESScad - Upozorenje", "ESScad - Upozorenje"}, poruke)
         Assert.Equal(prije, HostProgram.DumpText())
@@ -157,19 +154,14 @@ Public Class TerenTests
     <Fact>
     Public Sub WmsMapPutUnderTheGivenArea()
         Crtez("POINT")
-        Dim naslov As String = Nothing
         Using server As New Servers.WmsServer
             Wms(server.Adresa, "ortofoto")
             Assert.Contains("REQUEST=GetMap&LAYERS=ortofoto&STYLES=&SRS=EPSG%3A3765&BBOX=0,0,40,20&WIDTH=200&HEIGHT=100&", server.Zahtjevi.Single())
-            FileDialogs.WhenShown(Function(f) f.GetType().Name = "MessageBoxForm",
-                Sub(f)
-                    naslov = f.Text
-                    f.Close()
-                End Sub)
+            Dim naslov = Kanali.Poruka()
             Wms(server.Adresa, "nema")
             Assert.Equal(2, server.Zahtjevi.Count)
+            Assert.Equal("ESScad - Upozorenje", naslov())
         End Using
-        Assert.Equal("ESScad - Upozorenje", naslov)
         Dim dump = HostProgram.DumpText()
         Dim slika = Assert.Single(Kanali.Redovi(dump, " IMAGE "))
         Assert.Contains("layer=ESS_WMS ", slika)
