@@ -15,7 +15,9 @@
 '     parameter types; points as x,y,z; quotes for spaces);
 '   - SHOW Type: makes that form and shows it modally; SHOW Type.field: shows the form a Shared or Module
 '     field (or property) holds; SET Type.field value: sets a Shared or Module field (or property);
-'     Type with or without its namespace;
+'     Type with or without its namespace. SET refuses, with one line and no change, the fields that
+'     part 001's licence checks read or set (LicenceFields), so that no check can be passed by it; the
+'     modes that commands set after their check stay settable;
 '   - QUIT; the end of input also ends the program.
 ' What SendStringToExecute queues runs next, before further input. A command's exception is printed and
 ' the host goes on. Tests use the same machinery in-process: Load, Execute, Input, Output, Open,
@@ -40,6 +42,10 @@ Namespace Bricscad.Host
         Private stdinOpen, stdinUsed, quitting As Boolean
         Private depth, docCount As Integer
         Private Const NoInput = "the host's input has no line left for the prompt"
+        ''' <summary>What 001's licence checks read or set: their counters, the VIP flags, and the licence
+        ''' server's switch, address and e-mail (prov_lic, prov_lic_geomodul).</summary>
+        Private ReadOnly LicenceFields As New HashSet(Of String)({"brojac_puta", "brojac_puta_GEOMODUL", "VIPkorisnik",
+            "VIPkorisnik_GEOMODUL", "POM_SERVER", "POM_SERVER_TEKST", "POM_SERVER_EMAIL"}, StringComparer.OrdinalIgnoreCase)
 
         <STAThread>
         Public Sub Main(args As String())
@@ -255,6 +261,7 @@ Namespace Bricscad.Host
         Private Sub SetMember(args As List(Of String))
             Dim name As String = Nothing
             Dim t = MemberType(args(0), name)
+            If LicenceFields.Contains(name) Then Echo("SET refused: " & args(0) & " is read or set by a licence check." & vbLf) : Return
             Dim value = If(args.Count > 1, args(1), "")
             Dim f = t.GetField(name, AnyMember)
             If f IsNot Nothing Then

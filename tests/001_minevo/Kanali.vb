@@ -54,12 +54,12 @@ Public Module Kanali
         Return HostProgram.DumpText()
     End Function
 
-    ' Closes the next message box; gives its title.
-    Public Function Poruka() As Func(Of String)
+    ' Closes the next message box; gives its title, or with tekst its message (as the user reads it).
+    Public Function Poruka(Optional tekst As Boolean = False) As Func(Of String)
         Dim naslov As String = Nothing
         FileDialogs.WhenShown(Function(f) f.GetType().Name = "MessageBoxForm",
             Sub(f)
-                naslov = f.Text
+                naslov = If(tekst, f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f), f.Text)
                 f.Close()
             End Sub)
         Return Function() naslov

@@ -68,17 +68,17 @@ Public Class PaletaTests
     End Sub
 
     ' A licensed command from the palette: ESSkanal (Button1) finds no dongle and no licence
-    ' server here, shows its message and stops: no form, the drawing as it was (with the settings
+    ' server here, shows its message (no internet connection to the licence server) and stops: no form, the drawing as it was (with the settings
     ' that it writes first where the drawing has none).
     <Fact>
     Public Sub ALicensedCommandStopsAtItsLicenceMessage()
         HostProgram.Execute("ESScad")
         HostProgram.Execute("CALL Module1.PROVJERI_POSTAVKE_ESSCAD")
         Dim prije = HostProgram.DumpText()
-        Dim naslov = Poruka()
+        Dim tekst = Poruka(tekst:=True)
         mypalleteWD.Button1.PerformClick()
         HostProgram.Execute("")
-        Assert.Equal("ESScad - Upozorenje", naslov())
+        Assert.Equal("ESScad Online nije u mogućnosti pronaći internet vezu", tekst())
         Assert.False(frm_kanal.Visible)
         Assert.Equal(prije, HostProgram.DumpText())
     End Sub
