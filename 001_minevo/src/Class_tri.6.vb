@@ -84,7 +84,8 @@ Partial Public Class Class_tri
     ''' <summary>
     ''' ESSKORIGIRAJTROKUT: two picked faces of a terrain model (CP_POSTOJECI_TEREN or CP_UREDENI_TEREN)
     ''' that share an edge become the two faces on the other diagonal of their quadrilateral; each keeps
-    ''' its layer, the corners their heights.
+    ''' its layer, the corners their heights. Faces of two terrains, and a quadrilateral that is not
+    ''' convex in plan (the new diagonal would leave it), are refused.
     ''' </summary>
     Public Shared Sub korigiraj_trokut()
         Dim dokument As Document = Application.DocumentManager.MdiActiveDocument
@@ -103,6 +104,10 @@ Partial Public Class Class_tri
                     Exit Sub
                 End If
             Next
+            If plohe(0).Layer <> plohe(1).Layer Then
+                MsgBox("Oznaceni trokuti nisu na istom terenu!", , "ESScad - Upozorenje")
+                Exit Sub
+            End If
             Dim a As Integer = kut_izvan(plohe(0), plohe(1))
             Dim b As Integer = kut_izvan(plohe(1), plohe(0))
             If a < 0 Or b < 0 Then
@@ -114,6 +119,13 @@ Partial Public Class Class_tri
             Dim tS1 As Point3d = plohe(0).GetVertexAt((a + 1) Mod 3)
             Dim tS2 As Point3d = plohe(0).GetVertexAt((a + 2) Mod 3)
             Dim tB As Point3d = plohe(1).GetVertexAt(b)
+            ' S1 and S2 must lie on either side of the new diagonal A-B in plan
+            Dim strana1 As Double = (tB.X - tA.X) * (tS1.Y - tA.Y) - (tB.Y - tA.Y) * (tS1.X - tA.X)
+            Dim strana2 As Double = (tB.X - tA.X) * (tS2.Y - tA.Y) - (tB.Y - tA.Y) * (tS2.X - tA.X)
+            If strana1 * strana2 >= 0 Then
+                MsgBox("Oznaceni trokuti ne cine konveksan cetverokut, dijagonala se ne moze okrenuti!", , "ESScad - Upozorenje")
+                Exit Sub
+            End If
             Dim kutovi()() As Point3d = {New Point3d() {tA, tS1, tB, tB}, New Point3d() {tA, tB, tS2, tS2}}
             For k As Integer = 0 To 1
                 For i As Short = 0 To 3

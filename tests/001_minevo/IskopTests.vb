@@ -58,17 +58,26 @@ Public Class IskopTests
         f.Button1.PerformClick()
     End Sub
 
-    ' The report with walls at kut degrees and pits widened, and again after it recomputes from the
-    ' other depths (RadioButton2).
+    ' The report with walls at kut degrees and pits widened, and again after each of its
+    ' recomputations: from the other depths (RadioButton2), and Dodaj with nothing added to the
+    ' depths (Button3) or to the heights (Button4). Each starts from a grid whose results (cells 8
+    ' to 16) were cleared, so a row that it misses shows.
     Private Shared Function IskopIPonovo(pointer As String, kut As Integer) As String()()()
-        Dim ponovo As String()() = Nothing
+        Dim ponovo As New List(Of String()())
         Dim redovi = Iskop(pointer, Sub(f) Postavke(f, kut, True),
             Sub(f)
-                f.RadioButton2.Checked = True
-                ponovo = Celije(f)
+                For Each preracunaj As Action In {Sub() f.RadioButton2.Checked = True, Sub() f.Button3.PerformClick(), Sub() f.Button4.PerformClick()}
+                    For Each red As Windows.Forms.DataGridViewRow In f.DataGridView1.Rows
+                        For c = 8 To 16
+                            red.Cells(c).Value = ""
+                        Next
+                    Next
+                    preracunaj()
+                    ponovo.Add(Celije(f))
+                Next
                 f.Close()
             End Sub)
-        Return {redovi, ponovo}
+        Return {redovi}.Concat(ponovo).ToArray()
     End Function
 
     ' Section RO1-RO2 by hand. Terrain 100 (field 7), inverts 98 and 98.5 (field 9), chainages 0
@@ -101,7 +110,7 @@ Public Class IskopTests
 
     ' RO1's terrain (fields 6 and 7) raised to 100.3: depths 2.4 and 1.6, mean exactly 2.00, all
     ' of it up to 2 m: dig 45 x 2 = 90, backfill 90 - 24.75 - 4.5 = 60.75, carted away 29.25; RO1's
-    ' pit: (1 + 1)^2 x 2 - 0.9^2 x 2 = 6.38. The same when the report recomputes (RadioButton2).
+    ' pit: (1 + 1)^2 x 2 - 0.9^2 x 2 = 6.38. The same in each of the report's recomputations.
     <Fact>
     Public Sub TrenchExactly2mDeepIsDug()
         Dim pointer = Profil()
@@ -129,8 +138,8 @@ Public Class IskopTests
 
     ' Walls at 60 degrees and pits widened at the manholes: each manhole's total (cell 16) is its
     ' own part above 2 m plus its part below, not the one before it summed in; a section's carted
-    ' away volume (cell 16) is the dug volume less the backfill. Both hold again when the report
-    ' recomputes from the other depths (RadioButton2; here they are the same depths).
+    ' away volume (cell 16) is the dug volume less the backfill. Both hold again in each of the
+    ' report's recomputations (here from the same depths).
     <Fact>
     Public Sub SlopedTrenchWithPitsKeepsItsVolumesWhenRecomputed()
         Dim pointer = Profil()

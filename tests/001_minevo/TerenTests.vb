@@ -88,7 +88,9 @@ Public Class TerenTests
 
     ' ESSKORIGIRAJTROKUT: the two terrain faces of a square, on its diagonal (0,0)-(10,10), turn onto
     ' the other diagonal, corners at their heights, and the heights asked follow. A face off the
-    ' terrain's layers, and two faces without a common edge, are refused with a warning: nothing changes.
+    ' terrain's layers, two faces without a common edge, two whose quadrilateral is not convex (the
+    ' new diagonal (0,0)-(20,30) passes beside (10,10)) and two of different terrains are refused
+    ' with a warning: nothing changes.
     <Fact>
     Public Sub TwoTerrainFacesTurnedOntoTheOtherDiagonal()
         Dim put = Path.Combine(dir, "trokuti.txt")
@@ -96,18 +98,20 @@ Public Class TerenTests
             "3DFACE layer=CP_UREDENI_TEREN v=0,0,100 v=10,0,101 v=10,10,105 v=10,10,105",
             "3DFACE layer=CP_UREDENI_TEREN v=0,0,100 v=10,10,105 v=0,10,102 v=0,10,102",
             "3DFACE layer=0 v=10,0,101 v=20,0,101 v=10,10,105 v=10,10,105",
-            "3DFACE layer=CP_UREDENI_TEREN v=20,20,100 v=30,20,101 v=30,30,102 v=30,30,102"})
+            "3DFACE layer=CP_UREDENI_TEREN v=20,20,100 v=30,20,101 v=30,30,102 v=30,30,102",
+            "3DFACE layer=CP_UREDENI_TEREN v=10,0,101 v=20,30,104 v=10,10,105 v=10,10,105",
+            "3DFACE layer=CP_POSTOJECI_TEREN v=0,0,100 v=5,-10,99 v=10,0,101 v=10,0,101"})
         HostProgram.Open(put)
         HostProgram.Execute("CALL Module1.Pocetne_postavke")
         Dim prije = HostProgram.DumpText()
         Dim r = Plohe().Select(Function(p) p.Split(" "c)(0)).ToArray()
         Dim poruke As New List(Of String)
-        For Each drugi In {r(2), r(3)}
+        For Each drugi In r.Skip(2)
             Dim poruka = Kanali.Poruka()
             Kanali.Pokreni("CALL Class_tri.korigiraj_trokut", r(0), drugi)
             poruke.Add(poruka())
         Next
-        Assert.Equal({"ESScad - Upozorenje", "ESScad - Upozorenje"}, poruke)
+        Assert.Equal(Enumerable.Repeat("ESScad - Upozorenje", 4), poruke)
         Assert.Equal(prije, HostProgram.DumpText())
         Kanali.Pokreni("CALL Class_tri.korigiraj_trokut", r(0), r(1))
         Assert.Equal({"layer=CP_UREDENI_TEREN color=256 v=10,0,101 v=10,10,105 v=0,10,102 v=0,10,102",
