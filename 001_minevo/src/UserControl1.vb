@@ -94,7 +94,7 @@ Partial Public Class UserControl1
 
     End Sub
 
-    ' CheckBox6 (Tekst), read nowhere, gives the focus back as the other options do.
+    ' Leaving the palette, and ticking CheckBox6 (Tekst, read nowhere), give the focus back to the drawing.
     Private Sub UserControl1_MouseLeave(sender As Object, e As System.EventArgs) Handles Me.MouseLeave, CheckBox6.CheckedChanged
         SetFocus(Application.MainWindow.Handle)
     End Sub

@@ -12,7 +12,8 @@ Imports Teigha.Geometry
 ''' on a manhole of another channel, which the new one then branches from. From the second point
 ''' on, the channel is made (its number, layers and records) and each point gets the pipe back to
 ''' the last manhole, then its manhole (ro); the first manhole is the outlet, the inverts rise
-''' by the slope along the pipes from its, the cover levels come from the terrain.
+''' from it by the slope along the pipes (a branch's from its junction), the cover levels come
+''' from the terrain.
 ''' </summary>
 Public Class kanal
 

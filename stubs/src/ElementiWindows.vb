@@ -1,6 +1,7 @@
-' Stand-in of the CAD program's managed API (Windows), the part that 005's node palette needs beyond the
-' core: a palette set, here a real tool window on the X display holding the plug-in's control. Docked
-' to a side, it stands at that side of the screen; closed by the user, it is hidden, as the CAD's are.
+' Stand-in of the CAD program's managed API (Windows), the part that the palettes need beyond the core
+' (005's node palette, and 001's sewer palette with MinevoWindows.vb): a palette set, here a real tool
+' window on the X display holding the plug-in's control. Docked to a side, it stands at that side of
+' the screen; closed by the user, it is hidden, as the CAD's are.
 #If ACAD Then
 Namespace Autodesk.AutoCAD.Windows
 #Else

@@ -59,18 +59,13 @@ Public Class UzduzniTests
     Public Sub ESSposprofRedrawsTheProfileWithTheFormsSettings()
         Dim prije = Kanal1()
         Dim pointer = Kanali.Rucka(prije, "block=ESSO_POINTER")
-        Dim naslov As String = Nothing
         FileDialogs.WhenShown(Function(f) TypeOf f Is Forma_spec1,
             Sub(f)
                 Assert.Equal("1", frm_spec1.TextBox1.Text)
-                FileDialogs.WhenShown(Function(p) p.GetType().Name = "MessageBoxForm",
-                    Sub(p)
-                        naslov = p.Text
-                        p.Close()
-                    End Sub)
+                Dim naslov = Kanali.Poruka()
                 frm_spec1.TextBox1.Text = ""
                 frm_spec1.Button1.PerformClick()
-                Assert.Equal("ESScad - Upozorenje", naslov)
+                Assert.Equal("ESScad - Upozorenje", naslov())
                 Assert.True(frm_spec1.Visible)
                 Assert.Equal(prije, HostProgram.DumpText())
                 frm_spec1.TextBox1.Text = "2"
