@@ -68,8 +68,8 @@ Public Class PaletaTests
     End Sub
 
     ' A licensed command from the palette: ESSkanal (Button1) finds no dongle and no licence
-    ' server here, shows its message (no internet connection to the licence server) and stops: no form, the drawing as it was (with the settings
-    ' that it writes first where the drawing has none).
+    ' server here, shows its message (no internet connection to the licence server) and stops: no
+    ' form, the drawing as it was (with the settings that it writes first where the drawing has none).
     <Fact>
     Public Sub ALicensedCommandStopsAtItsLicenceMessage()
         HostProgram.Execute("ESScad")
