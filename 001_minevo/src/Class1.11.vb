@@ -164,7 +164,13 @@ Partial Public Class Class1
                 End If
             End If
 
+            Err.Number = 0
             Class_tri.ESSTriangulate_postojeci_teren_blok()
+            If Err.Number <> 0 Then
+                MsgBox(Err.Description, MsgBoxStyle.OkOnly, "ESScad - Upozorenje")
+                Err.Number = 0
+                Exit Sub
+            End If
 
             If ESS_3D_TEREN = 1 Then
                 Dim frmModeless As New Form_Progress()
