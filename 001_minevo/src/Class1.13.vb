@@ -661,7 +661,7 @@ oslobodi_GEOMODUL:
 
             If ESS_3D_TEREN = 1 Then
 
-                If acDoc.Name <> ime_dwga_3d_PT Or acDoc.Name <> ime_dwga_3d_UT Then
+                If acDoc.Name <> ime_dwga_3d_PT And acDoc.Name <> ime_dwga_3d_UT Then
                     MsgBox("Potrebno je dodati 3d teren u memoriju, pritisnite na naredbu osviježi sve ili isključite 3d teren!", , "ESScad - Upozorenje")
                     Exit Sub
                 End If
