@@ -23,10 +23,9 @@ Partial Public Class Class1
 
     <Teigha.Runtime.CommandMethod("ESSPRSLIKE")>
     Public Shared Sub ESSPRSLIKE()
-        ' With On Error Resume Next, any statement that throws is skipped and the command goes on
-        ' with the next one. For example, a failing CInt on the layer text leaves lay_kanala at
-        ' its default.
-        On Error Resume Next
+        ' Any statement that throws stops the command. The error is written to the command line
+        ' and focus is given back to the main window.
+        On Error GoTo greska_redraw
         ' USERS1 carries the request marker and USERS2 one channel name or a comma-separated list
         ' of names.
         Dim many1 = Bricscad.ApplicationServices.Application.GetSystemVariable("USERS1")
@@ -255,6 +254,10 @@ preskoci_kanal2:
 
         End If
         ' Runs whether or not the marker matched, giving focus back to the main window.
+        Call SetFocus(Bricscad.ApplicationServices.Application.MainWindow.Handle)
+        Exit Sub
+greska_redraw:
+        Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Editor.WriteMessage(vbLf & "ESSPRSLIKE: " & Err.Description & vbLf)
         Call SetFocus(Bricscad.ApplicationServices.Application.MainWindow.Handle)
     End Sub
 
