@@ -455,13 +455,13 @@ Class EditorSample_LIN
 
 
                             'kontrola po x i y za pozicija relativno
-                            If myLine.EndPoint.Y < ctx.RawPoint.Y + 0.03 * tempPi And myLine.EndPoint.Y > ctx.RawPoint.Y - 0.03 * tempPi Or myLine.EndPoint.X < ctx.RawPoint.X + 0.03 * tempPi And myLine.EndPoint.X > ctx.RawPoint.X - 0.03 * tempPi Or _
-                               myLine.StartPoint.Y < ctx.RawPoint.Y + 0.03 * tempPi And myLine.StartPoint.Y > ctx.RawPoint.Y - 0.03 * tempPi Or myLine.StartPoint.X < ctx.RawPoint.X + 0.03 * tempPi And myLine.StartPoint.X > ctx.RawPoint.X - 0.03 * tempPi Then
+                            If myLine.EndPoint.Y < ctx.RawPoint.Y + 0.03 * tempPi And myLine.EndPoint.Y > ctx.RawPoint.Y - 0.03 * tempPi And myLine.EndPoint.X < ctx.RawPoint.X + 0.03 * tempPi And myLine.EndPoint.X > ctx.RawPoint.X - 0.03 * tempPi Or _
+                               myLine.StartPoint.Y < ctx.RawPoint.Y + 0.03 * tempPi And myLine.StartPoint.Y > ctx.RawPoint.Y - 0.03 * tempPi And myLine.StartPoint.X < ctx.RawPoint.X + 0.03 * tempPi And myLine.StartPoint.X > ctx.RawPoint.X - 0.03 * tempPi Then
 
 
                                 POKAZATELJ_LIN_KRAJA = 1
 
-                                If myLine.EndPoint.Y < ctx.RawPoint.Y + 0.03 * tempPi And myLine.EndPoint.Y > ctx.RawPoint.Y - 0.03 * tempPi Or myLine.EndPoint.X < ctx.RawPoint.X + 0.03 * tempPi And myLine.EndPoint.X > ctx.RawPoint.X - 0.03 * tempPi Then
+                                If myLine.EndPoint.Y < ctx.RawPoint.Y + 0.03 * tempPi And myLine.EndPoint.Y > ctx.RawPoint.Y - 0.03 * tempPi And myLine.EndPoint.X < ctx.RawPoint.X + 0.03 * tempPi And myLine.EndPoint.X > ctx.RawPoint.X - 0.03 * tempPi Then
 
                                     vrati_tocku_PM = myLine.EndPoint
                                     POKAZATELJ_LIN_KRAJA = 1
@@ -473,7 +473,7 @@ Class EditorSample_LIN
                                 ' Checked after the end point, so when both ends qualify
                                 ' vrati_tocku_PM ends up holding StartPoint, while both get a
                                 ' circle.
-                                If myLine.StartPoint.Y < ctx.RawPoint.Y + 0.03 * tempPi And myLine.StartPoint.Y > ctx.RawPoint.Y - 0.03 * tempPi Or myLine.StartPoint.X < ctx.RawPoint.X + 0.03 * tempPi And myLine.StartPoint.X > ctx.RawPoint.X - 0.03 * tempPi Then
+                                If myLine.StartPoint.Y < ctx.RawPoint.Y + 0.03 * tempPi And myLine.StartPoint.Y > ctx.RawPoint.Y - 0.03 * tempPi And myLine.StartPoint.X < ctx.RawPoint.X + 0.03 * tempPi And myLine.StartPoint.X > ctx.RawPoint.X - 0.03 * tempPi Then
 
                                     vrati_tocku_PM = myLine.StartPoint
                                     POKAZATELJ_LIN_KRAJA = 1
