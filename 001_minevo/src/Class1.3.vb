@@ -153,6 +153,7 @@ vrati_se:
             End If
             Err.Number = 0
 
+            On Error GoTo greska_crtanja
             Pocetne_postavke()
 
             tekstokna_i_cijevi()
@@ -163,6 +164,9 @@ vrati_se:
             brojac_puta = brojac_puta + 1
         End If
         SetFocus(BrxApp.MainWindow.Handle)
+        Exit Sub
+greska_crtanja:
+        MsgBox(Err.Description, , "ESScad")
     End Sub
 
     <CommandMethod("ESSkanalbris")> _
