@@ -149,6 +149,7 @@ preskok:
             Err.Number = 0
 
 
+            On Error GoTo 0
             Pocetne_postavke()
             brisanje_okna()
 
