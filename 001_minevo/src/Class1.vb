@@ -26,7 +26,7 @@ Partial Public Class Class1
     End Sub
     <CommandMethod("ESSVODA")> _
     Public Shared Sub ESSVODA()
-        m_ps.Visible = False
+        If m_ps IsNot Nothing Then m_ps.Visible = False
         Dim doc As Document = BricscadApp.DocumentManager.MdiActiveDocument
         doc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
         doc.SendStringToExecute("ESSVODAcrtanjecvora ", True, False, False)
