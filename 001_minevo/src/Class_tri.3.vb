@@ -625,9 +625,9 @@ Partial Public Class Class_tri
                     plD = (t3.X - t1.X)
                     plF = plA * plB - plC * plD
 
-                    ' When all three components are zero the corners are collinear or coincident,
-                    ' and no plane is defined.
-                    If prF = 0.0 And gsF = 0.0 And plF = 0.0 Then
+                    ' When the z component is zero the corners are collinear or coincident in
+                    ' plan, and no plane gives Z over XY.
+                    If plF = 0.0 Then
 
                         Return 0
 
@@ -762,7 +762,7 @@ Partial Public Class Class_tri
                     plD = (t3.X - t1.X)
                     plF = plA * plB - plC * plD
 
-                    If prF = 0.0 And gsF = 0.0 And plF = 0.0 Then
+                    If plF = 0.0 Then
 
                         Return 0
 
