@@ -273,16 +273,19 @@ Partial Public Class Class_tri
                 OpenMode.ForWrite, False)
 
                 Dim ID_COLLECCTION As ObjectIdCollection
-                Dim ptrArrayFilter(5) As TypedValue
+                Dim ptrArrayFilter(8) As TypedValue
                 ptrArrayFilter.SetValue(New TypedValue(DxfCode.Operator, "<or"), 0)
                 ptrArrayFilter.SetValue(New TypedValue(DxfCode.LayerName, "CP_POSTOJECI_TEREN"), 1)
                 ptrArrayFilter.SetValue(New TypedValue(DxfCode.LayerName, "CP_UREDENI_TEREN"), 2)
 
                 ptrArrayFilter.SetValue(New TypedValue(DxfCode.Operator, "or>"), 3)
                 ptrArrayFilter.SetValue(New TypedValue(DxfCode.Start, "3DFACE"), 4)
-                ' Only visible faces match this filter. Faces hidden by sakrij_3d_teren stay in
-                ' the drawing and are not erased.
-                ptrArrayFilter.SetValue(New TypedValue(DxfCode.Invisible, 0), 5)
+                ' Both visible faces and faces hidden by sakrij_3d_teren match this filter,
+                ' so all of them are erased.
+                ptrArrayFilter.SetValue(New TypedValue(DxfCode.Operator, "<or"), 5)
+                ptrArrayFilter.SetValue(New TypedValue(DxfCode.Invisible, 0), 6)
+                ptrArrayFilter.SetValue(New TypedValue(DxfCode.Invisible, 1), 7)
+                ptrArrayFilter.SetValue(New TypedValue(DxfCode.Operator, "or>"), 8)
                 Dim SelFil As New SelectionFilter(ptrArrayFilter)
 
                 Dim ed2 As Editor = Application.DocumentManager.MdiActiveDocument.Editor
