@@ -6,11 +6,13 @@ Imports Bricscad.EditorInput
 Imports System.Math
 Imports System.Drawing
 Imports Newtonsoft.Json
+Imports System.Collections.Generic
 Partial Public Class Class_tri
     Public Shared Sub geoESS()
-        ' Any runtime error skips to the next statement, so failures are silent and later steps
-        ' run with partial results.
-        On Error Resume Next
+        ' Any runtime error jumps to the handler, which reports it and discards the open
+        ' transaction.
+        Dim tr As Transaction = Nothing
+        On Error GoTo greska
         Dim db As Database
         Dim doc As Document
         Dim nm As Integer = 3
@@ -34,7 +36,7 @@ Partial Public Class Class_tri
         Dim pr As Object = ed.GetEntity(slikaoznaci)
         Select Case pr.status
             Case PromptStatus.OK
-                Dim tr As Transaction = db.TransactionManager.StartTransaction()
+                tr = db.TransactionManager.StartTransaction()
                 Dim ent As Entity = pr.objectid.getobject(OpenMode.ForWrite)
                 If TypeOf ent Is BlockReference Then
                     Dim filList(1) As TypedValue
@@ -98,6 +100,10 @@ Partial Public Class Class_tri
             Case PromptStatus.Error
                 Exit Sub
         End Select
+        Exit Sub
+greska:
+        If tr IsNot Nothing Then tr.Dispose()
+        MsgBox(Err.Description)
     End Sub
     Public Shared Function circum(x1 As Double, y1 As Double, _
                 ByVal x2 As Double, ByVal y2 As Double, _
@@ -233,17 +239,23 @@ Partial Public Class Class_tri
             Dim id_array() As ObjectId
             id_array = ss.GetObjectIds()
             Using tr As Transaction = db.TransactionManager.StartTransaction()
-                num_obs = 0
-                For index = 0 To num_points - 1
+                Dim seen As New HashSet(Of Tuple(Of Double, Double))
+                index = 0
+                For num_obs = 0 To num_points - 1
                     Dim pointEntity As DBPoint = tr.GetObject(id_array(num_obs), OpenMode.ForWrite, False)
                     X(index) = pointEntity.Position(0)
                     Y(index) = pointEntity.Position(1)
                     ' Z is carried to the faces only. The triangulation itself uses X and Y alone.
                     Z(index) = pointEntity.Position(2)
-                    num_obs = num_obs + 1
+                    If seen.Add(Tuple.Create(X(index), Y(index))) Then
+                        index = index + 1
+                    Else
+                        num_blank = num_blank + 1
+                    End If
                 Next
                 tr.Commit()
             End Using
+            num_points = index
             If num_blank > 0 Then
                 ed.WriteMessage("Ignorirane su tocke s istim koordinatama.", num_blank)
             End If
