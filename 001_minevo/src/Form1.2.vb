@@ -299,8 +299,9 @@ Partial Public Class Form1
                         ' Formatting 0.6 with the current culture gives "0.6" or "0,6", so the
                         ' second character is the culture's decimal separator. Every field read
                         ' above is then rewritten to use it. For example, a stored "12.5" becomes
-                        ' "12,5" under a comma culture. Field values written back later carry this
-                        ' converted separator, not the one originally stored.
+                        ' "12,5" under a comma culture. Field values written back later, except the
+                        ' note, carry this converted separator, not the one originally stored.
+                        Dim napomena_izvorna As String = Q
                         Dim dec_sep = 0.6
 
                         Dim result_dec_sep = Mid(dec_sep.ToString, 2, 1)
@@ -441,7 +442,7 @@ Partial Public Class Form1
                             Dim preko_donji_rub_novog_tla_D As String = O
                             Dim elev_donjeg_ruba_novog_tla_D As String = P
 
-                            Dim napomena As String = Q
+                            Dim napomena As String = napomena_izvorna
 
                             ' The reference type defaults to "ID", and only RadioButton5 switches
                             ' it to "OD". The same choice drives the "DN/ID" or "DN/OD" wording of
