@@ -127,9 +127,12 @@ Partial Public Class Form1
             ' defaults, so the stored values must be applied last.
             ComboBox2.Text = podatak4_c
             ' Applied after ComboBox2, because a change of material selection runs
-            ' ComboBox2_SelectedIndexChanged, which resets ComboBox3, NumericUpDown3 and
-            ' NumericUpDown1 to that material's defaults.
+            ' ComboBox2_SelectedIndexChanged, which resets ComboBox1, ComboBox3, NumericUpDown3
+            ' and NumericUpDown1 to that material's defaults.
             NumericUpDown3.Value = CDec(G_PODATAK_DEB_CIJEV_ID)
+            NumericUpDown1.Value = CInt(podatak6_c)
+            ComboBox1.Text = podatak3_c
+            If ComboBox1.Text = "#" Then ComboBox1.Text = ""
             ComboBox3.Text = podatak5_c
 
             Button3.Visible = True
@@ -233,6 +236,7 @@ Partial Public Class Form1
 
             NumericUpDown1.Enabled = True 'kad se odabere pp korugirana dopusti unos vanjskog promjer
 
+            ComboBox2.Items.Clear()
             ComboBox1.Text = "HEPLAST"
             ComboBox2.Items.Add("PE KOR")
             ComboBox2.Items.Add("PP KOR")
