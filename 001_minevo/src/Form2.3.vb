@@ -195,10 +195,11 @@ Partial Public Class Form2
                             B13 = T3.X - T1.X
                             B23_prim = A13 * B32 - C13 * B13
 
-                            ' All three normal parts are zero when the three marks lie on one
-                            ' line. Then no plane is defined and nothing is written to
-                            ' NumericUpDown3.
-                            If A23_prim = 0 And A22_prim = 0 And B23_prim = 0 Then
+                            ' The Z part of the normal is zero when the three marks lie on one
+                            ' line in plan view. Then no plane gives a single height and nothing
+                            ' is written to NumericUpDown3.
+                            If B23_prim = 0 Then
+                                Me.Show()
                                 Exit Sub
                             End If
                             Dim D_prim As Double
@@ -388,7 +389,8 @@ Partial Public Class Form2
 
                             ' This is the same plane computation as for blocks, here on the
                             ' elevations parsed from the texts.
-                            If A23t_prim = 0 And A22t_prim = 0 And B23t_prim = 0 Then
+                            If B23t_prim = 0 Then
+                                Me.Show()
                                 Exit Sub
                             End If
                             Dim D__prim As Double
