@@ -32,8 +32,9 @@ Partial Public Class Form2
         presjek_ro = ""
         oblik_ro = "OKRUGLO"
         ' From here on, any statement that raises an error is skipped and execution continues with
-        ' the next line. A failed database call or a failed conversion therefore never stops the
-        ' handler: later steps run with whatever values were set before the failure.
+        ' the next line. A failed database call or a failed conversion therefore does not stop the
+        ' handler: later steps run with whatever values were set before the failure. The edit
+        ' paths stop only when the existing shaft cannot be opened or replaced.
         On Error Resume Next
 
         If TextBox1.Enabled = True Then
@@ -560,7 +561,9 @@ Partial Public Class Form2
                 db1 = doc1.Database
                 Using ts1 As Transaction = db1.TransactionManager.StartTransaction()
                     grupa_odvodnja = ts1.GetObject(db1.BlockTableId, OpenMode.ForRead)
+                    Err.Clear()
                     ent = ts1.GetObject(Specifikacija_id, OpenMode.ForWrite)
+                    If Err.Number <> 0 Then Exit Sub
                     RegTable = ts1.GetObject(db1.RegAppTableId, OpenMode.ForRead)
                     ' XData can only be attached under an application name that exists in the
                     ' RegApp table. The name is registered here inside the same transaction before
@@ -1313,7 +1316,9 @@ Partial Public Class Form2
                     kota_dn_usjeka_ro_RO = "0"
                 End If
 
+                Err.Clear()
                 ro_zamjeni(tocka1, rotacija1, podatak1_c, registered_app_name_ro, timedate_red_RO, naziv_okna_RO, promjer_okna_RO, dubina_okna_RO, broj_okna_RO, visina_HA_RO, visina_kote_sag_RO, kota_dna_RO, Novok_dubina_RO, a_kruti_otvor_RO, dno_rubnjaka_RO, dno_kan_RO, tip_grla_RO, tip_slivnokraka_RO, tip_vodno_zatvorenog_sustava_RO, broj_spojeva_RO, tip_okna_RO, podatak18_c, vrsta_RO, kote_zemlje_RO, kruna_poklopca_RO, poklopac_RO, konusna_rampa_RO, visina_konusne_rampe_RO, visina_poklopca_RO, prsten_RO, visina_prstena_RO, tip_konure_ro_RO, tip_usjeka_ro_RO, kota_dn_usjeka_ro_RO)
+                If Err.Number <> 0 Then Exit Sub
 
                 'KT
                 pomakni_kote_svih_uzduznih(timedate_red_RO, layer_specifikacija_public, "KT", visina_kote_sag_RO, visina_HA_RO)
