@@ -16,9 +16,9 @@ Partial Public Class Form_iskop2
     Private Sub Button2_Click(sender As System.Object, e As System.EventArgs) Handles Button2.Click
         PROMJENA_CELIJE = 0
 
-        ' From here on any runtime error skips the failing statement and drawing goes on, so a bad
-        ' cell or point does not abort the book.
-        On Error Resume Next
+        ' From here on any runtime error stops drawing, shows its description and closes the
+        ' form without committing the book.
+        On Error GoTo greska
 
         provjera_GL_lejera()
 
@@ -53,11 +53,12 @@ Partial Public Class Form_iskop2
         ' zadnji_i stays 0 when no SUMA row was found, and also when the only SUMA row is row 0.
         ' Both cases fall through to the search for three empty rows below.
         If zadnji_i = 0 Then
-            For y = 0 To zadnji_red
+            For y = 2 To zadnji_red
                 ' Each y whose first cell is empty, with the two cells above it also empty, sets
-                ' zadnji_i to y-2. The last such y in the grid wins.
+                ' zadnji_i to y-2. The first such y in the grid ends the search.
                 If (DataGridView1.Rows(y).Cells(0).Value Is Nothing) And (DataGridView1.Rows(y - 1).Cells(0).Value Is Nothing) And (DataGridView1.Rows(y - 2).Cells(0).Value Is Nothing) Then
                     zadnji_i = y - 2
+                    Exit For
                 End If
 
 
@@ -68,17 +69,17 @@ Partial Public Class Form_iskop2
         x = 0
         brojac = 0
         ' Up to index 20 the data fits on one page. Above that the page count is zadnji_i divided
-        ' by 19, rounded up. For example, 38 gives 2 pages and 40 gives 40 \ 19 + 1 = 3 pages.
+        ' by 20, rounded up. For example, 39 gives 39 \ 20 + 1 = 2 pages and 40 gives 2 pages.
         If zadnji_i < 21 Then
             x = 1
         Else
-            brojac = zadnji_i Mod 19
+            brojac = zadnji_i Mod 20
 
             If brojac = 0 Then
-                x = zadnji_i \ 19
+                x = zadnji_i \ 20
 
             Else
-                x = ((zadnji_i \ 19) + 1)
+                x = ((zadnji_i \ 20) + 1)
             End If
 
         End If
@@ -575,6 +576,10 @@ Partial Public Class Form_iskop2
             tr.Commit()
             tr.Dispose()
         End Using
+        Me.Close()
+        Exit Sub
+greska:
+        MsgBox(Err.Description)
         Me.Close()
     End Sub
 
