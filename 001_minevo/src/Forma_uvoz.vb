@@ -124,6 +124,7 @@ Public Class Forma_uvoz
                                 Dim acMText2 As DBText = New DBText
 
 
+                                acMText2.Position = acMText.Position
                                 acMText2.VerticalMode = acMText.VerticalMode
                                 acMText2.HorizontalMode = acMText.HorizontalMode
                                 acMText2.AlignmentPoint = acMText.AlignmentPoint
@@ -210,6 +211,7 @@ Public Class Forma_uvoz
                                 Dim acMText As DBText = CType(acEnt, DBText)
                                 Dim acMText2 As DBText = New DBText
 
+                                acMText2.Position = acMText.Position
                                 acMText2.VerticalMode = acMText.VerticalMode
                                 acMText2.HorizontalMode = acMText.HorizontalMode
                                 acMText2.AlignmentPoint = acMText.AlignmentPoint
@@ -443,6 +445,7 @@ Public Class Forma_uvoz
                                         CType(acEnt, DBText)
                                     Dim acMText2 As DBText = New DBText
 
+                                    acMText2.Position = acMText.Position
                                     acMText2.VerticalMode = acMText.VerticalMode
                                     acMText2.HorizontalMode = acMText.HorizontalMode
                                     acMText2.AlignmentPoint = acMText.AlignmentPoint
