@@ -543,6 +543,7 @@ Partial Module Module1
                                                 If mypalleteWD.ListView1.Items(i).SubItems(0).Text = broj_s Then
 
                                                     mypalleteWD.ListView1.Items.RemoveAt(i)
+                                                    LISTA_slike_UZDUZNOG.RemoveAt(i)
                                                     Exit For
                                                 End If
                                             Next
@@ -593,7 +594,7 @@ Partial Module Module1
                                         lijevi_prolaz_cijev = 1
 
                                         If InStr(1, oibovi_okana, ";") = 0 Then
-                                            oibovi_okana = broj_s
+                                            oibovi_okana = broj_s1
                                         Else
                                             ' Same removal of broj_s from the parallel slot 22 and
                                             ' slot 23 lists as in the branch above.
