@@ -32,9 +32,9 @@ Partial Module Module1
         Dim i As Integer
         Dim podatak_jedan As String
         Dim podatak_dva As String
-        ' This is set to 0 once per call. The lookup only writes it when oib_p matches a list
-        ' entry and never resets it. So if oib_p is absent from the list, the index from an
-        ' earlier match in this call is kept, or 0 if there was none.
+        ' This is set to 0 at the start of the call and again for each channel in a list. The
+        ' lookup only writes it when oib_p matches a list entry, so if oib_p is absent from the
+        ' list, the index stays 0.
         Dim daliimajos As Integer
         Dim broj_linije As String
         Dim tip_objekta As String
@@ -315,9 +315,8 @@ Partial Module Module1
                                 ' first position only KU stays shown. The other kinds are hidden,
                                 ' and every rewritten label is tagged FIXEDFIRST.
                                 If daliimajos = 0 Then 'ako nema
-                                    ' This block has no TDI check, so at the first position a TDI
-                                    ' label keeps the visible, untagged state set by the common
-                                    ' checks above.
+                                    ' At the first position a TDI label is hidden and tagged
+                                    ' FIXEDFIRST, as the other hidden kinds are.
                                     If podatak_jedan = oib_p And podatak_dva = "KT" Then
 
                                         ent.Visible = False
@@ -397,6 +396,19 @@ Partial Module Module1
                                         tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & podatak22 & "_P"), 0)
                                         tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
                                         tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "DLS"), 2)
+                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDFIRST"), 3)
+                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
+                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
+                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
+                                        Dim xVal_ll As New ResultBuffer(tip_koda_aaa)
+                                        ent.XData = xVal_ll
+                                    End If
+                                    If podatak_jedan = oib_p And podatak_dva = "TDI" Then
+                                        ent.Visible = False
+                                        Dim tip_koda_aaa(6) As TypedValue
+                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & podatak22 & "_P"), 0)
+                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
+                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "TDI"), 2)
                                         tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDFIRST"), 3)
                                         tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
                                         tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
@@ -577,6 +589,7 @@ Partial Module Module1
                 ' This is cleared for every channel. When no circle is found for this channel, the
                 ' previous channel's list is not reused and the position logic is skipped.
                 ispisi_ovo = ""
+                daliimajos = 0
                 acDoc = Application.DocumentManager.MdiActiveDocument
                 db = acDoc.Database
                 ' Each channel gets its own pair of transactions, committed before the next
@@ -636,16 +649,17 @@ Partial Module Module1
                 Try
 
                     ids = New ObjectIdCollection
-                    ' This filter accepts lines and block references only. Text carrying the label
-                    ' app name is not selected in this branch, unlike the single-channel filter.
-                    ' There are five slots: the two operators, two entity types and the app name.
-                    tv2 = New TypedValue(4) {}
+                    ' This filter accepts lines, block references and text, as the single-channel
+                    ' filter does.
+                    ' There are six slots: the two operators, three entity types and the app name.
+                    tv2 = New TypedValue(5) {}
                     tv2.SetValue(New TypedValue(DxfCode.Operator, "<or"), 0)
                     tv2.SetValue(New TypedValue(DxfCode.Start, "Line,"), 1)
                     tv2.SetValue(New TypedValue(DxfCode.Start, "INSERT"), 2)
+                    tv2.SetValue(New TypedValue(DxfCode.Start, "Text,"), 3)
 
-                    tv2.SetValue(New TypedValue(DxfCode.Operator, "or>"), 3)
-                    tv2.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & niz(brojac) & "_P"), 4)
+                    tv2.SetValue(New TypedValue(DxfCode.Operator, "or>"), 4)
+                    tv2.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & niz(brojac) & "_P"), 5)
                     sf2 = New SelectionFilter(tv2)
                     ed = Application.DocumentManager.MdiActiveDocument.Editor
                     sres2 = ed.SelectAll(sf2)
@@ -774,9 +788,8 @@ Partial Module Module1
 
                                 Else
                                     niz2 = ispisi_ovo.Split(";")  'zapisi u kanal info koji su brojevi!
-                                    ' daliimajos is not reset for a new channel. If oib_p is not
-                                    ' in this channel's list, the index found for an earlier
-                                    ' channel decides which block runs below.
+                                    ' daliimajos is reset for each channel, so if oib_p is not in
+                                    ' this channel's list, the first-position rule runs below.
                                     For i = 0 To UBound(niz2)
                                         If oib_p = niz2(i) Then
 
