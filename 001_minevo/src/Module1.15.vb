@@ -48,7 +48,7 @@ Partial Module Module1
 
                 Using acTrans As Transaction = acCurDb.TransactionManager.StartTransaction()
 
-                    Dim acEnt As Teigha.DatabaseServices.Entity = CType(resul.objectid.getobject(OpenMode.ForWrite), Teigha.DatabaseServices.Entity)
+                    Dim acEnt As Teigha.DatabaseServices.Entity = CType(resul.objectid.getobject(OpenMode.ForRead), Teigha.DatabaseServices.Entity)
                     If TypeOf acEnt Is BlockReference Then
                         objekt = CType(acEnt, BlockReference)
                         vrati_tocku_uzduzni = objekt.Position
@@ -146,7 +146,7 @@ Partial Module Module1
 
                 Using acTrans As Transaction = acCurDb.TransactionManager.StartTransaction()
 
-                    Dim acEnt As Teigha.DatabaseServices.Entity = CType(resul.objectid.getobject(OpenMode.ForWrite), Teigha.DatabaseServices.Entity)
+                    Dim acEnt As Teigha.DatabaseServices.Entity = CType(resul.objectid.getobject(OpenMode.ForRead), Teigha.DatabaseServices.Entity)
                     ' Gets the colour of the picked entity's layer, or 0 if no layer matches, to
                     ' preselect it in the dialog.
                     Dim qq = provjera_boje_lejera1(acEnt.Layer)
