@@ -416,6 +416,7 @@ Partial Module Module1
                                     ' application name, so index 1 is the pipe identifier and
                                     ' index 2 the "TEKST CIJEVI" marker written by this command.
                                     Dim In_0 As Integer = 0
+                                    Dim m_Label_Pipe As String = ""
 
                                     Dim m_dbobjsel As Teigha.DatabaseServices.Entity = CType(Trans.GetObject(m_Cijev_objid, OpenMode.ForWrite), Teigha.DatabaseServices.Entity)
 
@@ -431,6 +432,7 @@ Partial Module Module1
 
                                         If In_0 = 1 Then
                                             m_PipeX_Variable = m_tmpValue.Value.ToString
+                                            m_Label_Pipe = m_PipeX_Variable
                                         End If
                                         If In_0 = 2 Then
                                             m_Xdata_Pipe_Variable = m_tmpValue.Value.ToString
@@ -599,7 +601,7 @@ Partial Module Module1
                                     ' removes its earlier labels before new ones are added, and
                                     ' labels of other pipes on the same layer are kept. Changing
                                     ' either value in the writer breaks this match.
-                                    If m_Xdata_Pipe_Variable = "TEKST CIJEVI" And m_Xdata_Pipe = m_PipeX_Variable Then
+                                    If m_Xdata_Pipe_Variable = "TEKST CIJEVI" And m_Xdata_Pipe = m_Label_Pipe Then
                                         m_dbobjsel.Erase()
                                     End If
                                 Next
@@ -724,7 +726,7 @@ Partial Module Module1
                                         ' dropped, which is the suffix plus the one before it:
                                         ' "ABC-KOR" prints "ABC".
                                         If Right(m_PipeG, 3) = "KOR" Then
-                                            m_Mtext_SLOJ.TextString = Left(m_PipeG, m_PipeG.Length - 4) & " " & "DN" & m_PipeH
+                                            m_Mtext_SLOJ.TextString = Left(m_PipeG, System.Math.Max(0, m_PipeG.Length - 4)) & " " & "DN" & m_PipeH
                                         Else
                                             m_Mtext_SLOJ.TextString = m_PipeG & " " & "DN" & m_PipeH
                                         End If
@@ -740,7 +742,7 @@ Partial Module Module1
                                         ' unchanged.
                                         If m_Separator = "ID" Or m_Separator = "OD" Then
                                             If Right(m_PipeG, 3) = "KOR" Then
-                                                m_Mtext_SLOJ.TextString = Left(m_PipeG, m_PipeG.Length - 4) & " " & "DN/" & m_Separator & " " & m_PipeH & " " & "SN" & m_PipeI
+                                                m_Mtext_SLOJ.TextString = Left(m_PipeG, System.Math.Max(0, m_PipeG.Length - 4)) & " " & "DN/" & m_Separator & " " & m_PipeH & " " & "SN" & m_PipeI
                                             Else
                                                 m_Mtext_SLOJ.TextString = m_PipeG & " " & "DN/" & m_Separator & " " & m_PipeH & " " & "SN" & m_PipeI
                                             End If
@@ -1101,7 +1103,7 @@ Partial Module Module1
                                     m_Mtext_SLOJ.TextString = "DN" & m_PipeH
                                     If mypalleteWD.CheckBox4.Checked = True And mypalleteWD.CheckBox5.Checked = False Then
                                         If Right(m_PipeG, 3) = "KOR" Then
-                                            m_Mtext_SLOJ.TextString = Left(m_PipeG, m_PipeG.Length - 4) & " " & "DN" & m_PipeH
+                                            m_Mtext_SLOJ.TextString = Left(m_PipeG, System.Math.Max(0, m_PipeG.Length - 4)) & " " & "DN" & m_PipeH
                                         Else
                                             m_Mtext_SLOJ.TextString = m_PipeG & " " & "DN" & m_PipeH
                                         End If
@@ -1114,7 +1116,7 @@ Partial Module Module1
                                     If mypalleteWD.CheckBox4.Checked = True And mypalleteWD.CheckBox5.Checked = True Then
                                         If m_Separator = "ID" Or m_Separator = "OD" Then
                                             If Right(m_PipeG, 3) = "KOR" Then
-                                                m_Mtext_SLOJ.TextString = Left(m_PipeG, m_PipeG.Length - 4) & " " & "DN/" & m_Separator & " " & m_PipeH & " " & "SN" & m_PipeI
+                                                m_Mtext_SLOJ.TextString = Left(m_PipeG, System.Math.Max(0, m_PipeG.Length - 4)) & " " & "DN/" & m_Separator & " " & m_PipeH & " " & "SN" & m_PipeI
                                             Else
                                                 m_Mtext_SLOJ.TextString = m_PipeG & " " & "DN/" & m_Separator & " " & m_PipeH & " " & "SN" & m_PipeI
                                             End If
