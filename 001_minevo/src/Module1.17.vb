@@ -254,6 +254,7 @@ Partial Module Module1
                 If RBtip = "CIJEV" Or RBtip = "REVIZIJSKO OKNO" Then
 
                     'pronadi broj kanala!
+                    If LEJER_GL_OBJEKTA_zakreni_kan.Length <= 10 Then Exit Sub
                     broj_k_zakreni_kanal_public = Right(LEJER_GL_OBJEKTA_zakreni_kan, LEJER_GL_OBJEKTA_zakreni_kan.Length - 10)
 
 
@@ -577,6 +578,7 @@ Partial Module Module1
 
                     ' Nothing is read back from the dialog here.
                     Bricscad.ApplicationServices.Application.ShowModalDialog(zakrenuti_kanal)
+                    zakrenuti_kanal.Dispose()
 
                 End If
 
