@@ -221,6 +221,7 @@ Partial Module Module1
                                 If Mid(xx.ToString, 2, 1) = "." Then
 
                                     vrsta_profila = vrsta_profila.Replace(",", ".")
+                                    GLAVNA_DN_CIJEVI = GLAVNA_DN_CIJEVI.Replace(",", ".")
                                     najmanji_broj_palet = najmanji_broj_palet.Replace(",", ".")
                                     najveci_broj_palet = najveci_broj_palet.Replace(",", ".")
                                     maksimalni_kut_lomljenja_cijevi = maksimalni_kut_lomljenja_cijevi.Replace(",", ".")
@@ -251,6 +252,7 @@ Partial Module Module1
                                 If Mid(xx1.ToString, 2, 1) = "," Then
 
                                     vrsta_profila = vrsta_profila.Replace(".", ",")
+                                    GLAVNA_DN_CIJEVI = GLAVNA_DN_CIJEVI.Replace(".", ",")
                                     najmanji_broj_palet = najmanji_broj_palet.Replace(".", ",")
                                     najveci_broj_palet = najveci_broj_palet.Replace(".", ",")
                                     maksimalni_kut_lomljenja_cijevi = maksimalni_kut_lomljenja_cijevi.Replace(".", ",")
@@ -384,7 +386,7 @@ Partial Module Module1
                                         End If
 
                                     Catch ex As System.Exception
-
+                                        doc.Editor.WriteMessage(vbCrLf & "Greska pri crtanju polilinije: " & ex.Message)
 
                                     End Try
 
@@ -408,7 +410,7 @@ Partial Module Module1
             End If
 
         Catch ex As System.Exception
-
+            doc.Editor.WriteMessage(vbCrLf & "Greska: " & ex.Message)
         End Try
 
     End Sub
