@@ -299,7 +299,7 @@ Partial Module Module1
                     Dim okno_na_sloju As Integer = 0
                     Dim promjer As Double = CDbl(Cijev_promjer(i_cijev))
                     Dim polumjer_unutarnji As Double = (promjer + debljina_stijenke) / 2
-                    Dim polumjer_vanjski As Double = promjer + debljina_stijenke
+                    Dim polumjer_vanjski As Double = (promjer + debljina_stijenke) / 2
                     Dim vrsta_spoja As String = ""
                     ' With ID the diameter is the bore; with OD the wall is removed twice.
                     ' Example: ID 300, wall 20 gives radii 150 and 170 mm; OD 315, wall 12.1 gives
@@ -320,11 +320,11 @@ Partial Module Module1
                     Dim kota_pocetka As Double = 0
                     Dim kota_kraja As Double = 0
                     Dim kota_izlaza_okna As Double = 0
-                    ' Right throws when the layer name is shorter than 10 characters. Otherwise
+                    ' A layer name shorter than 10 characters gives an empty part. Otherwise
                     ' the first 10 characters are dropped, e.g. a 14-character layer name keeps
                     ' its last 4. This part must match an inlet name and the channel-settings
                     ' regapp suffix.
-                    Dim naziv_kanala_sloja As String = Right(Cijev_sloj(i_cijev), Cijev_sloj(i_cijev).Length - 10)
+                    Dim naziv_kanala_sloja As String = Right(Cijev_sloj(i_cijev), Math.Max(0, Cijev_sloj(i_cijev).Length - 10))
 
                     For k_okno As Integer = 0 To Okno_oznaka.Count - 1
                         ' An end point matches a shaft when X and Y both lie strictly within 0.06
@@ -525,6 +525,7 @@ Partial Module Module1
                             End If
                             trans_solida.Commit()
                         Catch ex As System.Exception
+                            ed_solida.WriteMessage(vbLf & ex.Message)
                         End Try
                     End Using
                     ' The temporary profile and path are erased in the outer transaction after the
@@ -583,6 +584,7 @@ Partial Module Module1
                                     izmjena_lejer_solida(solid.ObjectId, Cijev_sloj(i_cijev))
                                     trans_solida.Commit()
                                 Catch ex As System.Exception
+                                    ed_luka.WriteMessage(vbLf & ex.Message)
                                 End Try
                             End Using
                             krug2.Erase()
@@ -717,6 +719,7 @@ Partial Module Module1
                                 End If
                                 trans_solida.Commit()
                             Catch ex As System.Exception
+                                ed_solida.WriteMessage(vbLf & ex.Message)
                             End Try
                         End Using
                         krug.Erase()
@@ -842,6 +845,7 @@ Partial Module Module1
                                 End If
                                 trans_solida.Commit()
                             Catch ex As System.Exception
+                                ed_solida.WriteMessage(vbLf & ex.Message)
                             End Try
                         End Using
                         poligon.Erase()
