@@ -241,8 +241,6 @@ Partial Module Module1
 
                 acBlkTbltr = CType(tr.GetObject(acBlkTbl(BlockTableRecord.ModelSpace), OpenMode.ForWrite), BlockTableRecord)
 
-                acBlkTbltr.Origin = tocka
-
                 acBlkTbltr.AppendEntity(objAcadBlockRef)
 
                 ' The reference is created at cord1 and only moved here. Rotation is in radians
@@ -343,7 +341,6 @@ Partial Module Module1
                 Dim acBlkTblr As BlockTableRecord 'ulaz u model space
 
                 acBlkTblr = CType(tr.GetObject(acBlkTbl(BlockTableRecord.ModelSpace), OpenMode.ForWrite), BlockTableRecord)
-                acBlkTblr.Origin = tocka
 
                 acBlkTblr.AppendEntity(objAcadBlockRef)
 
