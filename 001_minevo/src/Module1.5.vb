@@ -87,13 +87,13 @@ Partial Friend Module Module1
                     Dim newRec As New LayerTableRecord
                     newRec.Name = ime_l
                     ' ESS_BROJ_KANALA_K is a String and is converted to a number here, so
-                    ' non-numeric text throws. Channels above 260 wrap round, e.g. 300 Mod 260 =
-                    ' 40.
-                    If ESS_BROJ_KANALA_K <= 260 Then
+                    ' non-numeric text throws. Channels above 255 wrap round into 1-255, e.g. 300
+                    ' becomes 45.
+                    If ESS_BROJ_KANALA_K <= 255 Then
                         newRec.Color = Color.FromColorIndex(ColorMethod.ByAci, ESS_BROJ_KANALA_K)
                     Else
                         Dim i As Integer
-                        i = ESS_BROJ_KANALA_K Mod 260
+                        i = ((ESS_BROJ_KANALA_K - 1) Mod 255) + 1
                         newRec.Color = Color.FromColorIndex(ColorMethod.ByAci, i)
 
                     End If
@@ -157,7 +157,7 @@ Partial Friend Module Module1
                 ' Iterate through the layer table looking for the requested entry
                 For Each layerId As ObjectId In layerTbl
                     Dim layerTblRcd As LayerTableRecord = acTrans.GetObject(layerId, OpenMode.ForWrite)
-                    If layerId = layerTbl(ime_l) Then
+                    If layerTbl.Has(ime_l) AndAlso layerId = layerTbl(ime_l) Then
 
                         layerTblRcd.IsHidden = False
                         layerTblRcd.IsLocked = False
@@ -192,7 +192,7 @@ Partial Friend Module Module1
             ' Iterate through the layer table looking for the requested entry
             For Each layerId As ObjectId In layerTbl
                 Dim layerTblRcd As LayerTableRecord = acTrans.GetObject(layerId, OpenMode.ForWrite)
-                If layerId = layerTbl(ime_l) Then
+                If layerTbl.Has(ime_l) AndAlso layerId = layerTbl(ime_l) Then
                     ' The loop does not stop at the match, so every layer record is still opened.
                     sr = layerTblRcd.Color.ColorNameForDisplay
                 End If
