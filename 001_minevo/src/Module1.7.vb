@@ -867,12 +867,12 @@ Partial Module Module1
                             ' gives km_dio 1 and m_dio "234.57", shown as "1+234.57". Format
                             ' uses the current culture, so the decimal separator may be a
                             ' comma, as in the "0+000,00" default.
-                            If CLng(stacionaza) \ 1000 = 0 Then
+                            If CLng(Math.Truncate(stacionaza)) \ 1000 = 0 Then
                                 km_dio = "0"
                                 m_dio = Math.Round(stacionaza Mod 1000, 2)
                                 m_dio = Format(stacionaza Mod 1000, "000.00")
                             Else
-                                km_dio = CLng(stacionaza) \ 1000
+                                km_dio = CLng(Math.Truncate(stacionaza)) \ 1000
                                 m_dio = Math.Round(stacionaza Mod 1000, 2)
                                 m_dio = Format(stacionaza Mod 1000, "000.00")
                             End If
@@ -901,8 +901,8 @@ Partial Module Module1
                                 Else
                                     Dim poz_tren_str() As String = poz_tren.Split(";"c)
                                     Dim poz_sljed_str() As String = poz_sljed.Split(";"c)
-                                    Dim dx2 As Double = ((CDbl(poz_sljed_str(0)) * (1 / br_m) - CDbl(poz_tren_str(0))) * (1 / br_m)) ^ 2
-                                    Dim dy2 As Double = ((CDbl(poz_sljed_str(1)) * (1 / br_m) - CDbl(poz_tren_str(1))) * (1 / br_m)) ^ 2
+                                    Dim dx2 As Double = ((CDbl(poz_sljed_str(0)) - CDbl(poz_tren_str(0))) * (1 / br_m)) ^ 2
+                                    Dim dy2 As Double = ((CDbl(poz_sljed_str(1)) - CDbl(poz_tren_str(1))) * (1 / br_m)) ^ 2
                                     Dim udaljenost As Double = Math.Sqrt(dx2 + dy2)
                                     Dim udaljenost_r As Double = Math.Round(udaljenost, 2)
                                     Dim stacionaza As Double = CDbl(poz_tren_str(2)) + udaljenost_r
@@ -917,12 +917,12 @@ Partial Module Module1
                                     crtanje_uzduznog_module.promjeni_podatke_ro_stacionaza(oib_sljed, stacionaza.ToString, "ESS_KANAL_" & oznaka_kanala_k)
                                     Dim km_dio As String = "0"
                                     Dim m_dio As String = "0"
-                                    If CLng(stacionaza) \ 1000 = 0 Then
+                                    If CLng(Math.Truncate(stacionaza)) \ 1000 = 0 Then
                                         km_dio = "0"
                                         m_dio = Math.Round(stacionaza Mod 1000, 2)
                                         m_dio = Format(stacionaza Mod 1000, "000.00")
                                     Else
-                                        km_dio = CLng(stacionaza) \ 1000
+                                        km_dio = CLng(Math.Truncate(stacionaza)) \ 1000
                                         m_dio = Math.Round(stacionaza Mod 1000, 2)
                                         m_dio = Format(stacionaza Mod 1000, "000.00")
                                     End If
@@ -951,8 +951,8 @@ Partial Module Module1
                                     Else
                                         Dim poz_tren_str() As String = poz_tren.Split(";"c)
                                         Dim poz_sljed_str() As String = poz_sljed.Split(";"c)
-                                        Dim dx2 As Double = ((CDbl(poz_sljed_str(0)) * (1 / br_m) - CDbl(poz_tren_str(0))) * (1 / br_m)) ^ 2
-                                        Dim dy2 As Double = ((CDbl(poz_sljed_str(1)) * (1 / br_m) - CDbl(poz_tren_str(1))) * (1 / br_m)) ^ 2
+                                        Dim dx2 As Double = ((CDbl(poz_sljed_str(0)) - CDbl(poz_tren_str(0))) * (1 / br_m)) ^ 2
+                                        Dim dy2 As Double = ((CDbl(poz_sljed_str(1)) - CDbl(poz_tren_str(1))) * (1 / br_m)) ^ 2
                                         Dim udaljenost As Double = Math.Sqrt(dx2 + dy2)
                                         Dim udaljenost_r As Double = Math.Round(udaljenost, 2)
                                         Dim stacionaza As Double = CDbl(poz_tren_str(2)) + udaljenost_r
@@ -964,12 +964,12 @@ Partial Module Module1
                                         crtanje_uzduznog_module.promjeni_podatke_ro_stacionaza(oib_sljed, stacionaza.ToString, "ESS_KANAL_" & oznaka_kanala_k)
                                         Dim km_dio As String = "0"
                                         Dim m_dio As String = "0"
-                                        If CLng(stacionaza) \ 1000 = 0 Then
+                                        If CLng(Math.Truncate(stacionaza)) \ 1000 = 0 Then
                                             km_dio = "0"
                                             m_dio = Math.Round(stacionaza Mod 1000, 2)
                                             m_dio = Format(stacionaza Mod 1000, "000.00")
                                         Else
-                                            km_dio = CLng(stacionaza) \ 1000
+                                            km_dio = CLng(Math.Truncate(stacionaza)) \ 1000
                                             m_dio = Math.Round(stacionaza Mod 1000, 2)
                                             m_dio = Format(stacionaza Mod 1000, "000.00")
                                         End If
