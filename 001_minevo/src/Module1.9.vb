@@ -21,9 +21,9 @@ Partial Module Module1
     ''' is, or renumbered and redrawn.
     ''' </summary>
     Public Function rekonekt_okna()
-        ' With this in force, an exception in any statement does not end the command. Execution
-        ' continues with the next statement, and variables keep the value they held before.
-        On Error Resume Next
+        ' With this in force, an exception in any statement ends the command. Open transactions
+        ' are disposed without commit, and the error text is shown to the user.
+        On Error GoTo Greska_rekonekt
 
         Dim ume As Point3d
         Dim txt1a As String = ""
@@ -988,6 +988,9 @@ Re_21:
             trans1.Dispose()
         End Using
 
+        Exit Function
+Greska_rekonekt:
+        MsgBox(Err.Description, vbOKOnly, "ElneVo")
     End Function
 
 End Module
