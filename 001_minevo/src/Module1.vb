@@ -340,8 +340,8 @@ Partial Module Module1
         Dim Type_BlockName As String = "0"
         'oib
         Dim Konacni_vrijednost As String = "0"
-        ' Declared outside the loop, so the type is not reset for each text. A buffer with fewer
-        ' than three items keeps the type read from the previous text.
+        ' Declared outside the loop and reset for each text, so a buffer with fewer than three
+        ' items leaves the type at "0".
         Dim Konacni_type As String = "0"
 
         Dim acDoc As Bricscad.ApplicationServices.Document = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
@@ -408,6 +408,7 @@ Partial Module Module1
                         ' Item 0 of the buffer is the application name itself, so the data starts
                         ' at item 1. Item 1 is read as the value and item 2 as the type compared
                         ' with "TDI" below.
+                        Konacni_type = "0"
                         enumerator = acResBuf.GetEnumerator
                         While enumerator.MoveNext
                             typedvalue = enumerator.Current
@@ -573,7 +574,7 @@ Partial Module Module1
 
                 Using acTransSweep As Transaction = acCurDb.TransactionManager.StartTransaction
 
-                    ' Any sweep failure is swallowed. No solid is added, but the outer transaction
+                    ' Any sweep failure is reported on the command line. No solid is added, but the outer transaction
                     ' still erases the helpers and commits, so the drawing is left unchanged.
                     Try
                         Dim acEntToSweep As Teigha.DatabaseServices.Entity
@@ -614,7 +615,7 @@ Partial Module Module1
 
                         acTransSweep.Commit()
                     Catch exSweep As System.Exception
-
+                        acDocEd.WriteMessage(vbLf & exSweep.Message)
                     End Try
                 End Using
 
