@@ -283,6 +283,7 @@ Partial Module Module2
                         For y = 0 To UBound(Lista_kanalA)
 
                             Dim Broj_kanala_1 As String = Lista_kanalA(y)
+                            If Broj_kanala_1 = "" Then Continue For
 
                             Dim Lejer_kanala_ As String = "Kanal_" & Broj_kanala_1
                             Dim medjuvrijeme_predah As String = "Mjesoviti"
