@@ -672,13 +672,13 @@ Partial Module Module2
 														' The chainage is split into thousands and
 														' remainder. Example: 1234.567 gives "1+234.57", and
 														' 87.5 gives "0+087.50".
-														If CLng(dddss1_ss) \ 1000 = 0 Then
+														If CLng(Math.Truncate(dddss1_ss)) \ 1000 = 0 Then
 															dddddrrrr1 = "0"
 
 															dddddrrrr3 = Math.Round(dddss1_ss Mod 1000, 2)
 															dddddrrrr3 = Format(dddss1_ss Mod 1000, "000.00")
 														Else
-															dddddrrrr1 = CLng(dddss1_ss) \ 1000
+															dddddrrrr1 = CLng(Math.Truncate(dddss1_ss)) \ 1000
 															dddddrrrr3 = Math.Round(dddss1_ss Mod 1000, 2)
 															dddddrrrr3 = Format(dddss1_ss Mod 1000, "000.00")
 														End If
@@ -873,13 +873,13 @@ Partial Module Module2
 														Dim dddddrrrr1 As String = "0"
 														Dim dddddrrrr3 As String = "0"
 														Dim dddss1_ss As Double = pppOK3 + pokareje_oib3
-														If CLng(dddss1_ss) \ 1000 = 0 Then
+														If CLng(Math.Truncate(dddss1_ss)) \ 1000 = 0 Then
 															dddddrrrr1 = "0"
 
 															dddddrrrr3 = Math.Round(dddss1_ss Mod 1000, 2)
 															dddddrrrr3 = Format(dddss1_ss Mod 1000, "000.00")
 														Else
-															dddddrrrr1 = CLng(dddss1_ss) \ 1000
+															dddddrrrr1 = CLng(Math.Truncate(dddss1_ss)) \ 1000
 															dddddrrrr3 = Math.Round(dddss1_ss Mod 1000, 2)
 															dddddrrrr3 = Format(dddss1_ss Mod 1000, "000.00")
 														End If
