@@ -130,9 +130,9 @@ Partial Module Module2
                     Exit Sub
                 End If
                 ' Elevation is the height above the marker plus the base level in item 5, which
-                ' CInt turns into a whole number. Marker Y 100, pick Y 112.347 and base "3" give
+                ' CDbl reads as a number. Marker Y 100, pick Y 112.347 and base "3" give
                 ' 12.347 + 3 = 15.347.
-                Dim kotavrh As Double = pttmeta.y - ptmeta.y + CInt(freimversion)
+                Dim kotavrh As Double = pttmeta.y - ptmeta.y + CDbl(freimversion)
                 optPoint.Message = vbLf & "Oznacite tocku ubacaja vrijednosti (ili pritisnite ESC za izlaz): "
                 optPoint.UseBasePoint = False
                 resPoint = oDoc.Editor.GetPoint(optPoint)
@@ -264,7 +264,7 @@ Partial Module Module2
                                 ' Measured from the marker's current position in the same way as
                                 ' pop5_sub. Marker Y 100, pick Y 112.347 and base "3" give 15.347,
                                 ' shown as "KN = 15.35".
-                                Dim kotavrh As Double = pttmeta.y - oBlockRef.Position.y + CInt(freimversion)
+                                Dim kotavrh As Double = pttmeta.y - oBlockRef.Position.y + CDbl(freimversion)
                                 optPoint.Message = vbLf & "Oznacite tocku ubacaja kote (ili pritisnite ESC za izlaz): "
 
                                 ' The base point makes the cursor rubber-band from the elevation
