@@ -32,7 +32,7 @@ Public Class AppExtension
                                 If vEntTemp.GetType IsNot GetType(BlockReference) OrElse vObjTemp.XData Is Nothing Then Exit For
                                 vaidodaci = ""
                                 Dim rb As ResultBuffer = vObjTemp.GetXDataForApplication("ESScad")
-
+                                If rb Is Nothing Then Continue For
 
                                 Dim Values As TypedValue() = rb.AsArray
                                 rb.Dispose()
