@@ -50,7 +50,7 @@ Partial Public Class Class_tri
 
                 Dim acBlkTbl = DirectCast(acTrans.GetObject(acCurDb.BlockTableId, OpenMode.ForRead, False), BlockTable)
 
-                Dim acBlkTblRec = DirectCast(acTrans.GetObject(acBlkTbl(BlockTableRecord.ModelSpace), OpenMode.ForWrite, False), BlockTableRecord)
+                Dim acBlkTblRec = DirectCast(acTrans.GetObject(acBlkTbl(BlockTableRecord.ModelSpace), OpenMode.ForRead, False), BlockTableRecord)
 
                 Dim acSSFtrVls(1) As TypedValue
                 ' Only 3DFACE entities on layer CP_UREDENI_TEREN are read.
@@ -71,7 +71,7 @@ Partial Public Class Class_tri
                     Dim aNewObj As Object
 
                     For Each aNewObj In acIdArr
-                        Dim acEnt As Entity = acTrans.GetObject(aNewObj, OpenMode.ForWrite)
+                        Dim acEnt As Entity = acTrans.GetObject(aNewObj, OpenMode.ForRead)
                         provjera_SP_lejera(acEnt.Layer)
 
                         If TypeOf acEnt Is Face Then
@@ -196,9 +196,10 @@ Partial Public Class Class_tri
                     y_usporedni = (a_pl * b_pl) - (c_pl * d_pl)
 
                     ' All three parts are zero only when the vertices are collinear or coincide in
-                    ' 3D. Then 0 is returned at once and no later face is tried.
-                    If x_usporedni = 0 And z_usporedni = 0 And y_usporedni = 0 Then
-                        Return 0
+                    ' 3D. The Z part alone is zero when the vertices are collinear in plan. In
+                    ' both cases no height follows from this face and the next face is tried.
+                    If y_usporedni = 0 Then
+                        Continue For
 
                     End If
 
@@ -314,8 +315,8 @@ Partial Public Class Class_tri
                     d_pl = pnt3_ok.X - pnt1_ok.X
                     y_usporedni = (a_pl * b_pl) - (c_pl * d_pl)
 
-                    If x_usporedni = 0 And z_usporedni = 0 And y_usporedni = 0 Then
-                        Return 0
+                    If y_usporedni = 0 Then
+                        Continue For
 
                     End If
 
