@@ -372,9 +372,9 @@ Public Class crtanje_kanala
         If brojac_sahti > 0 Then
 
             If mypalleteWD.CheckBox1.Checked = False Then
-                ' The free-direction preview runs to the raw cursor BasePt. The end manhole below
-                ' is drawn at v_tocka_kanala.
-                draw.Geometry.WorldLine(stara_v_tocka_kanala, BasePt)
+                ' The free-direction preview runs to v_tocka_kanala, where the end manhole below
+                ' is drawn.
+                draw.Geometry.WorldLine(stara_v_tocka_kanala, v_tocka_kanala)
             Else
                 ' This repeats the projection from Sampler to draw the fixed-angle line.
                 ' NumericUpDown2 is not applied here.
