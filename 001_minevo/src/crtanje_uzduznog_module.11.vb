@@ -387,14 +387,13 @@ Partial Module crtanje_uzduznog_module
                                     End If
                                 End If
                             Next
-
-                            '*************************PROMJENA PODATAKA U BAZI**********************************************
-                            pom_str = pozicija_point.Y - tocka_pointera.Y + visina_kote_P
-                            pom_str = Format(CDbl(pom_str), "0.00")
-
-                            promjeni_podatke_ro_object_id(id, tocka_kt.Y, pom_str, "KD", bref_offset.Layer, broj_u_listi)
-
                         End If
+
+                        '*************************PROMJENA PODATAKA U BAZI**********************************************
+                        pom_str = pozicija_point.Y - tocka_pointera.Y + visina_kote_P
+                        pom_str = Format(CDbl(pom_str), "0.00")
+
+                        promjeni_podatke_ro_object_id(id, tocka_kt.Y, pom_str, "KD", bref_offset.Layer, broj_u_listi)
 
                         ' The marker moves only after the line and text updates, which compare
                         ' against its old position.
