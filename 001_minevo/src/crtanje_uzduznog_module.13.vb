@@ -59,6 +59,7 @@ Partial Module crtanje_uzduznog_module
                     Dim ResBuf As ResultBuffer
                     Dim oneBloc_Cnt As Integer = 0
                     Dim pozicija_bloka_P As Point3d = BR1.Position
+                    visinski_pomak = 0
                     ' Data is read under the block's own layer name, not lejer_r. Entry 0 is the
                     ' application name, so the fields start at entry 1.
                     ResBuf = ent.GetXDataForApplication(BR1.Layer & "_P")
@@ -102,7 +103,7 @@ Partial Module crtanje_uzduznog_module
                     Dim prefilter_P As ObjectIdCollection = New ObjectIdCollection
                     ' If no ESSO_KT block matches, this stays at the origin. If several match, the
                     ' last one wins.
-                    Dim pozicija_bloka_P_P As Point3d
+                    Dim pozicija_bloka_P_P As Point3d = Point3d.Origin
                     Dim acTypValAr_P(3) As TypedValue
                     acTypValAr_P.SetValue(New TypedValue(DxfCode.BlockName, "ESSO_KT"), 0)
                     acTypValAr_P.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, BR1.Layer & "_P"), 1)
