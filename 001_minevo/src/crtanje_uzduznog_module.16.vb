@@ -588,9 +588,9 @@ Partial Module crtanje_uzduznog_module
                                                 ESS_KOTA4_POKLOPAC10(pozicija) = ESS_KOTA_POKLOPCA
 
                                                 ' brojac ends as the number of matched manholes and
-                                                ' sets how many are drawn. It must be at least 1,
-                                                ' because ESS_KM1(brojac - 1) is read at 539 and
-                                                ' 564.
+                                                ' sets how many are drawn. With none matched the
+                                                ' function returns before drawing, as ESS_KM1(brojac
+                                                ' - 1) is read below.
                                                 rbCounter_id = rbCounter_id + 1
                                                 brojac = rbCounter_id
                                             End If ' REVIZIJSKO OKNO
@@ -608,6 +608,10 @@ Partial Module crtanje_uzduznog_module
 
                 Next
                 ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
+                If brojac = 0 Then
+                    trans.Commit()
+                    Return True
+                End If
                 provjera_GL_lejera()
                 ' Runs before the first entity is placed on "ESS_RO" or lejer.
                 kreiraj_lejer("ESS_RO")
@@ -1697,13 +1701,13 @@ Partial Module crtanje_uzduznog_module
                         pad_KANALA = CDbl(ESS_KM1(i))
                         prva_znamenka_pada = "0"
                         poslijed_zn_pada = "0"
-                        If CLng(pad_KANALA) \ 1000 = 0 Then
+                        If CLng(Math.Truncate(pad_KANALA)) \ 1000 = 0 Then
                             prva_znamenka_pada = "0"
                             poslijed_zn_pada = Math.Round(pad_KANALA Mod 1000, 2)
 
                             poslijed_zn_pada = Format(pad_KANALA Mod 1000, "000.00")
                         Else
-                            prva_znamenka_pada = CLng(pad_KANALA) \ 1000
+                            prva_znamenka_pada = CLng(Math.Truncate(pad_KANALA)) \ 1000
                             poslijed_zn_pada = Math.Round(pad_KANALA Mod 1000, 2)
 
                             poslijed_zn_pada = Format(pad_KANALA Mod 1000, "000.00")
@@ -2092,7 +2096,7 @@ Partial Module crtanje_uzduznog_module
                             tekst_razmak_spojnice_kanala = "DN" & ESS_LUK(j - 1)
                             ' ESS_LUK holds millimetres, and PROMJER_O_ is the same diameter
                             ' in drawing units. Example: "300" gives 0.3.
-                            PROMJER_O_ = CDec(ESS_LUK(j - 1)) * 0.001
+                            PROMJER_O_ = If(ESS_LUK(j - 1) = "", 0, CDec(ESS_LUK(j - 1)) * 0.001)
                             ESCAD_CID_kanal = ESS_OD(j - 1)
 
                             If Not ESS_LUK(j - 1) = "" Then
