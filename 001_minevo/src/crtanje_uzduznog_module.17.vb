@@ -264,13 +264,17 @@ Partial Module crtanje_uzduznog_module
 
                                     Dim acRbItem2 As TypedValue
 
+                                    podatak_1 = "0" : podatak_2 = "0" : podatak_3 = "0" : podatak_4 = "0" : podatak_5 = "0" : podatak_6 = "0" : podatak_7 = "0" : podatak_8 = "0" : podatak_9 = "0" : podatak_10 = "0"
+                                    podatak_11 = "0" : podatak_12 = "0" : podatak_13 = "0" : podatak_14 = "0" : podatak_15 = "0" : podatak_16 = "0" : podatak_17 = "0" : podatak_18 = "0" : podatak_19 = "0" : podatak_20 = "0"
+                                    podatak_21 = "0" : podatak_22 = "0" : podatak_23 = "0" : podatak_24 = "0" : podatak_25 = "0" : podatak_26 = "0" : podatak_27 = "0" : podatak_28 = "0" : podatak_29 = "0" : podatak_30 = "0"
+
                                     For Each acRbItem2 In lista_xdata2
 
                                         ' Position 0 of the buffer is the application name, so
                                         ' fields start at 1, and values past the 30th are ignored.
-                                        ' The podatak_ variables are not reset per entity, so an
-                                        ' entity with fewer than 30 values inherits the higher
-                                        ' fields from the previous one.
+                                        ' The podatak_ variables are reset to "0" per entity, so
+                                        ' fields an entity with fewer than 30 values lacks read
+                                        ' as "0".
                                         If cnt2 = 1 Then podatak_1 = acRbItem2.Value.ToString()
                                         If cnt2 = 2 Then podatak_2 = acRbItem2.Value.ToString()
                                         If cnt2 = 3 Then podatak_3 = acRbItem2.Value.ToString()
@@ -939,12 +943,12 @@ Partial Module crtanje_uzduznog_module
                         ' Station text is whole thousands, then "+", then the remainder padded to
                         ' three integer digits. 1234.5 gives "1+234.50" and 45.2 gives "0+045.20".
                         ' Both branches build the text the same way.
-                        If promil_promil \ 1000 = 0 Then
+                        If Math.Truncate(promil_promil / 1000) = 0 Then
                             promil_cijeli = "0"
                             promil_decimale = Math.Round((promil_promil Mod 1000), 2)
                             promil_decimale = Format((promil_promil Mod 1000), "000.00")
                         Else
-                            promil_cijeli = promil_promil \ 1000
+                            promil_cijeli = Math.Truncate(promil_promil / 1000)
                             promil_decimale = Math.Round((promil_promil Mod 1000), 2)
                             promil_decimale = Format((promil_promil Mod 1000), "000.00")
                         End If
@@ -1446,12 +1450,12 @@ Partial Module crtanje_uzduznog_module
                         Dim promil_cijeli As String = "0"
                         Dim promil_decimale As String = "0"
 
-                        If promil_promil \ 1000 = 0 Then
+                        If Math.Truncate(promil_promil / 1000) = 0 Then
                             promil_cijeli = "0"
                             promil_decimale = Math.Round((promil_promil Mod 1000), 2)
                             promil_decimale = Format((promil_promil Mod 1000), "000.00")
                         Else
-                            promil_cijeli = promil_promil \ 1000
+                            promil_cijeli = Math.Truncate(promil_promil / 1000)
                             promil_decimale = Math.Round((promil_promil Mod 1000), 2)
                             promil_decimale = Format((promil_promil Mod 1000), "000.00")
                         End If
@@ -1787,7 +1791,7 @@ Partial Module crtanje_uzduznog_module
                             ' The DN value times 0.001 is the pipe height added above the invert,
                             ' so "300" gives 0.3. CDec reads the string with the current culture,
                             ' which the earlier separator rewrite matches.
-                            promjer_cijevi = CDec(int_NIVELTE(xy2 - 1)) * 0.001
+                            If int_NIVELTE(xy2 - 1) <> "" Then promjer_cijevi = CDec(int_NIVELTE(xy2 - 1)) * 0.001 Else promjer_cijevi = 0
                             naziv_kanala = int_naziv(xy2 - 1)
                             If int_NIVELTE(xy2 - 1) <> "" Then
                                 izvodjac_pad_kote_terena = int_NIVELTE(xy2 - 1)
