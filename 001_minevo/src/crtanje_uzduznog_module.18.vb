@@ -117,8 +117,8 @@ Partial Friend Module crtanje_uzduznog_module
                     Else
                         tekst1.HorizontalMode = TextHorizontalMode.TextRight
                         tekst1.VerticalMode = TextVerticalMode.TextVerticalMid
-                        ' This point is in fixed block units and is not multiplied by faktor1.
-                        tekst1.AlignmentPoint = New Point3d(-0.3, 2.3, 0)
+                        ' This point is multiplied by faktor1 like every other size.
+                        tekst1.AlignmentPoint = New Point3d(-0.3 * faktor1, 2.3 * faktor1, 0)
                     End If
                     tekst1.Rotation = 1.57079633
                     tekst1.Height = 0.25 * faktor1
@@ -155,12 +155,12 @@ Partial Friend Module crtanje_uzduznog_module
                     ' The chainage is split into kilometres and metres. For example, 12345.68
                     ' gives "12" and "345.68", shown as "12+345.68". Format pads the metre part to
                     ' three integer digits, so 5.2 gives "005.20".
-                    If CLng(oVerticalOffset) \ 1000 = 0 Then
+                    If CLng(Math.Truncate(oVerticalOffset)) \ 1000 = 0 Then
                         stacJed1000 = "0"
                         stacStotine = CStr(Round(oVerticalOffset Mod 1000, 2))
                         stacStotine = Format((oVerticalOffset Mod 1000), "000.00")
                     Else
-                        stacJed1000 = CStr(CLng(oVerticalOffset) \ 1000)
+                        stacJed1000 = CStr(CLng(Math.Truncate(oVerticalOffset)) \ 1000)
                         stacStotine = CStr(Round(oVerticalOffset Mod 1000, 2))
                         stacStotine = Format((oVerticalOffset Mod 1000), "000.00")
                     End If
