@@ -229,7 +229,7 @@ Partial Module crtanje_uzduznog_module
                     ' Each match overwrites the result, so the last occurrence across all selected
                     ' circles wins.
                     For i_2 = 0 To UBound(lines)
-                        If i_2 <> 0 And lines(i_2) = oib_m_poslje Then
+                        If i_2 > 1 And lines(i_2) = oib_m_poslje Then
                             oib_m = lines(i_2 - 2)
                         End If
                     Next
