@@ -96,22 +96,26 @@ Partial Module crtanje_uzduznog_module
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.Layer = "ESS_RO"
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
 
                 acLine = New Line(tocka3, tocka4)
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.Layer = "ESS_RO"
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(tocka4, tocka5)
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.Layer = "ESS_RO"
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(tocka5, tocka2)
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.Layer = "ESS_RO"
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
                 Dim KOTA_DIN_POS As ObjectId = acBlkTbl(acBlkTblRec.Name)
                 Dim KOTA_DIN_Pok As New BlockReference(BazniPont, KOTA_DIN_POS)
@@ -312,6 +316,7 @@ Partial Module crtanje_uzduznog_module
                 acCircle.Layer = "ESS_RO"
                 acCircle.ColorIndex = 5
                 acBlkTblRec.AppendEntity(acCircle)
+                acTrans.AddNewlyCreatedDBObject(acCircle, True)
 
 
                 Dim ElePos As ObjectId = acBlkTbl(acBlkTblRec.Name)
