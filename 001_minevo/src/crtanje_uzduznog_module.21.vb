@@ -65,6 +65,8 @@ Partial Module crtanje_uzduznog_module
         Dim naziv_objekta_stari As String = ""
         Dim oib_objekta_stari As String = ""
         Dim dimenzija_kanala As String = ""
+        Dim kanal_izvorni As String = "0"
+        Dim pad_izracunat As Boolean = False
 
         Dim oib_objekta_OM_Y_POS As String = "0"
         Dim naziv_objekta_OM_Y_POS As String = "0"
@@ -205,6 +207,7 @@ Partial Module crtanje_uzduznog_module
                             End If
                             If i = 22 Then
                                 TLRVH_obj_ranije = tv.Value.ToString()
+                                kanal_izvorni = TLRVH_obj_ranije
                             End If
                             If i = 23 Then
                                 jig_obj_ranije = tv.Value.ToString()
@@ -324,10 +327,9 @@ Partial Module crtanje_uzduznog_module
                             naziv_objekta_stari = Rid
                             oib_objekta_stari = naziv_objekta
                             ' Item 22 of the shaft block holds its channel name, or several names
-                            ' separated by ';'. The value went through the separator swap above,
-                            ' so a channel name containing '.' or ',' reaches the layer and regapp
-                            ' lookups below in altered form.
-                            dimenzija_kanala = TLRVH_obj_ranije
+                            ' separated by ';'. The value is taken as stored, before the separator
+                            ' swap above, so the layer and regapp lookups below see the real name.
+                            dimenzija_kanala = kanal_izvorni
                         End If
 
                     End If
@@ -407,10 +409,17 @@ Partial Module crtanje_uzduznog_module
                                     visinska_razlika = tv_N.Value.ToString()
                                 End If
                                 If i_N = 2 Then
-                                    ' The scale goes into a Double straight from the String, using
-                                    ' the current culture, without the separator swap that item 3
-                                    ' gets.
-                                    podaci_mjerila_cijevi = tv_N.Value.ToString()
+                                    ' The scale is brought to the local separator, as item 3 is,
+                                    ' before it goes into a Double.
+                                    Dim podaci_mjerila_string As String = tv_N.Value.ToString()
+                                    pom = 0.6
+                                    If Mid(pom.ToString(), 2, 1) = "," Then
+                                        podaci_mjerila_string = podaci_mjerila_string.Replace(".", ",")
+                                    End If
+                                    If Mid(pom.ToString(), 2, 1) = "." Then
+                                        podaci_mjerila_string = podaci_mjerila_string.Replace(",", ".")
+                                    End If
+                                    podaci_mjerila_cijevi = podaci_mjerila_string
                                 End If
                                 If i_N = 3 Then
                                     Dim podaci_za_rezervacije_string As String = tv_N.Value.ToString()
@@ -530,11 +539,11 @@ Partial Module crtanje_uzduznog_module
                                             i_P = i_P + 1
                                         Next
                                         ' Here the separator swap also touches naziv_objekta,
-                                        ' while oib_ob is compared exactly as passed. An id
-                                        ' containing '.' or ',' therefore matches only when it
-                                        ' already uses the local separator.
+                                        ' and oib_ob is brought to the same separator, so an
+                                        ' id containing '.' or ',' is compared in one form.
                                         pom = 0.6
                                         If Mid(pom.ToString(), 2, 1) = "." Then
+                                            oib_ob = oib_ob.Replace(",", ".")
                                             naziv_objekta = naziv_objekta.Replace(",", ".")
                                             Rid = Rid.Replace(",", ".")
                                             plin = plin.Replace(",", ".")
@@ -543,6 +552,7 @@ Partial Module crtanje_uzduznog_module
                                             materijal = materijal.Replace(",", ".")
                                         End If
                                         If Mid(pom.ToString(), 2, 1) = "," Then
+                                            oib_ob = oib_ob.Replace(".", ",")
                                             naziv_objekta = naziv_objekta.Replace(".", ",")
                                             Rid = Rid.Replace(".", ",")
                                             plin = plin.Replace(".", ",")
@@ -737,6 +747,7 @@ Partial Module crtanje_uzduznog_module
 
                                             ' This records the marker's position before the move.
                                             pozicija_micanje_kota = acBlkRef12w.Position
+                                            pad_izracunat = False
 
                                             ' This is the drawing Y of the new level. The pointer
                                             ' block marks where level visinska_razlika sits on the
@@ -865,10 +876,9 @@ Partial Module crtanje_uzduznog_module
                                                                 VODA2 = "0"
                                                             End If
                                                             ' The pipe dimension is scaled by 0.001: 300 becomes
-                                                            ' 0.30. babushka keeps the value from the last
-                                                            ' tagged line visited, and that value later feeds
+                                                            ' 0.30. babushka takes that value only from a line
+                                                            ' whose end lies on the marker, and it later feeds
                                                             ' the depth and level labels.
-                                                            babushka = VODA2 * 0.001 'IZRACUN
 
                                                             ' Lines are tied to the marker only by geometry: the
                                                             ' endpoint is compared with the expected height
@@ -883,6 +893,7 @@ Partial Module crtanje_uzduznog_module
                                                             ' Example: marker 1005.40, visina_novog_unosa 0.10
                                                             ' and D 300 give 1005.00.
                                                             If Math.Round(acBlkRef12w_LINE_KN.EndPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y - visina_novog_unosa - VODA2 * 0.001, 2) And Math.Round(acBlkRef12w_LINE_KN.EndPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
+                                                                babushka = VODA2 * 0.001 'IZRACUN
                                                                 ' Only Y really changes. X is written back as the
                                                                 ' marker's X, which the test has already required,
                                                                 ' and Z is forced to 0. After the move the end again
@@ -904,10 +915,10 @@ Partial Module crtanje_uzduznog_module
                                                                 VODA1 = "ID"
                                                                 VODA2 = "0"
                                                             End If
-                                                            babushka = VODA2 * 0.001 'IZRACUN
                                                             ' A DLC line matches when its rounded end equals the
                                                             ' marker's rounded position in both X and Y.
                                                             If Math.Round(acBlkRef12w_LINE_KN.EndPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y, 2) And Math.Round(acBlkRef12w_LINE_KN.EndPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
+                                                                babushka = VODA2 * 0.001 'IZRACUN
                                                                 acBlkRef12w_LINE_KN.EndPoint = New Point3d(acBlkRef12w.Position.X, novo, 0)
 
                                                                 ' PadCijevi is the horizontal run of the pipe: the X
@@ -930,6 +941,7 @@ Partial Module crtanje_uzduznog_module
                                                                 ' culture, so the value carries the local decimal
                                                                 ' separator.
                                                                 vrati_pad_micanje_kota = nagib
+                                                                pad_izracunat = True
 
                                                                 ' The pipe's data and its label on the layer's
                                                                 ' _T_CIJEVI companion are updated under the line's
@@ -955,12 +967,12 @@ Partial Module crtanje_uzduznog_module
                                                                 VODA1 = "ID"
                                                                 VODA2 = "0"
                                                             End If
-                                                            babushka = VODA2 * 0.001 'IZRACUN
 
                                                             ' Example: marker 1005.40 and D 300 give an expected
                                                             ' end at 1005.10. After the move the end sits at
                                                             ' novo − 0.30.
                                                             If Math.Round(acBlkRef12w_LINE_KN.EndPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y - VODA2 * 0.001, 2) And Math.Round(acBlkRef12w_LINE_KN.EndPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
+                                                                babushka = VODA2 * 0.001 'IZRACUN
                                                                 acBlkRef12w_LINE_KN.EndPoint = New Point3d(acBlkRef12w.Position.X, novo - VODA2 * 0.001, 0)
                                                             End If
 
@@ -985,10 +997,10 @@ Partial Module crtanje_uzduznog_module
                                                             ' 0.001; the second also subtracts twice the pipe
                                                             ' dimension. Item 3 must be numeric for this
                                                             ' conversion.
-                                                            babushka = VODA2 * 0.001 'IZRACUN
 
                                                             'ispitati ili na desnoj ili na lijevoj strani:
                                                             If Math.Round(acBlkRef12w_LINE_KN.EndPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y + sifra_elementa_OM_Y_POS * 0.001, 2) And Math.Round(acBlkRef12w_LINE_KN.EndPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Or Math.Round(acBlkRef12w_LINE_KN.EndPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y + (sifra_elementa_OM_Y_POS * 0.001 - VODA2 * 0.001 * 2), 2) And Math.Round(acBlkRef12w_LINE_KN.EndPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
+                                                                babushka = VODA2 * 0.001 'IZRACUN
 
                                                                 ' The new height follows the zone, not the
                                                                 ' alternative that matched, so an end found at the
@@ -1026,10 +1038,10 @@ Partial Module crtanje_uzduznog_module
                                                             ' that follows. Example: item 3 = 150, D 300 and
                                                             ' novo 1005.40 give 1005.85 for ID and 1005.25 for
                                                             ' OD.
-                                                            babushka = VODA2 * 0.001 'IZRACUN
 
                                                             'ispitati ili na desnoj ili na lijevoj strani:
                                                             If Math.Round(acBlkRef12w_LINE_KN.EndPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y + sifra_elementa_OM_Y_POS * 0.001 + VODA2 * 0.001, 2) And Math.Round(acBlkRef12w_LINE_KN.EndPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Or Math.Round(acBlkRef12w_LINE_KN.EndPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y + (sifra_elementa_OM_Y_POS * 0.001 - VODA2 * 0.001), 2) And Math.Round(acBlkRef12w_LINE_KN.EndPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
+                                                                babushka = VODA2 * 0.001 'IZRACUN
                                                                 ' As with GLC, the zone alone decides which of the
                                                                 ' two heights the end takes after the move.
                                                                 If VODA1 = "ID" Then
@@ -1145,10 +1157,9 @@ Partial Module crtanje_uzduznog_module
                                                             ' 3.20. pocetna_tocka_tekst is the KT marker
                                                             ' recorded above; when none carried this id it is
                                                             ' still the origin, and the label then starts from Y
-                                                            ' 0. babushka holds whatever the last DEBS, DLC,
-                                                            ' DLC1, GLC or GLC1 line visited set it to. With
-                                                            ' lines of different dimensions, the label therefore
-                                                            ' depends on selection order.
+                                                            ' 0. babushka holds the scaled dimension of the last
+                                                            ' DEBS, DLC, DLC1, GLC or GLC1 line whose end lay on
+                                                            ' the marker.
                                                             acBlkRef12w_TEXT_KN.TextString = pocetna_tocka_tekst.Y - pozicija_bloka.Y + visinska_razlika - (novo - pozicija_bloka.Y + visinska_razlika) + visina_novog_unosa + babushka
                                                             acBlkRef12w_TEXT_KN.TextString = Format(CDbl(acBlkRef12w_TEXT_KN.TextString), "0.00")
                                                         End If
@@ -1165,11 +1176,10 @@ Partial Module crtanje_uzduznog_module
                                                             acBlkRef12w_TEXT_KN.TextString = Format(CDbl(acBlkRef12w_TEXT_KN.TextString), "0.00")
                                                         End If
                                                         ' PC labels take vrati_pad_micanje_kota as it stands
-                                                        ' after the line pass. If no DLC line matched during
-                                                        ' this call, it still holds its value from before
-                                                        ' the call. In this case the label is matched by
+                                                        ' after the line pass, and only when a DLC line of
+                                                        ' this marker set it. In this case the label is matched by
                                                         ' item 1, whereas the KU case matches it by item 3.
-                                                        If naziv_objekta_OM_Y_POS = "PC" And naziv_objekta = oib_objekta_OM_Y_POS Then
+                                                        If naziv_objekta_OM_Y_POS = "PC" And naziv_objekta = oib_objekta_OM_Y_POS And pad_izracunat Then
                                                             acBlkRef12w_TEXT_KN.TextString = vrati_pad_micanje_kota
                                                             acBlkRef12w_TEXT_KN.TextString = Format(CDbl(acBlkRef12w_TEXT_KN.TextString), "0.00")
                                                         End If
@@ -1456,12 +1466,12 @@ Partial Module crtanje_uzduznog_module
                                                                 VODA1 = "ID"
                                                                 VODA2 = "0"
                                                             End If
-                                                            babushka = VODA2 * 0.001
 
                                                             ' Example: marker 1005.40, visina_novog_unosa 0.10
                                                             ' and D 300 give an expected start at 1005.00. After
                                                             ' the move it sits at novo − 0.40.
                                                             If Math.Round(acBlkRef12w_LINE_KU.StartPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y - visina_novog_unosa - VODA2 * 0.001, 2) And Math.Round(acBlkRef12w_LINE_KU.StartPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
+                                                                babushka = VODA2 * 0.001
                                                                 acBlkRef12w_LINE_KU.StartPoint = New Point3d(acBlkRef12w.Position.X, novo - visina_novog_unosa - VODA2 * 0.001, 0)
                                                             End If
                                                         End If
@@ -1480,10 +1490,10 @@ Partial Module crtanje_uzduznog_module
                                                                 VODA2 = "0"
                                                             End If
 
-                                                            babushka = VODA2 * 0.001
                                                             ' DLC starts match only when both rounded X and
                                                             ' rounded Y equal the marker's.
                                                             If Math.Round(acBlkRef12w_LINE_KU.StartPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y, 2) And Math.Round(acBlkRef12w_LINE_KU.StartPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
+                                                                babushka = VODA2 * 0.001
 
                                                                 acBlkRef12w_LINE_KU.StartPoint = New Point3d(acBlkRef12w.Position.X, novo, 0)
                                                                 ' In the KU case the shaft sits at the line's start,
@@ -1501,6 +1511,7 @@ Partial Module crtanje_uzduznog_module
                                                                 ' to its end point. Example: end Y 1005.90 and novo
                                                                 ' 1005.40 over a run of 50 give 1.00.
                                                                 vrati_pad_micanje_kota = nagib
+                                                                pad_izracunat = True
 
                                                                 promjeni_podatke_CIJEVI(oib_objekta_OM_Y_POS, vrati_pad_micanje_kota, acBlkRef12w.Layer)
                                                                 promjeni_podatke_tekst_CIJEVI(oib_objekta_OM_Y_POS, vrati_pad_micanje_kota, acBlkRef12w.Layer & "_T_CIJEVI")
@@ -1519,9 +1530,8 @@ Partial Module crtanje_uzduznog_module
                                                                 VODA2 = "0"
                                                             End If
 
-                                                            babushka = VODA2 * 0.001
-
                                                             If Math.Round(acBlkRef12w_LINE_KU.StartPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y - VODA2 * 0.001, 2) And Math.Round(acBlkRef12w_LINE_KU.StartPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
+                                                                babushka = VODA2 * 0.001
                                                                 acBlkRef12w_LINE_KU.StartPoint = New Point3d(acBlkRef12w.Position.X, novo - VODA2 * 0.001, 0)
                                                             End If
                                                         End If
@@ -1542,12 +1552,12 @@ Partial Module crtanje_uzduznog_module
                                                                 VODA2 = "0"
                                                             End If
 
-                                                            ' babushka is overwritten here as well, so the TDID
-                                                            ' and KTDID labels below use the dimension of the
-                                                            ' last tagged line visited.
-                                                            babushka = VODA2 * 0.001
+                                                            ' babushka is set here only when the start matches,
+                                                            ' so the TDID and KTDID labels below use the
+                                                            ' dimension of a line that starts at the marker.
                                                             'ispitati ili na desnoj ili na lijevoj strani:
                                                             If Math.Round(acBlkRef12w_LINE_KU.StartPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y + sifra_elementa_OM_Y_POS * 0.001 - VODA2 * 0.001 * 2, 2) And Math.Round(acBlkRef12w_LINE_KU.StartPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Or Math.Round(acBlkRef12w_LINE_KU.StartPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y + sifra_elementa_OM_Y_POS * 0.001, 2) And Math.Round(acBlkRef12w_LINE_KU.StartPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
+                                                                babushka = VODA2 * 0.001
                                                                 ' For ID the start goes to novo + item 3 × 0.001;
                                                                 ' for OD it also drops by two pipe dimensions, even
                                                                 ' if it was found at the ID height.
@@ -1574,9 +1584,9 @@ Partial Module crtanje_uzduznog_module
                                                             End If
                                                             ' Example: item 3 = 150, D 300 and novo 1005.40 move
                                                             ' an ID start to 1005.85 and an OD start to 1005.25.
-                                                            babushka = VODA2 * 0.001
                                                             'ispitati ili na desnoj ili na lijevoj strani:
                                                             If Math.Round(acBlkRef12w_LINE_KU.StartPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y + (sifra_elementa_OM_Y_POS * 0.001 - VODA2 * 0.001), 2) And Math.Round(acBlkRef12w_LINE_KU.StartPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Or Math.Round(acBlkRef12w_LINE_KU.StartPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y + sifra_elementa_OM_Y_POS * 0.001 + VODA2 * 0.001, 2) And Math.Round(acBlkRef12w_LINE_KU.StartPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
+                                                                babushka = VODA2 * 0.001
                                                                 ' The zone, not the matched alternative, picks the
                                                                 ' new height.
                                                                 If VODA1 = "ID" Then
@@ -1685,7 +1695,7 @@ Partial Module crtanje_uzduznog_module
                                                         ' (sifra_elementa_OM_Y_POS) rather than item 1, so
                                                         ' here a slope label belongs to the shaft named in
                                                         ' its third field.
-                                                        If naziv_objekta_OM_Y_POS = "PC" And naziv_objekta = sifra_elementa_OM_Y_POS Then
+                                                        If naziv_objekta_OM_Y_POS = "PC" And naziv_objekta = sifra_elementa_OM_Y_POS And pad_izracunat Then
                                                             acBlkRef12w_TEXT_KN.TextString = vrati_pad_micanje_kota
                                                             acBlkRef12w_TEXT_KN.TextString = Format(CDbl(acBlkRef12w_TEXT_KN.TextString), "0.00")
                                                         End If
@@ -2044,14 +2054,22 @@ Partial Module crtanje_uzduznog_module
                                         visinska_razlika = tv_N.Value.ToString()
                                     End If
                                     If i_N = 2 Then
-                                        ' The scale is converted with the current culture without
-                                        ' a separator swap. Its value carries over into the next
+                                        ' The scale is brought to the local separator before the
+                                        ' conversion. Its value carries over into the next
                                         ' channel if that channel's pointer has no item 2.
-                                        podaci_mjerila_cijevi = tv_N.Value.ToString()
+                                        Dim podaci_mjerila_string As String = tv_N.Value.ToString()
+                                        pom = 0.6
+                                        If Mid(pom.ToString(), 2, 1) = "," Then
+                                            podaci_mjerila_string = podaci_mjerila_string.Replace(".", ",")
+                                        End If
+                                        If Mid(pom.ToString(), 2, 1) = "." Then
+                                            podaci_mjerila_string = podaci_mjerila_string.Replace(",", ".")
+                                        End If
+                                        podaci_mjerila_cijevi = podaci_mjerila_string
                                     End If
                                     If i_N = 3 Then
                                         Dim podaci_za_rezervacije_string As String = tv_N.Value.ToString()
-                                        ' Item 3 alone is swapped to the local separator before it
+                                        ' Item 3 is likewise swapped to the local separator before it
                                         ' becomes visina_novog_unosa.
                                         pom = 0.6
 
@@ -2155,10 +2173,11 @@ Partial Module crtanje_uzduznog_module
                                                 End If
                                                 i_P = i_P + 1
                                             Next
-                                            ' naziv_objekta is swapped to the local separator
-                                            ' here, while oib_ob is not.
+                                            ' naziv_objekta and oib_ob are both swapped to the
+                                            ' local separator here.
                                             pom = 0.6
                                             If Mid(pom.ToString(), 2, 1) = "." Then
+                                                oib_ob = oib_ob.Replace(",", ".")
                                                 naziv_objekta = naziv_objekta.Replace(",", ".")
                                                 Rid = Rid.Replace(",", ".")
                                                 plin = plin.Replace(",", ".")
@@ -2167,6 +2186,7 @@ Partial Module crtanje_uzduznog_module
                                                 materijal = materijal.Replace(",", ".")
                                             End If
                                             If Mid(pom.ToString(), 2, 1) = "," Then
+                                                oib_ob = oib_ob.Replace(".", ",")
                                                 naziv_objekta = naziv_objekta.Replace(".", ",")
                                                 Rid = Rid.Replace(".", ",")
                                                 plin = plin.Replace(".", ",")
@@ -2347,6 +2367,7 @@ Partial Module crtanje_uzduznog_module
                                                 ' This records the marker's position before the
                                                 ' move.
                                                 pozicija_micanje_kota = acBlkRef12w.Position
+                                                pad_izracunat = False
 
                                                 ' The datum mapping is the same as in the
                                                 ' single-channel path: pointer 1000.00,
@@ -2447,14 +2468,14 @@ Partial Module crtanje_uzduznog_module
                                                                     VODA1 = "ID"
                                                                     VODA2 = "0"
                                                                 End If
-                                                                ' babushka keeps the last tagged line's scaled
-                                                                ' dimension for the labels below.
-                                                                babushka = VODA2 * 0.001 'IZRACUN
+                                                                ' babushka takes the scaled dimension of a line
+                                                                ' whose end matches, for the labels below.
 
                                                                 ' Matching compares values rounded to two decimals,
                                                                 ' not values within a tolerance; two ends 0.002
                                                                 ' apart can still round to different hundredths.
                                                                 If Math.Round(acBlkRef12w_LINE_KN.EndPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y - visina_novog_unosa - VODA2 * 0.001, 2) And Math.Round(acBlkRef12w_LINE_KN.EndPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
+                                                                    babushka = VODA2 * 0.001 'IZRACUN
                                                                     acBlkRef12w_LINE_KN.EndPoint = New Point3d(acBlkRef12w.Position.X, novo - visina_novog_unosa - VODA2 * 0.001, 0)
                                                                 End If
 
@@ -2471,10 +2492,10 @@ Partial Module crtanje_uzduznog_module
                                                                     VODA1 = "ID"
                                                                     VODA2 = "0"
                                                                 End If
-                                                                babushka = VODA2 * 0.001 'IZRACUN
                                                                 ' Both rounded X and rounded Y of the end must equal
                                                                 ' the marker's.
                                                                 If Math.Round(acBlkRef12w_LINE_KN.EndPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y, 2) And Math.Round(acBlkRef12w_LINE_KN.EndPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
+                                                                    babushka = VODA2 * 0.001 'IZRACUN
                                                                     acBlkRef12w_LINE_KN.EndPoint = New Point3d(acBlkRef12w.Position.X, novo, 0)
 
                                                                     ' Example: start X 950, marker X 1000 and scale 1
@@ -2489,6 +2510,7 @@ Partial Module crtanje_uzduznog_module
                                                                     ' format. Example: (1005.40 − 1004.90) / 50 gives
                                                                     ' 1.00.
                                                                     vrati_pad_micanje_kota = nagib
+                                                                    pad_izracunat = True
 
                                                                     ' The pipe's data and label are updated under the
                                                                     ' line's owner id, once for each matching DLC line.
@@ -2510,9 +2532,8 @@ Partial Module crtanje_uzduznog_module
                                                                     VODA1 = "ID"
                                                                     VODA2 = "0"
                                                                 End If
-                                                                babushka = VODA2 * 0.001 'IZRACUN
-
                                                                 If Math.Round(acBlkRef12w_LINE_KN.EndPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y - VODA2 * 0.001, 2) And Math.Round(acBlkRef12w_LINE_KN.EndPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
+                                                                    babushka = VODA2 * 0.001 'IZRACUN
                                                                     acBlkRef12w_LINE_KN.EndPoint = New Point3d(acBlkRef12w.Position.X, novo - VODA2 * 0.001, 0)
                                                                 End If
 
@@ -2532,10 +2553,10 @@ Partial Module crtanje_uzduznog_module
                                                                 ' In the test below And binds tighter than Or and
                                                                 ' nothing short-circuits, so both heights are
                                                                 ' computed each time.
-                                                                babushka = VODA2 * 0.001 'IZRACUN
 
                                                                 'ispitati ili na desnoj ili na lijevoj strani:
                                                                 If Math.Round(acBlkRef12w_LINE_KN.EndPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y + sifra_elementa_OM_Y_POS * 0.001, 2) And Math.Round(acBlkRef12w_LINE_KN.EndPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Or Math.Round(acBlkRef12w_LINE_KN.EndPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y + (sifra_elementa_OM_Y_POS * 0.001 - VODA2 * 0.001 * 2), 2) And Math.Round(acBlkRef12w_LINE_KN.EndPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
+                                                                    babushka = VODA2 * 0.001 'IZRACUN
 
                                                                     ' The zone picks the new height. Example: item 3 =
                                                                     ' 150, D 300 and novo 1005.40 give 1005.55 for ID
@@ -2563,10 +2584,9 @@ Partial Module crtanje_uzduznog_module
                                                                     VODA1 = "ID"
                                                                     VODA2 = "0"
                                                                 End If
-                                                                babushka = VODA2 * 0.001 'IZRACUN
-
                                                                 'ispitati ili na desnoj ili na lijevoj strani:
                                                                 If Math.Round(acBlkRef12w_LINE_KN.EndPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y + sifra_elementa_OM_Y_POS * 0.001 + VODA2 * 0.001, 2) And Math.Round(acBlkRef12w_LINE_KN.EndPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Or Math.Round(acBlkRef12w_LINE_KN.EndPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y + (sifra_elementa_OM_Y_POS * 0.001 - VODA2 * 0.001), 2) And Math.Round(acBlkRef12w_LINE_KN.EndPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
+                                                                    babushka = VODA2 * 0.001 'IZRACUN
                                                                     ' Example: item 3 = 150, D 300 and novo 1005.40 give
                                                                     ' 1005.85 for ID and 1005.25 for OD.
                                                                     If VODA1 = "ID" Then
@@ -2683,10 +2703,10 @@ Partial Module crtanje_uzduznog_module
                                                                 ' to two decimals.
                                                                 acBlkRef12w_TEXT_KN.TextString = Format(CDbl(acBlkRef12w_TEXT_KN.TextString), "0.00")
                                                             End If
-                                                            ' PC labels get the slope last stored in
-                                                            ' vrati_pad_micanje_kota, which may be a value from
-                                                            ' before this call if no DLC line matched.
-                                                            If naziv_objekta_OM_Y_POS = "PC" And naziv_objekta = oib_objekta_OM_Y_POS Then
+                                                            ' PC labels get the slope stored in
+                                                            ' vrati_pad_micanje_kota, and only when a DLC line
+                                                            ' of this marker set it.
+                                                            If naziv_objekta_OM_Y_POS = "PC" And naziv_objekta = oib_objekta_OM_Y_POS And pad_izracunat Then
                                                                 acBlkRef12w_TEXT_KN.TextString = vrati_pad_micanje_kota
                                                                 acBlkRef12w_TEXT_KN.TextString = Format(CDbl(acBlkRef12w_TEXT_KN.TextString), "0.00")
                                                             End If
@@ -2963,11 +2983,11 @@ Partial Module crtanje_uzduznog_module
                                                                     VODA1 = "ID"
                                                                     VODA2 = "0"
                                                                 End If
-                                                                ' babushka is overwritten by each tagged line, so
-                                                                ' the labels use the last one visited.
-                                                                babushka = VODA2 * 0.001
+                                                                ' babushka is set only by a tagged line whose start
+                                                                ' matches, and the labels use that value.
 
                                                                 If Math.Round(acBlkRef12w_LINE_KU.StartPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y - visina_novog_unosa - VODA2 * 0.001, 2) And Math.Round(acBlkRef12w_LINE_KU.StartPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
+                                                                    babushka = VODA2 * 0.001
                                                                     acBlkRef12w_LINE_KU.StartPoint = New Point3d(acBlkRef12w.Position.X, novo - visina_novog_unosa - VODA2 * 0.001, 0)
                                                                 End If
                                                             End If
@@ -2986,8 +3006,8 @@ Partial Module crtanje_uzduznog_module
                                                                     VODA2 = "0"
                                                                 End If
 
-                                                                babushka = VODA2 * 0.001
                                                                 If Math.Round(acBlkRef12w_LINE_KU.StartPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y, 2) And Math.Round(acBlkRef12w_LINE_KU.StartPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
+                                                                    babushka = VODA2 * 0.001
 
                                                                     acBlkRef12w_LINE_KU.StartPoint = New Point3d(acBlkRef12w.Position.X, novo, 0)
                                                                     ' The run is measured from the marker to the line's
@@ -3000,6 +3020,7 @@ Partial Module crtanje_uzduznog_module
                                                                     ' when the pipe climbs away from the shaft. Example:
                                                                     ' end 1005.90, novo 1005.40 and run 50 give 1.00.
                                                                     vrati_pad_micanje_kota = nagib
+                                                                    pad_izracunat = True
 
                                                                     ' The pipe's data and label are updated under the
                                                                     ' line's owner id, not under oib_ob.
@@ -3020,9 +3041,8 @@ Partial Module crtanje_uzduznog_module
                                                                     VODA2 = "0"
                                                                 End If
 
-                                                                babushka = VODA2 * 0.001
-
                                                                 If Math.Round(acBlkRef12w_LINE_KU.StartPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y - VODA2 * 0.001, 2) And Math.Round(acBlkRef12w_LINE_KU.StartPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
+                                                                    babushka = VODA2 * 0.001
                                                                     acBlkRef12w_LINE_KU.StartPoint = New Point3d(acBlkRef12w.Position.X, novo - VODA2 * 0.001, 0)
                                                                 End If
                                                             End If
@@ -3045,9 +3065,9 @@ Partial Module crtanje_uzduznog_module
                                                                 ' Item 3 must be numeric here, since it is
                                                                 ' multiplied by 0.001 through an implicit
                                                                 ' conversion.
-                                                                babushka = VODA2 * 0.001
                                                                 'ispitati ili na desnoj ili na lijevoj strani:
                                                                 If Math.Round(acBlkRef12w_LINE_KU.StartPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y + sifra_elementa_OM_Y_POS * 0.001 - VODA2 * 0.001 * 2, 2) And Math.Round(acBlkRef12w_LINE_KU.StartPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Or Math.Round(acBlkRef12w_LINE_KU.StartPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y + sifra_elementa_OM_Y_POS * 0.001, 2) And Math.Round(acBlkRef12w_LINE_KU.StartPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
+                                                                    babushka = VODA2 * 0.001
                                                                     ' Example: item 3 = 150, D 300 and novo 1005.40 move
                                                                     ' an ID start to 1005.55 and an OD start to 1004.95.
                                                                     If VODA1 = "ID" Then
@@ -3071,9 +3091,9 @@ Partial Module crtanje_uzduznog_module
                                                                     VODA1 = "ID"
                                                                     VODA2 = "0"
                                                                 End If
-                                                                babushka = VODA2 * 0.001
                                                                 'ispitati ili na desnoj ili na lijevoj strani:
                                                                 If Math.Round(acBlkRef12w_LINE_KU.StartPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y + (sifra_elementa_OM_Y_POS * 0.001 - VODA2 * 0.001), 2) And Math.Round(acBlkRef12w_LINE_KU.StartPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Or Math.Round(acBlkRef12w_LINE_KU.StartPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y + sifra_elementa_OM_Y_POS * 0.001 + VODA2 * 0.001, 2) And Math.Round(acBlkRef12w_LINE_KU.StartPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
+                                                                    babushka = VODA2 * 0.001
                                                                     ' Example: item 3 = 150, D 300 and novo 1005.40 give
                                                                     ' 1005.85 for ID and 1005.25 for OD.
                                                                     If VODA1 = "ID" Then
@@ -3175,7 +3195,7 @@ Partial Module crtanje_uzduznog_module
 
                                                             ' Here the PC label is matched by item 3, not item
                                                             ' 1, as in the single-channel KU case.
-                                                            If naziv_objekta_OM_Y_POS = "PC" And naziv_objekta = sifra_elementa_OM_Y_POS Then
+                                                            If naziv_objekta_OM_Y_POS = "PC" And naziv_objekta = sifra_elementa_OM_Y_POS And pad_izracunat Then
                                                                 acBlkRef12w_TEXT_KN.TextString = vrati_pad_micanje_kota
                                                                 acBlkRef12w_TEXT_KN.TextString = Format(CDbl(acBlkRef12w_TEXT_KN.TextString), "0.00")
                                                             End If
