@@ -1248,10 +1248,10 @@ Partial Module crtanje_uzduznog_module
 
                                                             Next
                                                             Dim prom_misl As String
-                                                            prom_misl = pozicija_os_y - lej_ob_pozicija_kote.Y + CDbl(dub)
+                                                            prom_misl = pozicija_os_y - lok_br.Y + CDbl(dub)
                                                             prom_misl = Format(CDbl(prom_misl), "0.00")
                                                             ' This branch passes prom_misl, the two-decimal
-                                                            ' string of pozicija_os_y - lej_ob_pozicija_kote.Y +
+                                                            ' string of pozicija_os_y - lok_br.Y +
                                                             ' dub. The KN and KD branches pass pozicija in this
                                                             ' position.
                                                             promjeni_podatke_ro(naziv_oib, lej_ob_pozicija.Y, prom_misl, "KU", br_ref.Layer)
