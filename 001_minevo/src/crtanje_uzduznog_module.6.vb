@@ -21,6 +21,7 @@ Partial Module crtanje_uzduznog_module
         ' Reset on every call. It becomes 1 only when at least one element between the two picked
         ' labels is visited.
         rac_kota = 0
+        identifikator_racunanje_kota = 0
         ' The default layer name is replaced by the second pick's layer once both picks pass the
         ' checks. The repaint filter below uses whichever value is held.
         Dim brojkanal_poziv_funkcije As String = "ESS_KANAL_1000"
