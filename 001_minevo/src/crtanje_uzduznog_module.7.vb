@@ -15,8 +15,8 @@ Partial Module crtanje_uzduznog_module
     ''' is redrawn. Stored values are exchanged through module-level fields.
     ''' </summary>
     Public Sub racunanje_kota1()
-        ' Any runtime error moves on to the next statement. A failed CDbl or CInt therefore leaves
-        ' the default or earlier value in place. Likewise, the point-monitor removal and the
+        ' Any runtime error moves on to the next statement; the pointer's numbers are checked
+        ' before their CDbl or CInt. Likewise, the point-monitor removal and the
         ' rollover restore after the jig still execute if the jig raises an error.
         On Error Resume Next
 
@@ -326,6 +326,7 @@ Partial Module crtanje_uzduznog_module
 
                                                     Dim br_po_boji As Integer
                                                     br_po_boji = 0
+                                                    Dim neispravan_broj As Boolean = False
                                                     Dim wblResultBuffer1 As Teigha.DatabaseServices.ResultBuffer
                                                     wblResultBuffer1 = bd_poligon.GetXDataForApplication(bd_tacka.Layer & "_N")
 
@@ -340,11 +341,13 @@ Partial Module crtanje_uzduznog_module
                                                     For Each rb As Teigha.DatabaseServices.TypedValue In wblResultBuffer1
 
                                                         If br_po_boji = 1 Then
+                                                            If Not IsNumeric(rb.Value.ToString) Then neispravan_broj = True
                                                             visinakote_KN_update = CDbl(rb.Value.ToString)
                                                             VISINA_KOTE_P_GLOBAL = CStr((visinakote_KN_update))
 
                                                         End If
                                                         If br_po_boji = 2 Then
+                                                            If Not IsNumeric(rb.Value.ToString) Then neispravan_broj = True
                                                             SKALA_APL = CDbl(rb.Value.ToString)
                                                             skala_racunanje = SKALA_APL
                                                         End If
@@ -361,6 +364,7 @@ Partial Module crtanje_uzduznog_module
                                                             If Mid(tarareko_pair.ToString, 2, 1) = "." Then
                                                                 VISINAKOTE_APL = VISINAKOTE_APL.Replace(",", ".")
                                                             End If
+                                                            If Not IsNumeric(VISINAKOTE_APL) Then neispravan_broj = True
                                                             visina_kote_racunanje = CDbl(VISINAKOTE_APL)
                                                         End If
                                                         If br_po_boji = 5 Then
@@ -377,7 +381,14 @@ Partial Module crtanje_uzduznog_module
                                                     If SMER_KANALA = "" Or SMER_KANALA = "0" Then
                                                         smjer_kanala_integer = 8
                                                     Else
+                                                        If Not IsNumeric(SMER_KANALA) Then neispravan_broj = True
                                                         smjer_kanala_integer = CInt(SMER_KANALA)
+                                                    End If
+
+                                                    If neispravan_broj Then
+                                                        MsgBox("Podaci pointera kote nisu ispravni brojevi!", MsgBoxStyle.OkOnly, "ESScad")
+                                                        tr.Dispose()
+                                                        Exit Sub
                                                     End If
 
                                                 Next
