@@ -136,6 +136,7 @@ Partial Module crtanje_uzduznog_module
                     '''''''''''''''''''''''''''''''''''''''''''''
                     '''''''''''''geodetska kota terena istog objekta
                     '''''''''''''''''''''''''''''''''''''''''''''
+                    Dim ima_teren As Boolean = False
                     Dim ids3 As New ObjectIdCollection
                     Dim tvs3(3) As TypedValue
                     tvs3.SetValue(New TypedValue(DxfCode.BlockName, "ESSO_KT"), 0)
@@ -171,6 +172,7 @@ Partial Module crtanje_uzduznog_module
                             ' several match, the last one read sets vr_odbaci.
                             If id_kote_terena = ID_OD_t Then
                                 vr_odbaci = objekt_kote_terena.Position
+                                ima_teren = True
                             End If
                         Next
                     End If
@@ -441,7 +443,7 @@ Partial Module crtanje_uzduznog_module
                                     text2.TextString = Format(CDbl(text2.TextString), "0.00")
                                 End If
 
-                                If debljina_stijenke = "TDIL" And ID_OD_t = ID_OD Then
+                                If debljina_stijenke = "TDIL" And ID_OD_t = ID_OD And ima_teren Then
                                     ' The pointer terms cancel, leaving terrain Y minus new Y
                                     ' plus d_iskopa plus the DEBS offset. For example, 103.50
                                     ' − 101.00 + 1.20 + 0.01 = 3.71.
