@@ -79,7 +79,7 @@ Public Class micanje_kota_draw_jig
 
             If Not VARIJABLA_lls = 0 Then
 
-                Dim T7 As New Point3d(T2.X, VARIJABLA_dls, 0)
+                Dim T7 As New Point3d(T2.X, VARIJABLA_lls, 0)
                 draw.Geometry.WorldLine(T2, T7)
             End If
 
@@ -180,7 +180,7 @@ Public Class micanje_kota_draw_jig
 
             If Not VARIJABLA_lls = 0 Then
 
-                Dim T7 As New Point3d(T2.X, VARIJABLA_dls, 0)
+                Dim T7 As New Point3d(T2.X, VARIJABLA_lls, 0)
                 draw.Geometry.WorldLine(T2, T7)
             End If
 
