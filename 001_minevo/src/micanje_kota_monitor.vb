@@ -70,6 +70,7 @@ Class micanje_kota_monitor
 
                 ' Added whether or not anything is under the cursor, so the height always
                 ' appears.
+                str_result = Nothing
                 If podatak_micanje_kota = "KT" Then
                     str_result = str_result & String.Format(vbLf) & "h= " & Math.Round(VRATI_VISINU_MICANJE_KOTA, 2) & "m"
                 Else
