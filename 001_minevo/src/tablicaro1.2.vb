@@ -25,11 +25,11 @@ Partial Public Class tablicaro1
     ''' </summary>
     Private Sub Button2_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button2.Click
 
-        ' With On Error Resume Next, a statement that raises an error is skipped and the next one
-        ' runs. Drawing therefore continues past a field CDbl cannot read, a block or layer name
-        ' not found, or a list shorter than ListView1. Only the failing statement has no effect,
-        ' and a variable it would have set keeps its previous value.
-        On Error Resume Next
+        ' A statement that raises an error stops the drawing. This includes a field CDbl cannot
+        ' read, a block or layer name not found, or a list shorter than ListView1. The transaction
+        ' is then disposed without Commit, so nothing from this run is kept, and the message is
+        ' shown before the form closes.
+        Try
         Call provjera_GL_lejera()
 
         Dim brojac As Integer
@@ -2504,14 +2504,18 @@ Partial Public Class tablicaro1
 
             Next
 
-            ' Every page is committed in one step. The only early exit, after no point is picked,
-            ' leaves without committing, so no partial table is kept.
+            ' Every page is committed in one step. An early exit, after no point is picked or on
+            ' an error, leaves without committing, so no partial table is kept.
             lock.Commit()
             lock.Dispose()
         End Using
 
         ' Runs after the commit. The form closes once all pages are drawn.
         Me.Close()
+        Catch ex As System.Exception
+            MsgBox(ex.Message)
+            Me.Close()
+        End Try
 
     End Sub
 
