@@ -11,8 +11,8 @@ Public Class For_export1
         SetFocus(Bricscad.ApplicationServices.Application.MainWindow.Handle)
 
         ' From here on any runtime error does not stop the command; the failing statement is
-        ' skipped and execution goes on with the next one, so a bad value can leave a list one
-        ' entry short.
+        ' skipped and execution goes on with the next one, so values are checked before the
+        ' lists that share an index are appended.
         On Error Resume Next
 
         Me.Hide()
@@ -339,7 +339,7 @@ Public Class For_export1
                                     End If
                                 End If
                             Next
-                            If postojeci_cvor = 0 Then
+                            If postojeci_cvor = 0 AndAlso IsNumeric(id_p_c_q) Then
                                 l.Add(id_p_c_n)
                                 ' 0 marks a node that no pipe end has reached yet. The pipe pass
                                 ' sets it to 1.
@@ -603,12 +603,18 @@ Public Class For_export1
 
                                 Next
 
-                                If brojAC = 2 Then
+                                If brojAC = 2 AndAlso IsNumeric(id_p_c_n) Then
 
-                                    ' The pipe ID is "start-end" from the two node names. Two
-                                    ' pipes drawn between the same nodes in the same direction get
-                                    ' the same ID.
-                                    p.Add(imeC & "-" & imeK)
+                                    ' The pipe ID is "start-end" from the two node names. A
+                                    ' further pipe between the same nodes in the same direction
+                                    ' gets a running number appended.
+                                    Dim idCijevi As String = imeC & "-" & imeK
+                                    Dim brojIsti As Integer = 1
+                                    While p.Contains(idCijevi)
+                                        brojIsti += 1
+                                        idCijevi = imeC & "-" & imeK & "-" & brojIsti.ToString
+                                    End While
+                                    p.Add(idCijevi)
                                     imena_c_pripadajuci.Add(imeC)
                                     imena_c.Add(imeK)
 
