@@ -64,10 +64,11 @@ Public Class Form_pos
 
 
         If mjesovita Then Exit Sub
-        Dim form As New Form_h1()
-        ' Shown through AutoCAD's ShowModalDialog, so this handler does not return until Form_h1
-        ' is closed.
-        Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(form)
+        Using form As New Form_h1()
+            ' Shown through AutoCAD's ShowModalDialog, so this handler does not return until Form_h1
+            ' is closed.
+            Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(form)
+        End Using
     End Sub
 
     ''' <summary>
