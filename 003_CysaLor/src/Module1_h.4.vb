@@ -33,7 +33,7 @@ Partial Module Module1_h
                     objectIdCollection = New ObjectIdCollection(selectionSet.GetObjectIds)
                     Dim oib_cijevi As String = ""
                     For Each obid As ObjectId In objectIdCollection
-                        Dim ent As Entity = tr.GetObject(obid, OpenMode.ForWrite)
+                        Dim ent As Entity = tr.GetObject(obid, OpenMode.ForRead)
                         Dim i As Integer = 0
                         Dim rb As ResultBuffer = ent.GetXDataForApplication("ESScad_KANAL" & broj_s)
                         ' A circle with no data under this app name ends the search at once with
