@@ -259,7 +259,7 @@ Partial Module Module1_h
                             ' A marker with several channels is split and each number is handled
                             ' like a single channel. For example, "2;5" gives channels "2" and
                             ' "5", each with its own settings record and list entries.
-                            Dim kanali_niz = stringX.Split(";")
+                            Dim kanali_niz = stringX.Split(New Char() {";"c}, StringSplitOptions.RemoveEmptyEntries)
                             For indeks_kanala = 0 To UBound(kanali_niz)
                                 'evo ga sa OIBOvima iz 
 
