@@ -83,6 +83,7 @@ Public Class Form_pos
         ' its own load. The flow tables were already filled when this form loaded.
         Dim f As Form_h1 = New SymeVo.Form_h1()
         Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(f)
+        f.Dispose()
 
     End Sub
 
