@@ -358,7 +358,7 @@ Public Class Class_jig
 
         If NAREDBA = "MMK_11_KOMAD" Then
             Dim G As Point3d = PolarPoint(MTocka, KUT0 + ROTACIJA_OBJEKTA, 0.3)
-            Dim M As Point3d = PolarPoint(MTocka, KUT180 + KUT11 + ROTACIJA_OBJEKTA, 0.34)
+            Dim M As Point3d = PolarPoint(MTocka, KUT180 + KUT11 + ROTACIJA_OBJEKTA, 0.3)
 
             If strTocka = "M" Then strPointSave = G
             If strTocka = "G" Then strPointSave = M
