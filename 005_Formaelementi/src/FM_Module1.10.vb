@@ -152,6 +152,8 @@ Partial Module FM_Module1
                     acTrans.Commit() ' Save the new object to the database 
                     regTable.Dispose()
                     acTrans.Dispose()
+                Else
+                    br.Dispose()
                 End If
             Else
                 ' Same placement steps as the branch above, for a block already in the drawing. A
@@ -224,6 +226,8 @@ Partial Module FM_Module1
                     acTrans.Commit() ' Save the new object to the database 
                     regTable.Dispose()
                     acTrans.Dispose()
+                Else
+                    br.Dispose()
                 End If
             End If
             '*************
@@ -366,6 +370,8 @@ Partial Module FM_Module1
                     acTrans.Commit() ' Save the new object to the database 
                     regTable.Dispose()
                     acTrans.Dispose()
+                Else
+                    br.Dispose()
                 End If
             Else
 
@@ -436,6 +442,8 @@ Partial Module FM_Module1
                     acTrans.Commit() ' Save the new object to the database 
                     regTable.Dispose()
                     acTrans.Dispose()
+                Else
+                    br.Dispose()
                 End If
 
             End If
