@@ -65,6 +65,7 @@ Partial Module FM_Module1
                 ' dodavanje linija u blok definiciju
 
                 blrec.AppendEntity(l0)
+                t.AddNewlyCreatedDBObject(l0, True)
 
                 l0 = New Line(tacka0, p3)
 
@@ -72,6 +73,7 @@ Partial Module FM_Module1
                 l0.Layer = IME_LEJERA
 
                 blrec.AppendEntity(l0)
+                t.AddNewlyCreatedDBObject(l0, True)
 
                 l0 = New Line(tacka0, p4)
 
@@ -79,6 +81,7 @@ Partial Module FM_Module1
                 l0.Layer = IME_LEJERA
 
                 blrec.AppendEntity(l0)
+                t.AddNewlyCreatedDBObject(l0, True)
 
                 ' dobivanje reference bloka iz tabele
                 Dim btrId As ObjectId = bt.Item(blrec.Name)
@@ -281,6 +284,7 @@ Partial Module FM_Module1
                 ' dodavanje linija u blok definiciju
 
                 blrec.AppendEntity(l0)
+                t.AddNewlyCreatedDBObject(l0, True)
 
                 l0 = New Line(tacka0, p2)
 
@@ -288,6 +292,7 @@ Partial Module FM_Module1
                 l0.Layer = IME_LEJERA
 
                 blrec.AppendEntity(l0)
+                t.AddNewlyCreatedDBObject(l0, True)
 
                 ' dobivanje reference bloka iz tabele
                 Dim btrId As ObjectId = bt.Item(blrec.Name)
