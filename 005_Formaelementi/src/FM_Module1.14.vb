@@ -55,6 +55,7 @@ Partial Module FM_Module1
 				Dim c As New Arc(T1, 0.15, KUT270, KUT90)
 				c.SetDatabaseDefaults(db)
 				btr.AppendEntity(c)
+				tr.AddNewlyCreatedDBObject(c, True)
 
 				Dim T2 As Point3d = PolarPoint(insertionPoint, KUT180, u2)
 				Dim T3 As Point3d = PolarPoint(T2, KUT270, u4)
@@ -80,6 +81,7 @@ Partial Module FM_Module1
 				Line1.SetDatabaseDefaults(db)
 				Line1.Layer = IME_LEJERA
 				btr.AppendEntity(Line1)
+				tr.AddNewlyCreatedDBObject(Line1, True)
 
 				Dim T23a As Point3d = PolarPoint(T8, KUT0, u9)
 				Dim T23b As Point3d = PolarPoint(T11, KUT0, u10)
@@ -88,6 +90,7 @@ Partial Module FM_Module1
 				Line1.SetDatabaseDefaults(db)
 				Line1.Layer = IME_LEJERA
 				btr.AppendEntity(Line1)
+				tr.AddNewlyCreatedDBObject(Line1, True)
 
 				' T15 lies 0.6 from T3 along KUT0, so this line is 0.6 long. The next one, from T6
 				' to T18, is 0.4 long.
@@ -95,11 +98,13 @@ Partial Module FM_Module1
 				Line1.SetDatabaseDefaults(db)
 				Line1.Layer = IME_LEJERA
 				btr.AppendEntity(Line1)
+				tr.AddNewlyCreatedDBObject(Line1, True)
 
 				Line1 = New Line(T6, T18)
 				Line1.SetDatabaseDefaults(db)
 				Line1.Layer = IME_LEJERA
 				btr.AppendEntity(Line1)
+				tr.AddNewlyCreatedDBObject(Line1, True)
 
 				Dim objId As ObjectId = btx(btr.Name)
 
@@ -160,6 +165,9 @@ Partial Module FM_Module1
 					rat.Dispose()
 					tr.Dispose()
 
+				Else
+					br.Dispose()
+
 				End If
 
 			Else
@@ -219,6 +227,9 @@ Partial Module FM_Module1
 					tr.Commit()
 					rat.Dispose()
 					tr.Dispose()
+
+				Else
+					br.Dispose()
 
 				End If
 
