@@ -65,16 +65,19 @@ Partial Module FM_Module1
                 ' throws.
                 Gl1_Line.Layer = IME_LEJERA
                 Gl1_TblRecblor.AppendEntity(Gl1_Line)
+                Gl1_2d.AddNewlyCreatedDBObject(Gl1_Line, True)
 
                 Gl1_Line = New Line(Gl1_3d, potz1)
                 Gl1_Line.SetDatabaseDefaults(dBase)
                 Gl1_Line.Layer = IME_LEJERA
                 Gl1_TblRecblor.AppendEntity(Gl1_Line)
+                Gl1_2d.AddNewlyCreatedDBObject(Gl1_Line, True)
 
                 Gl1_Line = New Line(Gl1_3d, potz2)
                 Gl1_Line.SetDatabaseDefaults(dBase)
                 Gl1_Line.Layer = IME_LEJERA
                 Gl1_TblRecblor.AppendEntity(Gl1_Line)
+                Gl1_2d.AddNewlyCreatedDBObject(Gl1_Line, True)
 
                 Dim Gl1_ObjId As ObjectId
                 Gl1_ObjId = Gl1_Tbl.Item(Gl1_TblRecblor.Name)
@@ -244,22 +247,26 @@ Partial Module FM_Module1
                 Gl1_Line.SetDatabaseDefaults(dBase)
                 Gl1_Line.Layer = IME_LEJERA
                 Gl1_TblRecblor.AppendEntity(Gl1_Line)
+                Gl1_2d.AddNewlyCreatedDBObject(Gl1_Line, True)
 
                 Gl1_Line = New Line(Gl1_3d, potz1)
                 Gl1_Line.SetDatabaseDefaults(dBase)
                 Gl1_Line.Layer = IME_LEJERA
                 Gl1_TblRecblor.AppendEntity(Gl1_Line)
+                Gl1_2d.AddNewlyCreatedDBObject(Gl1_Line, True)
 
                 Gl1_Line = New Line(Gl1_3d, potz2)
                 Gl1_Line.SetDatabaseDefaults(dBase)
                 Gl1_Line.Layer = IME_LEJERA
                 Gl1_TblRecblor.AppendEntity(Gl1_Line)
+                Gl1_2d.AddNewlyCreatedDBObject(Gl1_Line, True)
 
                 ' Unlike F_KOMAD, this end mark is drawn as one 0.48 line across the body.
                 Gl1_Line = New Line(potz3, potz4)
                 Gl1_Line.SetDatabaseDefaults(dBase)
                 Gl1_Line.Layer = IME_LEJERA
                 Gl1_TblRecblor.AppendEntity(Gl1_Line)
+                Gl1_2d.AddNewlyCreatedDBObject(Gl1_Line, True)
 
                 Dim Gl1_ObjId As ObjectId
                 Gl1_ObjId = Gl1_Tbl.Item(Gl1_TblRecblor.Name)
