@@ -79,7 +79,9 @@ Partial Module FM_Module1
                 ' meet the straight legs.
                 acArc = New Arc(OldPnt0, 0.1, KUT270, KUT315)
                 acArc.SetDatabaseDefaults(acCurDb)
+                acArc.Layer = IME_LEJERA
                 acBlkTblRec.AppendEntity(acArc)
+                acTrans.AddNewlyCreatedDBObject(acArc, True)
 
 
                 ' CRTANJE LIJEVE STRANE 
@@ -111,6 +113,7 @@ Partial Module FM_Module1
                 acLine.Layer = IME_LEJERA
 
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
 
                 ' CRTANJE DESNE STRANE 
@@ -129,6 +132,7 @@ Partial Module FM_Module1
                 acLine.Layer = IME_LEJERA
 
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
 
                 ' GLAVNE VODORAVNE CRTE 
@@ -141,6 +145,7 @@ Partial Module FM_Module1
                 acLine.Layer = IME_LEJERA
 
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(OldPnt2, OldPnt4)
                 acLine.SetDatabaseDefaults(acCurDb)
@@ -148,6 +153,7 @@ Partial Module FM_Module1
                 acLine.Layer = IME_LEJERA
 
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
                 ' Postavljanje definiranog bloka u crtez 
 
@@ -266,6 +272,10 @@ Partial Module FM_Module1
 
                     acTrans.Dispose()
 
+                Else
+
+                    acBlkRef.Dispose()
+
                 End If
 
             Else
@@ -368,6 +378,10 @@ Partial Module FM_Module1
 
                     acTrans.Dispose()
 
+                Else
+
+                    acBlkRef.Dispose()
+
                 End If
 
             End If
@@ -451,6 +465,7 @@ Partial Module FM_Module1
                 acLine.Layer = IME_LEJERA
 
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
                 ' CRTANJE DESNE STRANE 
 
@@ -468,6 +483,7 @@ Partial Module FM_Module1
                 acLine.Layer = IME_LEJERA
 
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
 
                 ' GLAVNE VODORAVNE CRTE 
@@ -479,6 +495,7 @@ Partial Module FM_Module1
                 acLine.Layer = IME_LEJERA
 
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(OldPnt2, p1)
                 acLine.SetDatabaseDefaults(acCurDb)
@@ -486,6 +503,7 @@ Partial Module FM_Module1
                 acLine.Layer = IME_LEJERA
 
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
                 ' Postavljanje definiranog bloka u crtez 
 
