@@ -63,6 +63,7 @@ Partial Module FM_Module1
                 linija.SetDatabaseDefaults(db)
                 linija.Layer = IME_LEJERA
                 btr.AppendEntity(linija)
+                tr.AddNewlyCreatedDBObject(linija, True)
 
                 ' Adding and subtracting KUT90 to the leg angle makes the second flange bar
                 ' perpendicular to the angled leg, again 0.48 long and centred on tocka2.
@@ -72,16 +73,19 @@ Partial Module FM_Module1
                 linija.SetDatabaseDefaults(db)
                 linija.Layer = IME_LEJERA
                 btr.AppendEntity(linija)
+                tr.AddNewlyCreatedDBObject(linija, True)
 
                 linija = New Line(tocka1, tocka2)
                 linija.SetDatabaseDefaults(db)
                 linija.Layer = IME_LEJERA
                 btr.AppendEntity(linija)
+                tr.AddNewlyCreatedDBObject(linija, True)
 
                 linija = New Line(tocka4, tocka1)
                 linija.SetDatabaseDefaults(db)
                 linija.Layer = IME_LEJERA
                 btr.AppendEntity(linija)
+                tr.AddNewlyCreatedDBObject(linija, True)
 
                 ' The definition was added to the block table above, so this lookup finds the
                 ' record just created.
@@ -249,6 +253,7 @@ Partial Module FM_Module1
                 linija.SetDatabaseDefaults(db)
                 linija.Layer = IME_LEJERA
                 btr.AppendEntity(linija)
+                tr.AddNewlyCreatedDBObject(linija, True)
 
                 tocka3 = PolarPoint(tocka2, FM_Module1.KUT30 + FM_Module1.KUT90, 0.24)
                 tocka6 = PolarPoint(tocka2, FM_Module1.KUT30 - FM_Module1.KUT90, 0.24)
@@ -256,16 +261,19 @@ Partial Module FM_Module1
                 linija.SetDatabaseDefaults(db)
                 linija.Layer = IME_LEJERA
                 btr.AppendEntity(linija)
+                tr.AddNewlyCreatedDBObject(linija, True)
 
                 linija = New Line(tocka1, tocka2)
                 linija.SetDatabaseDefaults(db)
                 linija.Layer = IME_LEJERA
                 btr.AppendEntity(linija)
+                tr.AddNewlyCreatedDBObject(linija, True)
 
                 linija = New Line(tocka4, tocka1)
                 linija.SetDatabaseDefaults(db)
                 linija.Layer = IME_LEJERA
                 btr.AppendEntity(linija)
+                tr.AddNewlyCreatedDBObject(linija, True)
 
                 Dim id1 As ObjectId = bt.Item(btr.Name)
                 Dim br As New BlockReference(tocka1, id1)
