@@ -66,18 +66,22 @@ Partial Module FM_Module1
                 ' Layer IME_LEJERA must already exist in the drawing, or this assignment fails.
                 L.Layer = IME_LEJERA
                 BTR.AppendEntity(L)
+                ACTrans.AddNewlyCreatedDBObject(L, True)
                 L = New Teigha.DatabaseServices.Line(tacka1_7, tacka6)
                 L.SetDatabaseDefaults(db)
                 L.Layer = IME_LEJERA
                 BTR.AppendEntity(L)
+                ACTrans.AddNewlyCreatedDBObject(L, True)
                 L = New Teigha.DatabaseServices.Line(tacka1_6, tacka2)
                 L.SetDatabaseDefaults(db)
                 L.Layer = IME_LEJERA
                 BTR.AppendEntity(L)
+                ACTrans.AddNewlyCreatedDBObject(L, True)
                 L = New Teigha.DatabaseServices.Line(tacka5, tacka7)
                 L.SetDatabaseDefaults(db)
                 L.Layer = IME_LEJERA
                 BTR.AppendEntity(L)
+                ACTrans.AddNewlyCreatedDBObject(L, True)
                 objId = BT(BTR.Name)
                 Dim acBlkRef As BlockReference = New BlockReference(RefBlockPt, objId)
                 ' Only a value of 1 after Drag commits the insert. Any other value leaves the
@@ -143,6 +147,8 @@ Partial Module FM_Module1
                     RAT.Dispose()
                     ACTrans.Dispose()
 
+                Else
+                    acBlkRef.Dispose()
                 End If
             Else
                 Dim blkName As String
@@ -209,6 +215,8 @@ Partial Module FM_Module1
                     RAT.Dispose()
                     ACTrans.Dispose()
 
+                Else
+                    acBlkRef.Dispose()
                 End If
             End If
 
