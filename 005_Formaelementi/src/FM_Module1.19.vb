@@ -35,6 +35,7 @@ Public Sub Q_KOMAD()
             ' moved to IME_LEJERA.
             arLsuz.SetDatabaseDefaults(db)
             btr.AppendEntity(arLsuz)
+            trans.AddNewlyCreatedDBObject(arLsuz, True)
 
             ' Each stub runs from 0.1 to 0.3 from the origin, starting where the arc ends.
             psg = PolarPoint(ptc, KUT90, 0.3)
@@ -46,11 +47,13 @@ Public Sub Q_KOMAD()
             line.SetDatabaseDefaults(db)
             line.Layer = IME_LEJERA
             btr.AppendEntity(line)
+            trans.AddNewlyCreatedDBObject(line, True)
 
             line = New Teigha.DatabaseServices.Line(psd, pfd)
             line.SetDatabaseDefaults(db)
             line.Layer = IME_LEJERA
             btr.AppendEntity(line)
+            trans.AddNewlyCreatedDBObject(line, True)
 
             Dim pdpls, pdmns As New Teigha.Geometry.Point3d
 
@@ -62,6 +65,7 @@ Public Sub Q_KOMAD()
             line.SetDatabaseDefaults(db)
             line.Layer = IME_LEJERA
             btr.AppendEntity(line)
+            trans.AddNewlyCreatedDBObject(line, True)
 
             Dim pdpls1, pdmns1 As New Teigha.Geometry.Point3d
 
@@ -73,6 +77,7 @@ Public Sub Q_KOMAD()
             line.SetDatabaseDefaults(db)
             line.Layer = IME_LEJERA
             btr.AppendEntity(line)
+            trans.AddNewlyCreatedDBObject(line, True)
 
             Dim BlockId As Teigha.DatabaseServices.ObjectId
             BlockId = bt(btr.Name)
@@ -216,6 +221,8 @@ Public Sub Q_KOMAD()
                 rat.Dispose()
                 trans.Dispose()
 
+            Else
+                acBlkRef.Dispose()
             End If
 
 
