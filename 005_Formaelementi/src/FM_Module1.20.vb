@@ -38,6 +38,7 @@ Partial Module FM_Module1
                 ' between the two lines below.
                 Dim K As New Arc(p1, 0.1, KUT270, KUT0)
                 K.SetDatabaseDefaults(db)
+                K.Layer = IME_LEJERA
                 btr.AppendEntity(K)
 
                 Dim p2 As Point3d = PolarPoint(O, KUT90, 0.3)
