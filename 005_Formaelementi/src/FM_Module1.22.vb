@@ -42,6 +42,7 @@ Partial Module FM_Module1
                 l1.SetDatabaseDefaults(db)
                 l1.Layer = IME_LEJERA
                 btr.AppendEntity(l1)
+                trans.AddNewlyCreatedDBObject(l1, True)
                 Dim tp4 = PolarPoint(initPoint, KUT180, 0.3)
                 Dim p4 As Point3d = tp4
                 Dim tp5 = PolarPoint(p4, KUT180 + KUT90, 0.24)
@@ -52,6 +53,7 @@ Partial Module FM_Module1
                 l1.SetDatabaseDefaults(db)
                 l1.Layer = IME_LEJERA
                 btr.AppendEntity(l1)
+                trans.AddNewlyCreatedDBObject(l1, True)
                 Dim tp7 = PolarPoint(initPoint, KUT90, 0.3)
                 Dim p7 As Point3d = tp7
                 Dim tp8 = PolarPoint(p7, KUT90 + KUT90, 0.24)
@@ -62,15 +64,18 @@ Partial Module FM_Module1
                 l1.SetDatabaseDefaults(db)
                 l1.Layer = IME_LEJERA
                 btr.AppendEntity(l1)
+                trans.AddNewlyCreatedDBObject(l1, True)
                 ' A single line through the origin draws both the KUT0 arm and the KUT180 arm.
                 l1 = New Line(p4, p1)
                 l1.SetDatabaseDefaults(db)
                 l1.Layer = IME_LEJERA
                 btr.AppendEntity(l1)
+                trans.AddNewlyCreatedDBObject(l1, True)
                 l1 = New Line(initPoint, p7)
                 l1.SetDatabaseDefaults(db)
                 l1.Layer = IME_LEJERA
                 btr.AppendEntity(l1)
+                trans.AddNewlyCreatedDBObject(l1, True)
                 Dim tp10 = PolarPoint(initPoint, KUT270, 0.3)
                 Dim p10 As Point3d = tp10
                 Dim tp11 = PolarPoint(p10, KUT270 + KUT90, 0.24)
@@ -81,10 +86,12 @@ Partial Module FM_Module1
                 l1.SetDatabaseDefaults(db)
                 l1.Layer = IME_LEJERA
                 btr.AppendEntity(l1)
+                trans.AddNewlyCreatedDBObject(l1, True)
                 l1 = New Line(initPoint, p10)
                 l1.SetDatabaseDefaults(db)
                 l1.Layer = IME_LEJERA
                 btr.AppendEntity(l1)
+                trans.AddNewlyCreatedDBObject(l1, True)
                 Dim lejerID As ObjectId = bt(btr.Name)
                 Dim ikona = New BlockReference(initPoint, lejerID)
                 ' Reset before the drag so a value left by an earlier placement cannot make this
@@ -180,6 +187,8 @@ Partial Module FM_Module1
                     trans.Commit()
                     rat.Dispose()
                     trans.Dispose()
+                Else
+                    ikona.Dispose()
                 End If
             End If
         End Using
