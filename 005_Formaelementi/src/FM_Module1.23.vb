@@ -55,6 +55,7 @@ Partial Module FM_Module1
                 ' The arc is not given IME_LEJERA and keeps the layer set by SetDatabaseDefaults.
                 l1.SetDatabaseDefaults(db)
                 btr.AppendEntity(l1)
+                trana.AddNewlyCreatedDBObject(l1, True)
                 '2___________________________________________________________________________
                 toc5 = PolarPoint(starttocka, KUT0, 0.3)
                 'CRTANJE KRUŽNICE SREDIŠTE TOC2 RADIUS 0.15
@@ -74,18 +75,21 @@ Partial Module FM_Module1
                 ' layer named IME_LEJERA must already exist, because none is created here.
                 l2.Layer = IME_LEJERA
                 btr.AppendEntity(l2)
+                trana.AddNewlyCreatedDBObject(l2, True)
                 'CRTA DUŽINU IZ TOC4 DO TOC6
                 'NARANDZASTA MAX  8 M MIN 6 M
                 Dim l3 As New Line(toc5, toc7)
                 l3.SetDatabaseDefaults(db)
                 l3.Layer = IME_LEJERA
                 btr.AppendEntity(l3)
+                trana.AddNewlyCreatedDBObject(l3, True)
                 'CRTA DUŽINU IZ TOC4 DO TOC5
                 'NARANDZASTA MAX  8 M MIN 6 M
                 Dim l4 As New Line(toc5, toc8)
                 l4.SetDatabaseDefaults(db)
                 l4.Layer = IME_LEJERA
                 btr.AppendEntity(l4)
+                trana.AddNewlyCreatedDBObject(l4, True)
                 '___________________________________________________________________________
                 'STAVLJANJE OSNOVNOG STANJA BLOKA NA TOC GDJE ĆE BITI POSTAVLJENO
                 Dim idblock As ObjectId = bt.Item(btr.Name)
@@ -252,11 +256,13 @@ Partial Module FM_Module1
                 Dim l1 As New Arc(toc1, 0.15, KUT270, KUT90)
                 l1.SetDatabaseDefaults(db)
                 btr.AppendEntity(l1)
+                trana.AddNewlyCreatedDBObject(l1, True)
                 '_________________________________________________________________________
                 toc2 = PolarPoint(starttocka, KUT0, 0.3)
                 Dim l2 As New Arc(toc2, 0.15, KUT90, KUT270)
                 l2.SetDatabaseDefaults(db)
                 btr.AppendEntity(l2)
+                trana.AddNewlyCreatedDBObject(l2, True)
                 '3___________________________________________________________________________
                 'CRTANJE KRUŽNICE SREDIŠTE TOC2 RADIUS 0.15
                 'NARANDZASTA MAX 9,5 MM; MIN 7,35 MM
@@ -276,18 +282,21 @@ Partial Module FM_Module1
                 l3.SetDatabaseDefaults(db)
                 l3.Layer = IME_LEJERA
                 btr.AppendEntity(l3)
+                trana.AddNewlyCreatedDBObject(l3, True)
                 'CRTA DUŽINU IZ TOC4 DO TOC6
                 'NARANDZASTA MAX  8 M MIN 6 M
                 Dim l4 As New Line(toc4, toc3)
                 l4.SetDatabaseDefaults(db)
                 l4.Layer = IME_LEJERA
                 btr.AppendEntity(l4)
+                trana.AddNewlyCreatedDBObject(l4, True)
                 'CRTA DUŽINU IZ TOC4 DO TOC5
                 'NARANDZASTA MAX  8 M MIN 6 M
                 Dim l5 As New Line(starttocka, toc5)
                 l5.SetDatabaseDefaults(db)
                 l5.Layer = IME_LEJERA
                 btr.AppendEntity(l5)
+                trana.AddNewlyCreatedDBObject(l5, True)
                 '___________________________________________________________________________
                 'STAVLJANJE OSNOVNOG STANJA BLOKA NA TOC GDJE ĆE BITI POSTAVLJENO
                 Dim idblock As ObjectId = bt.Item(btr.Name)
