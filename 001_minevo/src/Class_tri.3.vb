@@ -389,8 +389,8 @@ Partial Public Class Class_tri
     ''' <summary>
     ''' Returns the terrain elevation under tocka_interesa, taken from the first 3D face on
     ''' CP_POSTOJECI_TEREN whose XY projection contains the point. The result is rounded to 2
-    ''' decimals. It returns 0 when no face contains the point, when no faces are found, or when the
-    ''' face is degenerate.
+    ''' decimals. It returns 0 when no face contains the point, when no faces are found, or when only
+    ''' degenerate faces contain it.
     ''' </summary>
     Public Shared Function visina_POSTOJECEG_terena_3d(ByVal tocka_interesa As Point3d) As Double
 
@@ -453,7 +453,7 @@ Partial Public Class Class_tri
             Try
 
                 bt = CType(trans.GetObject(db.BlockTableId, OpenMode.ForRead, False), BlockTable)
-                btr = CType(trans.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite, False), BlockTableRecord)
+                btr = CType(trans.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForRead, False), BlockTableRecord)
 
                 TVs = New TypedValue(1) {}
                 TVs.SetValue(New TypedValue(DxfCode.LayerName, "CP_POSTOJECI_TEREN"), 0)
@@ -477,7 +477,7 @@ Partial Public Class Class_tri
 
                         For Each en In acOL
 
-                            ent_objekt = trans.GetObject(en, OpenMode.ForWrite)
+                            ent_objekt = trans.GetObject(en, OpenMode.ForRead)
 
                             provjera_SP_lejera(ent_objekt.Layer)
 
@@ -626,10 +626,10 @@ Partial Public Class Class_tri
                     plF = plA * plB - plC * plD
 
                     ' When the z component is zero the corners are collinear or coincident in
-                    ' plan, and no plane gives Z over XY.
+                    ' plan, and no plane gives Z over XY: the next face is tried.
                     If plF = 0.0 Then
 
-                        Return 0
+                        Continue For
 
                     Else
 
@@ -764,7 +764,7 @@ Partial Public Class Class_tri
 
                     If plF = 0.0 Then
 
-                        Return 0
+                        Continue For
 
                     Else
 
