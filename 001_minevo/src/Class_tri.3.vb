@@ -127,17 +127,23 @@ Partial Public Class Class_tri
 
         Try
             p = 0
+            Dim vidjene As New HashSet(Of Tuple(Of Double, Double))
             For i = 0 To br_objekata - 1 Step 1
-                pt = CType(tr.GetObject(idPointArray(p), OpenMode.ForWrite, False), DBPoint)
-                X(i) = pt.Position.X
-                Y(i) = pt.Position.Y
-                Z(i) = pt.Position.Z
-                p = p + 1
+                pt = CType(tr.GetObject(idPointArray(i), OpenMode.ForWrite, False), DBPoint)
+                X(p) = pt.Position.X
+                Y(p) = pt.Position.Y
+                Z(p) = pt.Position.Z
+                If vidjene.Add(Tuple.Create(X(p), Y(p))) Then
+                    p = p + 1
+                Else
+                    br_tocaka_nista = br_tocaka_nista + 1
+                End If
             Next
             tr.Commit()
         Finally
             If tr IsNot Nothing Then tr.Dispose()
         End Try
+        br_objekata = p
 
         If br_tocaka_nista > 0 Then
             ed.WriteMessage("Ignorirane su tocke s istim koordinatama.", br_tocaka_nista)

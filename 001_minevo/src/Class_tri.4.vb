@@ -76,12 +76,12 @@ Partial Public Class Class_tri
             Dim oTR As Transaction = baza.TransactionManager.StartTransaction()
             Using oTR
                 i = 0
+                Dim vidjene As New HashSet(Of Tuple(Of Double, Double))
                 For k = 0 To n_vel - 1
-                    ' i advances together with k, so it always equals k here.
-                    Dim openText As DBText = oTR.GetObject(AccCadIDs(i), OpenMode.ForWrite, False)
-                    FltempX(k) = openText.Position.X
-                    FltempY(k) = openText.Position.Y
-                    VeloZ(k) = 0
+                    Dim openText As DBText = oTR.GetObject(AccCadIDs(k), OpenMode.ForWrite, False)
+                    FltempX(i) = openText.Position.X
+                    FltempY(i) = openText.Position.Y
+                    VeloZ(i) = 0
                     ' Converting 0.6 to text shows which decimal separator the current culture
                     ' uses. The label is rewritten to that separator before parsing. For example,
                     ' under a comma culture "0,6" is produced, and a label "12.35" becomes
@@ -94,11 +94,16 @@ Partial Public Class Class_tri
                     If Mid(text_broj.ToString, 2, 1) = "." Then
                         p_slovaK = openText.TextString.Replace(",", ".")
                     End If
-                    VeloZ(k) = Module1.poravnaj_slovo_u_broj(p_slovaK)
-                    i = i + 1
+                    VeloZ(i) = Module1.poravnaj_slovo_u_broj(p_slovaK)
+                    If vidjene.Add(Tuple.Create(FltempX(i), FltempY(i))) Then
+                        i = i + 1
+                    Else
+                        ignooreTacki_greska = ignooreTacki_greska + 1
+                    End If
                 Next
                 oTR.Commit()
             End Using
+            n_vel = i
             ' The flag is cleared after warning, so a later run reports only its own invalid
             ' labels.
             If Module1.ispitaj_broj = 1 Then
@@ -354,17 +359,23 @@ Partial Public Class Class_tri
             ' ALL entities must be handled from 1 transaction due to retrieval of structure of data
             Using oTR
                 i = 0
+                Dim vidjene As New HashSet(Of Tuple(Of Double, Double))
                 For k = 0 To n_vel - 1
-                    Dim openBlock As BlockReference = oTR.GetObject(AccCadIDs(i), OpenMode.ForWrite, False)
-                    FltempX(k) = openBlock.Position.X
-                    FltempY(k) = openBlock.Position.Y
+                    Dim openBlock As BlockReference = oTR.GetObject(AccCadIDs(k), OpenMode.ForWrite, False)
+                    FltempX(i) = openBlock.Position.X
+                    FltempY(i) = openBlock.Position.Y
                     ' The elevation is the block's own Z, so no text parsing or invalid-label
                     ' warning applies here.
-                    VeloZ(k) = openBlock.Position.Z
-                    i = i + 1
+                    VeloZ(i) = openBlock.Position.Z
+                    If vidjene.Add(Tuple.Create(FltempX(i), FltempY(i))) Then
+                        i = i + 1
+                    Else
+                        ignooreTacki_greska = ignooreTacki_greska + 1
+                    End If
                 Next
                 oTR.Commit()
             End Using
+            n_vel = i
             If (ignooreTacki_greska > 0) Then
                 edita.WriteMessage("Ignorirane su tocke s istim koordinatama.", ignooreTacki_greska)
             End If
