@@ -174,7 +174,7 @@ ESScad_ONLINE_VERZIJA:
             acaddoc = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
 
             If ESS_3D_TEREN = 1 Then
-                If acaddoc.Name <> ime_dwga_3d_PT Or acaddoc.Name <> ime_dwga_3d_UT Then
+                If acaddoc.Name <> ime_dwga_3d_PT And acaddoc.Name <> ime_dwga_3d_UT Then
                     MsgBox("Potrebno je dodati 3d teren u memoriju, pritisnite na naredbu osviježi sve ili isključite 3d teren!", MsgBoxStyle.OkOnly, "ESScad - Upozorenje")
                     Exit Sub
                 End If
@@ -337,7 +337,7 @@ ESScad_ONLINE_VERZIJA:
             acaddoc = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
 
             If ESS_3D_TEREN = 1 Then
-                If acaddoc.Name <> ime_dwga_3d_PT Or acaddoc.Name <> ime_dwga_3d_UT Then
+                If acaddoc.Name <> ime_dwga_3d_PT And acaddoc.Name <> ime_dwga_3d_UT Then
                     MsgBox("Potrebno je dodati 3d teren u memoriju, pritisnite na naredbu osviježi sve ili isključite 3d teren!", MsgBoxStyle.OkOnly, "ESScad - Upozorenje")
                     Exit Sub
                 End If
