@@ -151,7 +151,13 @@ licenca_provjerena:
 
             End If
 
+            Err.Number = 0
             Call Class_tri.ESSTriangulate_postojeci_teren()
+            If Err.Number <> 0 Then
+                MsgBox(Err.Description, MsgBoxStyle.OkOnly, "ESScad - Upozorenje")
+                Err.Number = 0
+                Exit Sub
+            End If
 
             Dim mDoc3 As Bricscad.ApplicationServices.Document
             mDoc3 = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
@@ -322,7 +328,13 @@ licenca_provjerena:
                 End If
 
             End If
+            Err.Number = 0
             Call Class_tri.ESSTriangulate_postojeci_teren_TEKST()
+            If Err.Number <> 0 Then
+                MsgBox(Err.Description, MsgBoxStyle.OkOnly, "ESScad - Upozorenje")
+                Err.Number = 0
+                Exit Sub
+            End If
 
 
             If ESS_3D_TEREN = 1 Then
@@ -477,10 +489,16 @@ licenca_provjerena:
                 End If
 
             End If
+            Err.Number = 0
             If teren_iz_tocaka Then
                 Call Class_tri.ESSTriangulate_uredeni_teren()
             Else
                 Call Class_tri.ESSTriangulate_uredeni_teren_tekst()
+            End If
+            If Err.Number <> 0 Then
+                MsgBox(Err.Description, MsgBoxStyle.OkOnly, "ESScad - Upozorenje")
+                Err.Number = 0
+                Exit Sub
             End If
 
             If ESS_3D_TEREN = 1 Then

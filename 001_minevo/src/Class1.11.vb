@@ -327,7 +327,13 @@ Partial Public Class Class1
                 End If
             End If
 
+            Err.Number = 0
             Class_tri.ESSTriangulate_uredeni_teren_BLOK()
+            If Err.Number <> 0 Then
+                MsgBox(Err.Description, MsgBoxStyle.OkOnly, "ESScad - Upozorenje")
+                Err.Number = 0
+                Exit Sub
+            End If
 
             If ESS_3D_TEREN = 1 Then
                 Dim frmModeless As New Form_Progress()
@@ -484,7 +490,13 @@ Partial Public Class Class1
                 End If
             End If
 
+            Err.Number = 0
             Class_tri.ESStriangulate_uredeni_teren_pomocu_polyfacemesh()
+            If Err.Number <> 0 Then
+                MsgBox(Err.Description, MsgBoxStyle.OkOnly, "ESScad - Upozorenje")
+                Err.Number = 0
+                Exit Sub
+            End If
 
             If ESS_3D_TEREN = 1 Then
                 Dim frmModeless As New Form_Progress()
@@ -641,7 +653,13 @@ Partial Public Class Class1
                 End If
             End If
 
+            Err.Number = 0
             Class_tri.ESStriangulate_postojeci_teren_pomocu_polyfacemesh()
+            If Err.Number <> 0 Then
+                MsgBox(Err.Description, MsgBoxStyle.OkOnly, "ESScad - Upozorenje")
+                Err.Number = 0
+                Exit Sub
+            End If
 
             If ESS_3D_TEREN = 1 Then
                 Dim frmModeless As New Form_Progress()
