@@ -297,6 +297,7 @@ vrati_se:
             End If
             Err.Number = 0
 
+            On Error GoTo greska_crtanja
             Pocetne_postavke()
 
             ess_brisanje_kanala = 1
@@ -310,6 +311,9 @@ vrati_se:
             brojac_puta = brojac_puta + 1
         End If
         SetFocus(BrxApp.MainWindow.Handle)
+        Exit Sub
+greska_crtanja:
+        MsgBox(Err.Description, , "ESScad")
     End Sub
 
     <CommandMethod("ESSrot")> _
@@ -440,6 +444,7 @@ vrati_se:
             Err.Number = 0
 
 
+            On Error GoTo greska_crtanja
             Pocetne_postavke()
             rotacija_objekta()
 
@@ -449,6 +454,9 @@ vrati_se:
 
         End If
         SetFocus(BrxApp.MainWindow.Handle)
+        Exit Sub
+greska_crtanja:
+        MsgBox(Err.Description, , "ESScad")
     End Sub
 
     <CommandMethod("ESSrotKANAL")> _
@@ -581,6 +589,7 @@ vrati_se:
             End If
             Err.Number = 0
 
+            On Error GoTo greska_crtanja
             Pocetne_postavke()
 
             zakreni_kanal()
@@ -590,6 +599,9 @@ vrati_se:
             brojac_puta = brojac_puta + 1
         End If
         SetFocus(BrxApp.MainWindow.Handle)
+        Exit Sub
+greska_crtanja:
+        MsgBox(Err.Description, , "ESScad")
     End Sub
 
 
