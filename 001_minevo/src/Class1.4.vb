@@ -290,6 +290,7 @@ preskok:
             Err.Number = 0
 
 
+            On Error GoTo 0
             Pocetne_postavke()
             spec_uzduzni()
             provjera_kanala_ESS()
@@ -429,6 +430,7 @@ preskok:
             Err.Number = 0
 
 
+            On Error GoTo 0
             Pocetne_postavke()
             mic_uzduzni()
             provjera_kanala_ESS()
@@ -567,6 +569,7 @@ preskok:
             Err.Number = 0
 
 
+            On Error GoTo 0
             Pocetne_postavke()
             ess_brisanje_kanala = 0
             bris_uzduzni()
