@@ -175,4 +175,14 @@ Public Class TerenTests
             Assert.Equal(New Drawing.Size(200, 100), png.Size)
         End Using
     End Sub
+
+    ' ESSobrisidtm erases the terrain that ESSsakrijdtm hid, too.
+    <Fact>
+    Public Sub HiddenTerrainErased()
+        Crtez("POINT")
+        Trianguliraj("ESSTriangulate_postojeci_teren")
+        HostProgram.Execute("CALL Class_tri.sakrij_3d_teren")
+        HostProgram.Execute("CALL Class_tri.obrisi_3d_teren")
+        Assert.Empty(Plohe())
+    End Sub
 End Class
