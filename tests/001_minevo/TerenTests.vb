@@ -185,4 +185,24 @@ Public Class TerenTests
         HostProgram.Execute("CALL Class_tri.obrisi_3d_teren")
         Assert.Empty(Plohe())
     End Sub
+
+    ' A second point at a corner's X and Y, at another height, is left out with a message: no face
+    ' takes its height and no narrow triangle is warned of.
+    <Theory>
+    <InlineData("POINT pos={0},{1},{2}", "ESSTriangulate_postojeci_teren")>
+    <InlineData("POINT pos={0},{1},{2}", "ESSTriangulate_uredeni_teren")>
+    <InlineData("TEXT layer=KOTE pos={0},{1},0 text={2} height=1 rot=0", "ESSTriangulate_uredeni_teren_tekst")>
+    <InlineData("INSERT block=KOTA pos={0},{1},{2} rot=0 scale=1", "ESSTriangulate_postojeci_teren_blok")>
+    Public Sub APointAtTheSameXAndYIsLeftOut(oblik As String, rutina As String)
+        Dim put = Path.Combine(dir, "dvije.txt")
+        File.WriteAllLines(put, From t In {"0,0", "10,0", "0,10", "10,10", "10,10,150", "5,5"} Let k = t.Split(","c)
+                                Select String.Format(Inv, oblik, k(0), k(1), If(k.Length > 2, CDbl(k(2)), Ravnina(CDbl(k(0)), CDbl(k(1))))))
+        HostProgram.Open(put)
+        HostProgram.Output.Clear()
+        Trianguliraj(rutina)
+        Assert.Contains("Ignorirane su tocke s istim koordinatama.", HostProgram.Output.ToString())
+        Assert.DoesNotContain("uski trokut", HostProgram.Output.ToString())
+        Assert.Equal(4, Plohe().Length)
+        Assert.All(Plohe(), Sub(p) Assert.DoesNotContain(",150", p))
+    End Sub
 End Class
