@@ -205,4 +205,17 @@ Public Class TerenTests
         Assert.Equal(4, Plohe().Length)
         Assert.All(Plohe(), Sub(p) Assert.DoesNotContain(",150", p))
     End Sub
+
+    ' A face upright over the diagonal, collinear in plan and first in the drawing, gives no height
+    ' at its corner (5,5): the face behind it that holds the point does, on both terrains.
+    <Fact>
+    Public Sub HeightFromTheFaceBehindAnUprightOne()
+        Dim put = Path.Combine(dir, "uspravna.txt")
+        File.WriteAllLines(put, From lejer In {"CP_POSTOJECI_TEREN", "CP_UREDENI_TEREN"}
+                                From v In {"0,0,100 v=10,10,100 v=5,5,110", "0,0,100 v=10,0,101 v=10,10,103", "0,0,100 v=10,10,103 v=0,10,102"}
+                                Select "3DFACE layer=" & lejer & " v=" & v & v.Substring(v.LastIndexOf(" ")))
+        HostProgram.Open(put)
+        Assert.Equal(Ravnina(5, 5), Class_tri.visina_POSTOJECEG_terena_3d(New Point3d(5, 5, 0)), 9)
+        Assert.Equal(Ravnina(5, 5), Class_tri.visina_uredenog_terena_3d(New Point3d(5, 5, 0)), 9)
+    End Sub
 End Class
