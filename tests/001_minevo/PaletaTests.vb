@@ -82,4 +82,19 @@ Public Class PaletaTests
         Assert.False(frm_kanal.Visible)
         Assert.Equal(prije, HostProgram.DumpText())
     End Sub
+
+    ' ESSVODA before the sewer palette was ever shown: there is none to hide, the water palette's
+    ' command is queued.
+    <Fact>
+    Public Sub ESSVODAWithoutTheSewerPaletteQueuesTheWaterOne()
+        Dim paleta = Class1.m_ps
+        Class1.m_ps = Nothing
+        HostProgram.Output.Clear()
+        Try
+            HostProgram.Execute("ESSVODA")
+        Finally
+            Class1.m_ps = paleta
+        End Try
+        Assert.Contains("Command: ESSVODAcrtanjecvora", HostProgram.Output.ToString())
+    End Sub
 End Class
