@@ -127,4 +127,26 @@ Public Class OknaCijeviTests
         Assert.Contains("Niste oznacili dobar objekat:", HostProgram.Output.ToString())
     End Sub
 
+    ' ESSbrisokna in a drawing in centimetres: the manholes after the erased one count their
+    ' chainage in metres, and one just under a kilometre is labelled with 0 km.
+    <Fact>
+    Public Sub ObrisanoOknoUCentimetrimaStacionazaPodKilometrom()
+        HostProgram.Load(GetType(UserControl1).Assembly)
+        HostProgram.NewDocument()
+        HostProgram.Execute("ESScad")
+        HostProgram.Execute("CALL Module1.Pocetne_postavke")
+        ESS_SIT = "cm"
+        spremi_postavke()
+        Dim crtez = Kanali.Crtaj("Dugi", "1000,0", "2000,0", "100960,0", "101000,0")
+        crtez = Kanali.Pokreni("CALL Module1.brisanje_okna", Kanali.Rucka(crtez, "pos=2000,0,0", """REVIZIJSKO OKNO"""))
+        Assert.Single(Kanali.Redovi(crtez, "1000=RO3 1000=100 1000=100 1000=999.6 "))
+        Dim db = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database
+        Using tr = db.TransactionManager.StartTransaction()
+            Dim ime = Kanali.Redovi(crtez, "block=ESSOroT_").First(Function(l) l.Contains("pos=100960,0,0")).Split(" "c).First(Function(d) d.StartsWith("block=")).Substring(6)
+            Dim bt = CType(tr.GetObject(db.BlockTableId, Teigha.DatabaseServices.OpenMode.ForRead), Teigha.DatabaseServices.BlockTable)
+            Dim btr = CType(tr.GetObject(bt(ime), Teigha.DatabaseServices.OpenMode.ForRead), Teigha.DatabaseServices.BlockTableRecord)
+            Assert.Contains("0+999.60", btr.Cast(Of Teigha.DatabaseServices.ObjectId)().Select(Function(id) tr.GetObject(id, Teigha.DatabaseServices.OpenMode.ForRead)).OfType(Of Teigha.DatabaseServices.DBText)().Select(Function(t) t.TextString))
+        End Using
+    End Sub
+
 End Class
