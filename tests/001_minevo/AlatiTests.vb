@@ -163,4 +163,13 @@ Public Class AlatiTests
         Assert.Single(Kanali.Redovi(crtez, "TEXT layer=ESS_KN color=256 pos=10.5,19.98,99.8 text=99.80 "))
         Assert.Contains("Uvezeno tocaka: 2", HostProgram.Output.ToString())
     End Sub
+
+    ' ESS3d: a pipe whose record names neither ID nor OD gets a solid of its DN (250: radius 0.125).
+    <Fact>
+    Public Sub ESS3dPipeWithoutIdOrOdIsAsWideAsItsDN()
+        DvaKanala(Function(l) l.Contains(" LINE ") AndAlso l.Contains("=60,40,0 ") AndAlso l.Contains("1000=CIJEV "), "1000=5 1000=OD", "1000=5 1000=#")
+        HostProgram.Input.Enqueue("ALL")
+        HostProgram.Execute("ESS3d")
+        Assert.Single(Kanali.Redovi(HostProgram.DumpText(), " 3DSOLID "), Function(s) s.Contains("radius=0.125 ") AndAlso s.Contains("path=60,40,"))
+    End Sub
 End Class
