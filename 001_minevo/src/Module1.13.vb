@@ -565,7 +565,7 @@ Partial Module Module1
                                 ' The selection only holds the layers ESS_KANAL_<broj_s> and
                                 ' ESS_KANAL_<broj_s1>, so this branch is a head shaft on
                                 ' ESS_KANAL_<broj_s1>. It is kept. A single entry in field 22 is
-                                ' replaced with broj_s; a longer list has broj_s removed, as
+                                ' replaced with broj_s1; a longer list has broj_s removed, as
                                 ' above.
                                 If podatak_cijev = 1 And pozicija < podatak_cijev Then
                                     potvrda_sa_punim_podatcima_na_kanal = 2
@@ -573,7 +573,7 @@ Partial Module Module1
 
                                     If InStr(1, vrijednost_tekst_ro12, ";") = 0 Then
 
-                                        vrijednost_tekst_ro12 = broj_s
+                                        vrijednost_tekst_ro12 = broj_s1
 
                                     Else
                                         Dim vektor_okna1(), vektor_okna2() As String
