@@ -73,6 +73,7 @@ Partial Module crtanje_uzduznog_module
                 acCirc.Layer = "ESS_RO"     ' crtež se prebacuje u layer robe (privremeni layer)
                 acCirc.ColorIndex = 1
                 acBlkTblRec.AppendEntity(acCirc)
+                Trans.AddNewlyCreatedDBObject(acCirc, True)
 
                 '''''''''''''''''''''''''''''''''''''''''''''''' kreira se atributivni blok kao grafaka repr.
                 blkrecid = acBlkTbl(acBlkTblRec.Name)
@@ -319,18 +320,22 @@ Partial Module crtanje_uzduznog_module
                 acLine.SetDatabaseDefaults(db)
                 acLine.Layer = "ESS_RO"
                 acBlkTblRec.AppendEntity(acLine)
+                Trans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(plt_tocka_3, plt_tocka_4)
                 acLine.SetDatabaseDefaults(db)
                 acLine.Layer = "ESS_RO"
                 acBlkTblRec.AppendEntity(acLine)
+                Trans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(plt_tocka_4, plt_tocka_5)
                 acLine.SetDatabaseDefaults(db)
                 acLine.Layer = "ESS_RO"
                 acBlkTblRec.AppendEntity(acLine)
+                Trans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(plt_tocka_5, plt_tocka_2)
                 acLine.SetDatabaseDefaults(db)
                 acLine.Layer = "ESS_RO"
                 acBlkTblRec.AppendEntity(acLine)
+                Trans.AddNewlyCreatedDBObject(acLine, True)
 
                 '''''''''''''''''''''''''''''''''''''''''''''''' kreira se atributivni blok kao grafaka repr.
                 blkrecid = acBlkTbl(acBlkTblRec.Name)
