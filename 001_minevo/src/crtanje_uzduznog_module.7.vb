@@ -25,6 +25,7 @@ Partial Module crtanje_uzduznog_module
         objektID_ro = ("ESS_KANAL_1000")
         Dim bd_tacka_brojKanala As String
         rac_kota = 0
+        identifikator_racunanje_kota = 0
         bd_tacka_brojKanala = "0"
         Dim SMER_KANALA As String
         SMER_KANALA = "8"
