@@ -351,14 +351,11 @@ Partial Module crtanje_uzduznog_module
                                 End If
 
                             Next
-
-                            ' This and the next call sit inside the text selection block.
-                            ' promjeni_podatke_ro therefore runs only when at least one label was
-                            ' selected.
-                            Dim distanca_pointer_txt As String = novaPoz.Y - tocka_pointera.Y + visina_kote_P
-                            distanca_pointer_txt = Format(CDbl(distanca_pointer_txt), "0.00")
-                            promjeni_podatke_ro(objekt_zavrsniNaziv, pozicija_vrha_CS.Y, distanca_pointer_txt, "KD", blRef.Layer)
                         End If
+
+                        Dim distanca_pointer_txt As String = novaPoz.Y - tocka_pointera.Y + visina_kote_P
+                        distanca_pointer_txt = Format(CDbl(distanca_pointer_txt), "0.00")
+                        promjeni_podatke_ro(objekt_zavrsniNaziv, pozicija_vrha_CS.Y, distanca_pointer_txt, "KD", blRef.Layer)
 
                         ' The block moves only after lines and labels have been handled, because
                         ' both steps compare against its old position.
