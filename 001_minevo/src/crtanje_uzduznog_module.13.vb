@@ -364,8 +364,8 @@ Partial Module crtanje_uzduznog_module
                                         ' round_posto of 2, 3 or 4 sets the slope decimals. Any
                                         ' other value keeps two decimals.
                                         If round_posto = 2 Then BR1_po_text.TextString = Format(CDbl(BR1_po_text.TextString), "0.00")
-                                        If round_posto = 3 Then BR1_po_text.TextString = Format(CDbl(BR1_po_text.TextString), "0.000")
-                                        If round_posto = 4 Then BR1_po_text.TextString = Format(CDbl(BR1_po_text.TextString), "0.0000")
+                                        If round_posto = 3 Then BR1_po_text.TextString = Format(CDbl(vrati_pad_micanje_kota), "0.000")
+                                        If round_posto = 4 Then BR1_po_text.TextString = Format(CDbl(vrati_pad_micanje_kota), "0.0000")
                                     End If
                                 End If
                             Next
