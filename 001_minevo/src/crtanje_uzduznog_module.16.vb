@@ -1093,13 +1093,13 @@ Partial Module crtanje_uzduznog_module
                         ' the integer division, and the remainder padded to "000.00". Example:
                         ' 1234.5 gives "1+234.50" and 85.3 gives "0+085.30". The text sits at
                         ' -11.25, in the band from -10.6 to -11.9.
-                        If CLng(PADA1) \ 1000 = 0 Then
+                        If CLng(Math.Truncate(PADA1)) \ 1000 = 0 Then
                             prva_znamenka = "0"
                             poslijed_zn = Math.Round(PADA1 Mod 1000, 2)
 
                             poslijed_zn = Format(PADA1 Mod 1000, "000.00")
                         Else
-                            prva_znamenka = CLng(PADA1) \ 1000
+                            prva_znamenka = CLng(Math.Truncate(PADA1)) \ 1000
                             poslijed_zn = Math.Round(PADA1 Mod 1000, 2)
 
                             poslijed_zn = Format(PADA1 Mod 1000, "000.00")
