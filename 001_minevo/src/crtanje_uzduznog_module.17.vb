@@ -506,10 +506,9 @@ Partial Module crtanje_uzduznog_module
 
                                                 int_teren_izvodjac(indeks_stupca) = podatak_7
 
-                                                ' broj_min_stupaca must reach at least 1, because
-                                                ' the grid width reads
-                                                ' int_PROFIL_izvodjac(broj_min_stupaca - 1) and an
-                                                ' empty profile fails there.
+                                                ' With broj_min_stupaca 0 the function returns
+                                                ' before drawing, as the grid width reads
+                                                ' int_PROFIL_izvodjac(broj_min_stupaca - 1).
                                                 nacrtanih_linija_elev = nacrtanih_linija_elev + 1
                                                 broj_min_stupaca = nacrtanih_linija_elev
 
@@ -531,6 +530,10 @@ Partial Module crtanje_uzduznog_module
                 Next
 
                 '=======================================================
+                If broj_min_stupaca = 0 Then
+                    acTrans1.Commit()
+                    Return True
+                End If
 
                 provjera_GL_lejera()
                 ' The layers are prepared before any entity is assigned to them, because assigning
