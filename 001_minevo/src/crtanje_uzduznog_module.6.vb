@@ -11,9 +11,9 @@ Partial Module crtanje_uzduznog_module
 
     Sub racunanje_kota()
 
-        ' Any run-time error skips only the failing statement. A failed conversion or cast leaves
-        ' the variable at its previous value, so the defaults set below are what later steps use
-        ' when xdata is missing or malformed.
+        ' Any run-time error skips only the failing statement. The pointer's numbers are checked
+        ' before they are converted; the defaults set below are what later steps use when xdata
+        ' is missing.
         On Error Resume Next
 
         Err.Number = 0
@@ -292,13 +292,16 @@ Partial Module crtanje_uzduznog_module
                                                         Tl.Dispose()
                                                         Exit Sub
                                                     Else
+                                                        Dim neispravan_broj As Boolean = False
                                                         For Each rb_obj In rb_SQL_racunanje
 
                                                             If (brojac_racunanje_tekst = 1) Then
+                                                                If Not IsNumeric(rb_obj.Value.ToString) Then neispravan_broj = True
                                                                 VISINA_KOTE_P_racunanje = rb_obj.Value.ToString
                                                                 VISINA_KOTE_P_GLOBAL = VISINA_KOTE_P_racunanje
                                                             End If
                                                             If (brojac_racunanje_tekst = 2) Then
+                                                                If Not IsNumeric(rb_obj.Value.ToString) Then neispravan_broj = True
                                                                 promenljivi_tekst_nanosa = rb_obj.Value.ToString
                                                                 skala_racunanje = promenljivi_tekst_nanosa
                                                             End If
@@ -318,8 +321,8 @@ Partial Module crtanje_uzduznog_module
                                                                 End If
 
                                                                 ' Implicit String-to-Double conversion under the
-                                                                ' current culture. On failure the default of 0.1
-                                                                ' remains.
+                                                                ' current culture, of a checked number.
+                                                                If Not IsNumeric(broj_kanala_rac_kota_ru) Then neispravan_broj = True
                                                                 skalarno_racunanje = broj_kanala_rac_kota_ru
                                                             End If
                                                             If (brojac_racunanje_tekst = 5) Then
@@ -331,12 +334,18 @@ Partial Module crtanje_uzduznog_module
                                                             brojac_racunanje_tekst = brojac_racunanje_tekst + 1
                                                         Next
                                                         ' An empty or "0" color falls back to 8. Any other
-                                                        ' text is converted to Integer, and text that does
-                                                        ' not convert leaves the value at 8.
+                                                        ' text must be a number and is converted to Integer.
                                                         If uzduzni_i_ru_uvecaj_rotiraj_boja = "" Or uzduzni_i_ru_uvecaj_rotiraj_boja = "0" Then
                                                             uzduzni_i_ru_uvecaj_rotiraj_boja_integer = 8
                                                         Else
+                                                            If Not IsNumeric(uzduzni_i_ru_uvecaj_rotiraj_boja) Then neispravan_broj = True
                                                             uzduzni_i_ru_uvecaj_rotiraj_boja_integer = uzduzni_i_ru_uvecaj_rotiraj_boja
+                                                        End If
+
+                                                        If neispravan_broj Then
+                                                            MsgBox("Podaci pointera kote nisu ispravni brojevi!", MsgBoxStyle.OkOnly, "ESScad")
+                                                            Tl.Dispose()
+                                                            Exit Sub
                                                         End If
                                                     End If
                                                 Next
