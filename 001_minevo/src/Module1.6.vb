@@ -218,6 +218,8 @@ Partial Module Module1
                                             ' in the reference. Every reference to this block
                                             ' shares the new text rotation and alignment.
                                             Dim btr_ As BlockTableRecord = trans.GetObject(bref_.BlockTableRecord, OpenMode.ForWrite)
+                                            ' The block is drawn in its unit (entry 9): metres, or 100 per metre.
+                                            Dim faktor1 As Integer = If(G_PODATAK_9 = "m", 1, 100)
                                             For Each nodeId_ As ObjectId In btr_
                                                 Dim ent_bteksta As Entity = trans.GetObject(nodeId_, OpenMode.ForWrite)
                                                 ' The table is fetched again for every entity in the
@@ -265,13 +267,13 @@ Partial Module Module1
                                                                 ' The alignment point is in the block definition's
                                                                 ' own coordinates. The STAC text is put 0.3 left of
                                                                 ' the origin when left-justified and 0.3 right when
-                                                                ' right-justified, both at a height of 2.3.
-                                                                bteksta.AlignmentPoint = New Point3d(-0.3, 2.3, 0.0)
+                                                                ' right-justified, both at a height of 2.3, times faktor1.
+                                                                bteksta.AlignmentPoint = New Point3d(-0.3 * faktor1, 2.3 * faktor1, 0.0)
                                                             Else
                                                                 bteksta.Rotation = kut90
                                                                 bteksta.HorizontalMode = TextHorizontalMode.TextRight
                                                                 bteksta.VerticalMode = TextVerticalMode.TextVerticalMid
-                                                                bteksta.AlignmentPoint = New Point3d(0.3, 2.3, 0.0)
+                                                                bteksta.AlignmentPoint = New Point3d(0.3 * faktor1, 2.3 * faktor1, 0.0)
                                                             End If
                                                         End If
                                                     End If
@@ -296,7 +298,7 @@ Partial Module Module1
                                                                 ' Unlike the STAC text, this one is placed at +0.3
                                                                 ' when left-justified and at -0.3 when
                                                                 ' right-justified in the else branch.
-                                                                bteksta.AlignmentPoint = New Point3d(0.3, 2.3, 0.0)
+                                                                bteksta.AlignmentPoint = New Point3d(0.3 * faktor1, 2.3 * faktor1, 0.0)
                                                             End If
                                                         Else
                                                             If ESS_I_OKNA = 0 Then
@@ -307,7 +309,7 @@ Partial Module Module1
                                                                 bteksta.Rotation = kut90
                                                                 bteksta.HorizontalMode = TextHorizontalMode.TextRight
                                                                 bteksta.VerticalMode = TextVerticalMode.TextVerticalMid
-                                                                bteksta.AlignmentPoint = New Point3d(-0.3, 2.3, 0.0)
+                                                                bteksta.AlignmentPoint = New Point3d(-0.3 * faktor1, 2.3 * faktor1, 0.0)
                                                             End If
                                                         End If
                                                     End If
