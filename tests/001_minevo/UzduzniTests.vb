@@ -221,4 +221,24 @@ Public Class UzduzniTests
         HostProgram.Execute("CALL crtanje_uzduznog_module.inst1_uzduzni")
         Assert.Equal(crtez, HostProgram.DumpText())
     End Sub
+
+    ' A manhole 999.7 m up its channel: its chainage reads 0+999.70 in the profile and on its
+    ' plan marker, not a kilometre more.
+    <Fact>
+    Public Sub AChainageJustBelowAKilometreKeepsItsKilometre()
+        HostProgram.Load(GetType(UserControl1).Assembly)
+        HostProgram.NewDocument()
+        HostProgram.Execute("ESScad")
+        Dim crtez = Profil(Kanali.Rucka(Kanali.Crtaj("Dugi", "0,0", "999.7,0"), "1000=CIJEV"), "0,-50")
+        Assert.Equal("0+999.70", Tekst(crtez, 2, "TST"))
+        Dim oib = Kanali.Redovi(crtez, "1000=RO2 ").First().Split({"1000="}, StringSplitOptions.None)(1).Trim()
+        Dim db = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database
+        Using tr = db.TransactionManager.StartTransaction()
+            Dim bt = CType(tr.GetObject(db.BlockTableId, Teigha.DatabaseServices.OpenMode.ForRead), Teigha.DatabaseServices.BlockTable)
+            Dim btr = CType(tr.GetObject(bt("ESSOroT_" & oib & "m"), Teigha.DatabaseServices.OpenMode.ForRead), Teigha.DatabaseServices.BlockTableRecord)
+            Dim stac = btr.Cast(Of Teigha.DatabaseServices.ObjectId)().Select(Function(id) tr.GetObject(id, Teigha.DatabaseServices.OpenMode.ForRead)).Single(Function(t) t.GetXDataForApplication("STAC") IsNot Nothing)
+            Assert.Equal("0+999.70", CType(stac, Teigha.DatabaseServices.DBText).TextString)
+        End Using
+    End Sub
+
 End Class
