@@ -241,4 +241,16 @@ Public Class UzduzniTests
         End Using
     End Sub
 
+    ' A pipe whose record holds no DN: the profile is drawn all the same.
+    <Fact>
+    Public Sub APipeWithoutADnInItsRecordStillGetsItsProfile()
+        Dim crtez = Kanali.DvaKanala()
+        Dim oib = Kanali.Redovi(crtez, "1000=CIJEV").First().Split({"1000="}, StringSplitOptions.None)(1).Trim()
+        Using tr = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction()
+            Module2.upisi_podatak(tr.GetObject(Module2.nadi_objekt_kanala(oib), Teigha.DatabaseServices.OpenMode.ForWrite), "ESScad", 5, "")
+            tr.Commit()
+        End Using
+        crtez = Profil(Kanali.Rucka(crtez, "1000=CIJEV", "=60,40,0 "), "0,-50")
+        Assert.Equal({"98.00", "98.50", "98.80"}, {1, 2, 3}.Select(Function(o) Tekst(crtez, o, "TKN")))
+    End Sub
 End Class
