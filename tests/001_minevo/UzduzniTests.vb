@@ -253,4 +253,22 @@ Public Class UzduzniTests
         crtez = Profil(Kanali.Rucka(crtez, "1000=CIJEV", "=60,40,0 "), "0,-50")
         Assert.Equal({"98.00", "98.50", "98.80"}, {1, 2, 3}.Select(Function(o) Tekst(crtez, o, "TKN")))
     End Sub
+
+    ' With the setting that leaves the profile undrawn again (FUZDUZNI), ESSrackota1 writes the
+    ' slope labels itself: 98.00 to 99.10 over 80 m is 1.375 %, to round_posto's 3 decimals, not
+    ' 1.38 padded to 1.380.
+    <Fact>
+    Public Sub ESSrackota1WithoutRedrawLabelsTheSlopeToItsDecimals()
+        Dim crtez = Kanal1()
+        HostProgram.Execute("SET Module1.v19_farbaj_uzduzni 1")
+        Try
+            HostProgram.Input.Enqueue(Kota(crtez, 1, "KN"))
+            HostProgram.Input.Enqueue(Kota(crtez, 3, "KU"))
+            HostProgram.Input.Enqueue("82,-45.9")
+            HostProgram.Execute("CALL crtanje_uzduznog_module.racunanje_kota1")
+            Assert.Equal(2, Kanali.Redovi(HostProgram.DumpText(), "1000=PC ").Count(Function(l) l.Contains("text=1.375 ")))
+        Finally
+            HostProgram.Execute("SET Module1.v19_farbaj_uzduzni 0")
+        End Try
+    End Sub
 End Class
