@@ -53,6 +53,7 @@ Partial Friend Module crtanje_uzduznog_module
                     line1.Visible = True
                     line1.Layer = lejer_t & "_T_RO"
                     btr.AppendEntity(line1)
+                    tr.AddNewlyCreatedDBObject(line1, True)
 
                     ' Each application name must be in the RegAppTable before XData tagged with it
                     ' is assigned, so registration always comes first.
@@ -90,6 +91,7 @@ Partial Friend Module crtanje_uzduznog_module
                     End If
 
                     btr.AppendEntity(cirkl)
+                    tr.AddNewlyCreatedDBObject(cirkl, True)
 
                     If rat.Has("KRUG") = False Then
                         rat.UpgradeOpen()
@@ -128,6 +130,7 @@ Partial Friend Module crtanje_uzduznog_module
                     ' "_T_RO" layer.
                     tekst1.Layer = lejer_t
                     btr.AppendEntity(tekst1)
+                    tr.AddNewlyCreatedDBObject(tekst1, True)
                     If rat.Has("IME") = False Then
                         rat.UpgradeOpen()
                         Dim ratr As New RegAppTableRecord()
@@ -176,6 +179,7 @@ Partial Friend Module crtanje_uzduznog_module
                     tekst2.TextString = stacJed1000 & "+" & stacStotine
                     tekst2.Layer = lejer_t & "_T_RO"
                     btr.AppendEntity(tekst2)
+                    tr.AddNewlyCreatedDBObject(tekst2, True)
                     If rat.Has("STAC") = False Then
                         rat.UpgradeOpen()
                         Dim ratr As New RegAppTableRecord()
@@ -202,6 +206,7 @@ Partial Friend Module crtanje_uzduznog_module
                     tekst3.Layer = lejer_t & "_T_RO"
                     tekst3.Visible = False
                     btr.AppendEntity(tekst3)
+                    tr.AddNewlyCreatedDBObject(tekst3, True)
                     If rat.Has("STAC0") = False Then
                         rat.UpgradeOpen()
                         Dim ratr As New RegAppTableRecord()
