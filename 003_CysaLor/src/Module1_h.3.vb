@@ -453,8 +453,7 @@ Partial Module Module1_h
 
         Using acDocLock As DocumentLock = acDoc.LockDocument()
 
-            ' The transaction is never committed here. Nothing is meant to be written, even though
-            ' objects are opened for write.
+            ' The transaction is never committed here. Nothing is meant to be written.
             Using acTrans As Transaction = acCurDb.TransactionManager.StartTransaction()
 
 
@@ -489,7 +488,7 @@ Partial Module Module1_h
 
                     For Each objectId As Object In objectIds
 
-                        Dim ent As Entity = CType(acTrans.GetObject(CType(objectId, ObjectId), OpenMode.ForWrite), Entity)
+                        Dim ent As Entity = CType(acTrans.GetObject(CType(objectId, ObjectId), OpenMode.ForRead), Entity)
 
                         Dim count As Integer = 0
 
