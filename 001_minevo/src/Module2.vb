@@ -162,9 +162,8 @@ Partial Module Module2
 
 
                         ' Each listed name goes through the same steps as the single-name branch.
-                        ' An empty item, as from "5;", looks up "ESScad_KANAL" itself, which
-                        ' selects the tagged circles again.
-                        Dim strlista3() As String = blNaziv.Split(";")
+                        ' An empty item, as from "5;", is left out.
+                        Dim strlista3() As String = blNaziv.Split(New Char() {";"c}, StringSplitOptions.RemoveEmptyEntries)
                         For j = 0 To UBound(strlista3)
                             Dim oIDColl2 As New ObjectIdCollection
 
