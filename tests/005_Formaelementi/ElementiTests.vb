@@ -146,4 +146,38 @@ Public Class ElementiTests
         Assert.False(Naredbe.m_ps.Visible)
         Assert.Contains("Command: ESScad", HostProgram.Output.ToString())
     End Sub
+
+    ' The size lists a click and a double-click on a fitting give: FFR komad and T komad have DN
+    ' 150x125 after DN 150x100, and MMA komad goes on from DN 1000 to DN 1200.
+    <Fact>
+    Public Sub SizeListsHoldEachSizeOnce()
+        For Each ime In {"ListView1_MouseClick", "ListView1_MouseDoubleClick"}
+            Dim klikVrste = GetType(Container1).GetMethod(ime, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            For Each r In {New Object() {P.Button5, 7, "DN 150x100", "DN 150x125"}, New Object() {P.Button5, 10, "DN 150x100", "DN 150x125"},
+                           New Object() {P.Button6, 3, "DN 1000x1000", "DN 1200x1200"}}
+                DirectCast(r(0), Button).PerformClick()
+                P.ListView1.Items(r(1)).Focused = True
+                P.ListView1.Items(r(1)).Selected = True
+                klikVrste.Invoke(P, {P.ListView1, Nothing})
+                Dim velicine = P.ListView2.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToArray()
+                Assert.Equal({1, 1}, {velicine.Count(Function(v) v = CStr(r(2))), velicine.Count(Function(v) v = CStr(r(3)))})
+            Next
+        Next
+    End Sub
+
+    ' MMK 11 komad placed by its G end: the end of its bent leg, 0.3 from the block's origin, is on
+    ' the picked point.
+    <Fact>
+    Public Sub Mmk11SitsOnThePointByItsGEnd()
+        P.NumericUpDown2.Value = 90
+        P.Button6.PerformClick()
+        P.ListView1.Items(5).Focused = True
+        P.ListView1.Items(5).Selected = True
+        GetType(Container1).GetMethod("ListView1_MouseClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(P, {P.ListView1, Nothing})
+        P.RadioButton5.Checked = True
+        Dim redak = Zadnja(Klik(P.Button9, "5,5"), "INSERT")
+        Assert.Contains("block=VcadMMK_11_KOMAD0 ", redak)
+        Dim xy = redak.Split(" "c).First(Function(w) w.StartsWith("pos=")).Substring(4).Split(","c).Select(Function(s) Double.Parse(s, Globalization.CultureInfo.InvariantCulture)).ToArray()
+        Assert.Equal(0.3, Math.Sqrt((xy(0) - 5) ^ 2 + (xy(1) - 5) ^ 2), 6)
+    End Sub
 End Class
