@@ -49,4 +49,16 @@ Public Class ExportTests
         Assert.Empty(Section(inp, "[PIPES]"))
         Assert.Contains("[END]", File.ReadAllText(inp))
     End Sub
+
+    ' Two pipes from C1 to C2 get IDs of their own; C3 without an elevation and the pipe without a
+    ' diameter are left out, and the other nodes keep their own elevations.
+    <Fact>
+    Public Sub EachPipeGetsItsOwnIdAndEachNodeItsOwnElevation()
+        Dim dir = Export(String.Format(Manhole, "0,0", "C1", "101.5"), String.Format(Manhole, "30,0", "C3", "x"),
+                         String.Format(Manhole, "30,40", "C2", "100.25"), String.Format(Pipe, "0,0", "30,40", "110"),
+                         String.Format(Pipe, "0,0", "30,40", "90"), String.Format(Pipe, "30,40", "0,0", "x"))
+        Dim inp = Path.Combine(dir, "mreza_Uzorak_1.inp")
+        Assert.Equal({"C1   101.5   0.434   1", "C2   100.25   0.434   1"}, Section(inp, "[JUNCTIONS]"))
+        Assert.Equal({"C1-C2   C1   C2   50   110", "C1-C2-2   C1   C2   50   90"}, Section(inp, "[PIPES]"))
+    End Sub
 End Class
