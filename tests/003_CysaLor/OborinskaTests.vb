@@ -63,4 +63,23 @@ Public Class OborinskaTests
         Assert.Equal({"400", "400", "315"}, redovi.Select(Function(r) r(1)))
         Assert.Equal({True, True, False}, redovi.Select(Function(r) r(3).EndsWith("!")))
     End Sub
+
+    ' A drawing whose channel marker lists "1;": step 2 offers channel 1 alone, and no settings record
+    ' is made for an empty channel number.
+    <Fact>
+    Public Sub ChannelListEndingInASeparatorOffersItsChannelsOnly()
+        Dim crtez = IO.Path.Combine(IO.Path.GetTempPath(), "kanal" & Guid.NewGuid().ToString("N") & ".txt")
+        IO.File.WriteAllText(crtez, HostProgram.DumpText().Replace("1001=ESScad_KANAL 1000=1" & vbLf, "1001=ESScad_KANAL 1000=1;" & vbLf))
+        HostProgram.Open(crtez)
+        Dim kanali As New List(Of String)
+        FileDialogs.WhenShown(Function(f) TypeOf f Is Form_pos, Sub(f) DirectCast(f, Form_pos).Button2.PerformClick())
+        FileDialogs.WhenShown(Function(f) f.Name = "Form_h1",
+            Sub(f)
+                kanali.AddRange(DirectCast(f.Controls("ComboBox1"), ComboBox).Items.Cast(Of String)())
+                DirectCast(f.Controls("Button1"), Button).PerformClick()
+            End Sub)
+        HostProgram.Execute("H_OB")
+        Assert.Equal({"Kanal_1"}, kanali)
+        Assert.DoesNotContain("ESScad_KANAL_POSTAVKE_ ", HostProgram.DumpText())
+    End Sub
 End Class
