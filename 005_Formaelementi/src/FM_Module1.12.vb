@@ -60,14 +60,17 @@ Partial Module FM_Module1
                 ' geometry and the placed reference go on it.
                 acLine_PE_tuljak.Layer = IME_LEJERA
                 acBlkTblRec.AppendEntity(acLine_PE_tuljak)
+                acTrans.AddNewlyCreatedDBObject(acLine_PE_tuljak, True)
                 acLine_PE_tuljak = New Line(geom_tocka_2, geom_tocka_3)
                 acLine_PE_tuljak.SetDatabaseDefaults(acCurDb)
                 acLine_PE_tuljak.Layer = IME_LEJERA
                 acBlkTblRec.AppendEntity(acLine_PE_tuljak)
+                acTrans.AddNewlyCreatedDBObject(acLine_PE_tuljak, True)
                 acLine_PE_tuljak = New Line(geom_tocka_2, geom_tocka_4)
                 acLine_PE_tuljak.SetDatabaseDefaults(acCurDb)
                 acLine_PE_tuljak.Layer = IME_LEJERA
                 acBlkTblRec.AppendEntity(acLine_PE_tuljak)
+                acTrans.AddNewlyCreatedDBObject(acLine_PE_tuljak, True)
 
                 ' Create a BlockReference object for the new block
 
@@ -281,16 +284,19 @@ Partial Module FM_Module1
                 acLine_PE_tuljak.SetDatabaseDefaults(acCurDb)
                 acLine_PE_tuljak.Layer = IME_LEJERA
                 acBlkTblRec.AppendEntity(acLine_PE_tuljak)
+                acTrans.AddNewlyCreatedDBObject(acLine_PE_tuljak, True)
                 ' Unlike PE_TULJAK, the line from point 5 to point 3 and the short line from point
                 ' 8 to point 7 take the place of the two lines starting at point 2.
                 acLine_PE_tuljak = New Line(geom_tocka_5, geom_tocka_3)
                 acLine_PE_tuljak.SetDatabaseDefaults(acCurDb)
                 acLine_PE_tuljak.Layer = IME_LEJERA
                 acBlkTblRec.AppendEntity(acLine_PE_tuljak)
+                acTrans.AddNewlyCreatedDBObject(acLine_PE_tuljak, True)
                 acLine_PE_tuljak = New Line(geom_tocka_8, geom_tocka_7)
                 acLine_PE_tuljak.SetDatabaseDefaults(acCurDb)
                 acLine_PE_tuljak.Layer = IME_LEJERA
                 acBlkTblRec.AppendEntity(acLine_PE_tuljak)
+                acTrans.AddNewlyCreatedDBObject(acLine_PE_tuljak, True)
 
                 ' Create a BlockReference object for the new block
 

@@ -34,6 +34,7 @@ Partial Module FM_Module1
                 linija1.SetDatabaseDefaults(db)
                 linija1.Layer = IME_LEJERA
                 btr.AppendEntity(linija1)
+                tr.AddNewlyCreatedDBObject(linija1, True)
                 Dim id As Teigha.DatabaseServices.ObjectId = bt(btr.Name)
                 Dim blkRef As New Teigha.DatabaseServices.BlockReference(ST, id)
                 ' Reset before every drag. The reference is stored only if identifikator is 1
@@ -188,6 +189,7 @@ Partial Module FM_Module1
                 ravna1.SetDatabaseDefaults(db)
                 ravna1.Layer = IME_LEJERA
                 btr.AppendEntity(ravna1)
+                tr.AddNewlyCreatedDBObject(ravna1, True)
                 ' O and P are L and N moved a further 0.0566 along KUT0 (0.7066 − 0.65 = 0.4066 −
                 ' 0.35 = 0.0566). This keeps O–P parallel to L–N.
                 Dim O As Point3d = PolarPoint(K, KUT0, 0.7066)
@@ -196,18 +198,22 @@ Partial Module FM_Module1
                 ravna1.SetDatabaseDefaults(db)
                 ravna1.Layer = IME_LEJERA
                 btr.AppendEntity(ravna1)
+                tr.AddNewlyCreatedDBObject(ravna1, True)
                 ravna1 = New Line(C, E)
                 ravna1.SetDatabaseDefaults(db)
                 ravna1.Layer = IME_LEJERA
                 btr.AppendEntity(ravna1)
+                tr.AddNewlyCreatedDBObject(ravna1, True)
                 ravna1 = New Line(G, I)
                 ravna1.SetDatabaseDefaults(db)
                 ravna1.Layer = IME_LEJERA
                 btr.AppendEntity(ravna1)
+                tr.AddNewlyCreatedDBObject(ravna1, True)
                 ravna1 = New Line(F, J)
                 ravna1.SetDatabaseDefaults(db)
                 ravna1.Layer = IME_LEJERA
                 btr.AppendEntity(ravna1)
+                tr.AddNewlyCreatedDBObject(ravna1, True)
                 Dim id As Teigha.DatabaseServices.ObjectId = bt(btr.Name)
                 Dim blkRef As New Teigha.DatabaseServices.BlockReference(ST, id)
                 ' Reset before the drag. Only identifikator = 1 afterwards leads to a commit.

@@ -40,6 +40,7 @@ Partial Module FM_Module1
                 K.SetDatabaseDefaults(db)
                 K.Layer = IME_LEJERA
                 btr.AppendEntity(K)
+                tr.AddNewlyCreatedDBObject(K, True)
 
                 Dim p2 As Point3d = PolarPoint(O, KUT90, 0.3)
                 Dim p3 As Point3d = PolarPoint(O, KUT180, 0.3)
@@ -49,10 +50,12 @@ Partial Module FM_Module1
                 l.SetDatabaseDefaults(db)
                 l.Layer = IME_LEJERA
                 btr.AppendEntity(l)
+                tr.AddNewlyCreatedDBObject(l, True)
                 l = New Line(p3, p3j)
                 l.SetDatabaseDefaults(db)
                 l.Layer = IME_LEJERA
                 btr.AppendEntity(l)
+                tr.AddNewlyCreatedDBObject(l, True)
 
                 ' A 0.48 bar across p3 (-0.3, 0), perpendicular to the p3-p3j line.
                 Dim p5 As Point3d = PolarPoint(p3, KUT270, 0.24)
@@ -61,6 +64,7 @@ Partial Module FM_Module1
                 l.SetDatabaseDefaults(db)
                 l.Layer = IME_LEJERA
                 btr.AppendEntity(l)
+                tr.AddNewlyCreatedDBObject(l, True)
 
                 ' KUT90+KUT90 and KUT90-KUT90 give opposite directions, so this is a 0.48
                 ' crossbar centred on p2 (0, 0.3).
@@ -70,6 +74,7 @@ Partial Module FM_Module1
                 l.SetDatabaseDefaults(db)
                 l.Layer = IME_LEJERA
                 btr.AppendEntity(l)
+                tr.AddNewlyCreatedDBObject(l, True)
 
                 'Linije posude od formira srafiranu posudu
                 Dim p8 As Point3d = PolarPoint(O, KUT270, 0.3)
@@ -81,14 +86,17 @@ Partial Module FM_Module1
                 l.SetDatabaseDefaults(db)
                 l.Layer = IME_LEJERA
                 btr.AppendEntity(l)
+                tr.AddNewlyCreatedDBObject(l, True)
                 l = New Line(p2, p9a)
                 l.SetDatabaseDefaults(db)
                 l.Layer = IME_LEJERA
                 btr.AppendEntity(l)
+                tr.AddNewlyCreatedDBObject(l, True)
                 l = New Line(p2, p10a)
                 l.SetDatabaseDefaults(db)
                 l.Layer = IME_LEJERA
                 btr.AppendEntity(l)
+                tr.AddNewlyCreatedDBObject(l, True)
 
                 'Umetanje bloka lejera u prostor crteza
                 Dim objectId1 As ObjectId = bt(btr.Name)

@@ -44,6 +44,7 @@ Partial Module FM_Module1
                 linija.SetDatabaseDefaults(db)
                 linija.Layer = IME_LEJERA
                 btr.AppendEntity(linija)
+                t.AddNewlyCreatedDBObject(linija, True)
 
                 lijevo = PolarPoint(teziste, KUT180, 0.3)
                 lijevoGore = PolarPoint(lijevo, KUT180 + KUT90, 0.24)
@@ -52,6 +53,7 @@ Partial Module FM_Module1
                 linija.SetDatabaseDefaults(db)
                 linija.Layer = IME_LEJERA
                 btr.AppendEntity(linija)
+                t.AddNewlyCreatedDBObject(linija, True)
 
                 vrh = PolarPoint(teziste, KUT90, 0.3)
                 vrhGore = PolarPoint(vrh, KUT90 + KUT90, 0.24)
@@ -60,15 +62,18 @@ Partial Module FM_Module1
                 linija.SetDatabaseDefaults(db)
                 linija.Layer = IME_LEJERA
                 btr.AppendEntity(linija)
+                t.AddNewlyCreatedDBObject(linija, True)
 
                 linija = New Line(lijevo, desno)
                 linija.SetDatabaseDefaults(db)
                 linija.Layer = IME_LEJERA
                 btr.AppendEntity(linija)
+                t.AddNewlyCreatedDBObject(linija, True)
                 linija = New Line(teziste, vrh)
                 linija.SetDatabaseDefaults(db)
                 linija.Layer = IME_LEJERA
                 btr.AppendEntity(linija)
+                t.AddNewlyCreatedDBObject(linija, True)
                 ' zavrsen blok , slijedi unos parametra
                 id = bt(btr.Name)
                 bref = New BlockReference(teziste, id)

@@ -51,16 +51,19 @@ Partial Module FM_Module1
                 ' unlike the axis lines.
                 myArc1.SetDatabaseDefaults(db)
                 btrTabRec.AppendEntity(myArc1)
+                tr.AddNewlyCreatedDBObject(myArc1, True)
 
 
                 Dim myArc2 = New Arc(PolarPoint(nulaTacka, KUT0, 0.3), 0.15, KUT90, KUT270)
                 myArc2.SetDatabaseDefaults(db)
                 btrTabRec.AppendEntity(myArc2)
+                tr.AddNewlyCreatedDBObject(myArc2, True)
 
 
                 Dim myArc3 = New Arc(PolarPoint(nulaTacka, KUT90, 0.3), 0.15, KUT180, KUT0)
                 myArc3.SetDatabaseDefaults(db)
                 btrTabRec.AppendEntity(myArc3)
+                tr.AddNewlyCreatedDBObject(myArc3, True)
 
 
                 Dim point1 = PolarPoint(nulaTacka, KUT0, 0.15)
@@ -74,12 +77,14 @@ Partial Module FM_Module1
                 ' IME_LEJERA has to name a layer that already exists.
                 osaLine1.Layer = IME_LEJERA
                 btrTabRec.AppendEntity(osaLine1)
+                tr.AddNewlyCreatedDBObject(osaLine1, True)
 
 
                 Dim osaLine2 = New Line(nulaTacka, point3)
                 osaLine2.SetDatabaseDefaults(db)
                 osaLine2.Layer = IME_LEJERA
                 btrTabRec.AppendEntity(osaLine2)
+                tr.AddNewlyCreatedDBObject(osaLine2, True)
 
 
                 Dim btrObjectId As ObjectId = btTab(btrTabRec.Name)
@@ -237,6 +242,7 @@ Partial Module FM_Module1
                 Dim myArc1 = New Arc(PolarPoint(nulaTacka, KUT180, 0.3), 0.15, KUT270, KUT90)
                 myArc1.SetDatabaseDefaults(db)
                 btrTabRec.AppendEntity(myArc1)
+                tr.AddNewlyCreatedDBObject(myArc1, True)
 
 
                 ' Both the centre direction and the arc's start and end angles are shifted by
@@ -244,6 +250,7 @@ Partial Module FM_Module1
                 Dim myArc2 = New Arc(PolarPoint(nulaTacka, KUT11, 0.3), 0.15, KUT90 + KUT11, KUT270 + KUT11)
                 myArc2.SetDatabaseDefaults(db)
                 btrTabRec.AppendEntity(myArc2)
+                tr.AddNewlyCreatedDBObject(myArc2, True)
 
 
                 ' Each leg reaches 0.15 from the origin, meeting its end arc at the circle's
@@ -256,6 +263,7 @@ Partial Module FM_Module1
                 osaLine1.SetDatabaseDefaults(db)
                 osaLine1.Layer = IME_LEJERA
                 btrTabRec.AppendEntity(osaLine1)
+                tr.AddNewlyCreatedDBObject(osaLine1, True)
 
 
                 ' The variable is reused for a second line; the first was already appended, so the
@@ -264,6 +272,7 @@ Partial Module FM_Module1
                 osaLine1.SetDatabaseDefaults(db)
                 osaLine1.Layer = IME_LEJERA
                 btrTabRec.AppendEntity(osaLine1)
+                tr.AddNewlyCreatedDBObject(osaLine1, True)
 
 
                 Dim btrObjectId As ObjectId = btTab(btrTabRec.Name)

@@ -114,11 +114,13 @@ Module FM_Module1
                 crtaj_arc_1 = New Arc(arc_centar_1, 0.15, KUT270, KUT90)
                 crtaj_arc_1.SetDatabaseDefaults(acCurDb)
                 acBlkTblRec.AppendEntity(crtaj_arc_1)
+                myT.AddNewlyCreatedDBObject(crtaj_arc_1, True)
                 ' The same half-circle turned by KUT22, so it faces back along the 22 degree line
                 ' toward the origin.
                 crtaj_arc_2 = New Arc(arc_centar_2, 0.15, KUT90 + KUT22, KUT270 + KUT22)
                 crtaj_arc_2.SetDatabaseDefaults(acCurDb)
                 acBlkTblRec.AppendEntity(crtaj_arc_2)
+                myT.AddNewlyCreatedDBObject(crtaj_arc_2, True)
                 Dim crtaj_line As Line
                 crtaj_line = New Line(start, arc_end)
                 crtaj_line.SetDatabaseDefaults(acCurDb)
@@ -127,10 +129,12 @@ Module FM_Module1
                 ' drawing or the assignment fails. The arcs keep the current layer.
                 crtaj_line.Layer = IME_LEJERA
                 acBlkTblRec.AppendEntity(crtaj_line)
+                myT.AddNewlyCreatedDBObject(crtaj_line, True)
                 crtaj_line = New Line(arc_end_2, start)
                 crtaj_line.SetDatabaseDefaults(acCurDb)
                 crtaj_line.Layer = IME_LEJERA
                 acBlkTblRec.AppendEntity(crtaj_line)
+                myT.AddNewlyCreatedDBObject(crtaj_line, True)
                 '-----------------------------------------------------------------
                 '	 		Referenca na novi blok
                 '-----------------------------------------------------------------
@@ -368,20 +372,24 @@ Module FM_Module1
                 crtaj_arc_1 = New Arc(arc_centar_1, 0.15, KUT270, KUT90)
                 crtaj_arc_1.SetDatabaseDefaults(acCurDb)
                 acBlkTblRec.AppendEntity(crtaj_arc_1)
+                myT.AddNewlyCreatedDBObject(crtaj_arc_1, True)
                 ' Start and end are shifted by KUT30 so the half-circle faces the origin along the
                 ' 30 degree line.
                 crtaj_arc_2 = New Arc(arc_centar_2, 0.15, KUT90 + KUT30, KUT270 + KUT30)
                 crtaj_arc_2.SetDatabaseDefaults(acCurDb)
                 acBlkTblRec.AppendEntity(crtaj_arc_2)
+                myT.AddNewlyCreatedDBObject(crtaj_arc_2, True)
                 Dim crtaj_line As Line
                 crtaj_line = New Line(start, arc_end)
                 crtaj_line.SetDatabaseDefaults(acCurDb)
                 crtaj_line.Layer = IME_LEJERA
                 acBlkTblRec.AppendEntity(crtaj_line)
+                myT.AddNewlyCreatedDBObject(crtaj_line, True)
                 crtaj_line = New Line(arc_end_2, start)
                 crtaj_line.SetDatabaseDefaults(acCurDb)
                 crtaj_line.Layer = IME_LEJERA
                 acBlkTblRec.AppendEntity(crtaj_line)
+                myT.AddNewlyCreatedDBObject(crtaj_line, True)
                 '-----------------------------------------------------------------
                 '	 		Referenca na novi blok
                 '-----------------------------------------------------------------

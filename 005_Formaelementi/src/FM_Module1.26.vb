@@ -41,6 +41,7 @@ Partial Module FM_Module1
                 acArc0 = New Arc(c1, 0.1, KUT270, KUT315)
                 acArc0.SetDatabaseDefaults(acCurDb)
                 acBlkTblRec.AppendEntity(acArc0)
+                acTrans.AddNewlyCreatedDBObject(acArc0, True)
 
                 ' This arc is centred 0.3 from the origin with radius 0.15, so its nearest point
                 ' is 0.15 out, which is where the line ending at KOORDINATA90xZ2 stops.
@@ -48,11 +49,13 @@ Partial Module FM_Module1
                 acArc1 = New Arc(c2, 0.15, KUT270, KUT90)
                 acArc1.SetDatabaseDefaults(acCurDb)
                 acBlkTblRec.AppendEntity(acArc1)
+                acTrans.AddNewlyCreatedDBObject(acArc1, True)
 
                 c3 = PolarPoint(Origin, KUT45, 0.3)
                 acArc2 = New Arc(c3, 0.15, KUT90 + KUT45, KUT270 + KUT45)
                 acArc2.SetDatabaseDefaults(acCurDb)
                 acBlkTblRec.AppendEntity(acArc2)
+                acTrans.AddNewlyCreatedDBObject(acArc2, True)
 
                 Dim KOORDINATA90xZ1, KOORDINATA90xZ2, KOORDINATA90xZ3, KOORDINATA90xZ4 As Point3d
                 Dim acLine1 As Line
@@ -71,11 +74,13 @@ Partial Module FM_Module1
                 acLine1.SetDatabaseDefaults(acCurDb)
                 acLine1.Layer = IME_LEJERA
                 acBlkTblRec.AppendEntity(acLine1)
+                acTrans.AddNewlyCreatedDBObject(acLine1, True)
 
                 acLine1 = New Line(KOORDINATA90xZ2, KOORDINATA90xZ4)
                 acLine1.SetDatabaseDefaults(acCurDb)
                 acLine1.Layer = IME_LEJERA
                 acBlkTblRec.AppendEntity(acLine1)
+                acTrans.AddNewlyCreatedDBObject(acLine1, True)
 
                 Dim acObjId As ObjectId
                 acObjId = acBlkTbl(acBlkTblRec.Name)
@@ -240,16 +245,19 @@ Partial Module FM_Module1
                 acArc0 = New Arc(c1, 0.1, KUT270, KUT0)
                 acArc0.SetDatabaseDefaults(acCurDb)
                 acBlkTblRec.AppendEntity(acArc0)
+                acTrans.AddNewlyCreatedDBObject(acArc0, True)
 
                 c2 = PolarPoint(Origin, KUT180, 0.3)
                 acArc1 = New Arc(c2, 0.15, KUT270, KUT90)
                 acArc1.SetDatabaseDefaults(acCurDb)
                 acBlkTblRec.AppendEntity(acArc1)
+                acTrans.AddNewlyCreatedDBObject(acArc1, True)
 
                 c3 = PolarPoint(Origin, KUT90, 0.3)
                 acArc2 = New Arc(c3, 0.15, KUT90 + KUT90, KUT270 + KUT90)
                 acArc2.SetDatabaseDefaults(acCurDb)
                 acBlkTblRec.AppendEntity(acArc2)
+                acTrans.AddNewlyCreatedDBObject(acArc2, True)
 
                 Dim KOORDINATA90xZ1, KOORDINATA90xZ2, KOORDINATA90xZ3, KOORDINATA90xZ4 As Point3d
                 Dim acLine1 As Line
@@ -265,11 +273,13 @@ Partial Module FM_Module1
                 acLine1.SetDatabaseDefaults(acCurDb)
                 acLine1.Layer = IME_LEJERA
                 acBlkTblRec.AppendEntity(acLine1)
+                acTrans.AddNewlyCreatedDBObject(acLine1, True)
 
                 acLine1 = New Line(KOORDINATA90xZ2, KOORDINATA90xZ4)
                 acLine1.SetDatabaseDefaults(acCurDb)
                 acLine1.Layer = IME_LEJERA
                 acBlkTblRec.AppendEntity(acLine1)
+                acTrans.AddNewlyCreatedDBObject(acLine1, True)
 
                 Dim acObjId As ObjectId
                 acObjId = acBlkTbl(acBlkTblRec.Name)

@@ -61,12 +61,14 @@ Partial Module FM_Module1
                 Dim arc1 As Arc = New Arc(start1, 0.15, KUT270, KUT90)
                 arc1.SetDatabaseDefaults(acCurDb)
                 acBlkTblRec.AppendEntity(arc1)
+                acTrans.AddNewlyCreatedDBObject(arc1, True)
 
                 Dim start2 As Point3d = PolarPoint(centar, KUT0, 0.3)
 
                 Dim arc2 As Arc = New Arc(start2, 0.15, KUT90, KUT270)
                 arc2.SetDatabaseDefaults(acCurDb)
                 acBlkTblRec.AppendEntity(arc2)
+                acTrans.AddNewlyCreatedDBObject(arc2, True)
                 '---------------------------------------
                 '---------------------------------------
                 Dim start7 As Point3d = PolarPoint(centar, KUT0, 0.1701)
@@ -85,21 +87,25 @@ Partial Module FM_Module1
                 linija3.SetDatabaseDefaults(acCurDb)
                 linija3.Layer = IME_LEJERA
                 acBlkTblRec.AppendEntity(linija3)
+                acTrans.AddNewlyCreatedDBObject(linija3, True)
 
                 Dim linija4 As Line = New Line(start4, start8)
                 linija4.SetDatabaseDefaults(acCurDb)
                 linija4.Layer = IME_LEJERA
                 acBlkTblRec.AppendEntity(linija4)
+                acTrans.AddNewlyCreatedDBObject(linija4, True)
 
                 Dim linija5 As Line = New Line(start5, start3)
                 linija5.SetDatabaseDefaults(acCurDb)
                 linija5.Layer = IME_LEJERA
                 acBlkTblRec.AppendEntity(linija5)
+                acTrans.AddNewlyCreatedDBObject(linija5, True)
 
                 Dim linija6 As Line = New Line(start8, start4)
                 linija6.SetDatabaseDefaults(acCurDb)
                 linija6.Layer = IME_LEJERA
                 acBlkTblRec.AppendEntity(linija6)
+                acTrans.AddNewlyCreatedDBObject(linija6, True)
 
 
 

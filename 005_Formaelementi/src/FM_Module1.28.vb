@@ -45,11 +45,13 @@ Partial Module FM_Module1
                 Dim ar1 As New Arc(lnTE2S, (150 / 1000), KUT270, KUT90)
                 ar1.SetDatabaseDefaults(db)
                 btr.AppendEntity(ar1)
+                tr.AddNewlyCreatedDBObject(ar1, True)
 
                 Dim lnTE2N As Point3d = PolarPoint(startPt, KUT0, (300 / 1000))
                 Dim ar2 As New Arc(lnTE2N, (150 / 1000), KUT90, KUT270)
                 ar2.SetDatabaseDefaults(db)
                 btr.AppendEntity(ar2)
+                tr.AddNewlyCreatedDBObject(ar2, True)
 
                 ' 0.1882 = 0.3 - sqrt(0.15² - 0.1²) = 0.3 - 0.1118, so the line ends at y = ±0.1
                 ' land on the arc circles.
@@ -67,21 +69,25 @@ Partial Module FM_Module1
                 ln5.SetDatabaseDefaults(db)
                 ln5.Layer = IME_LEJERA
                 btr.AppendEntity(ln5)
+                tr.AddNewlyCreatedDBObject(ln5, True)
 
                 Dim ln6 As New Line(lnSVN, lnTWN)
                 ln6.SetDatabaseDefaults(db)
                 ln6.Layer = IME_LEJERA
                 btr.AppendEntity(ln6)
+                tr.AddNewlyCreatedDBObject(ln6, True)
 
                 Dim ln7 As New Line(lnTWS, lnSVV)
                 ln7.SetDatabaseDefaults(db)
                 ln7.Layer = IME_LEJERA
                 btr.AppendEntity(ln7)
+                tr.AddNewlyCreatedDBObject(ln7, True)
 
                 Dim ln8 As New Line(lnTWN, lnSVN)
                 ln8.SetDatabaseDefaults(db)
                 ln8.Layer = IME_LEJERA
                 btr.AppendEntity(ln8)
+                tr.AddNewlyCreatedDBObject(ln8, True)
 
                 Dim btrid As New ObjectId
                 btrid = bt.Item(btr.Name)
@@ -237,10 +243,12 @@ Partial Module FM_Module1
                 Dim ar1 As New Arc(test2, (150 / 1000), KUT90, KUT180)
                 ar1.SetDatabaseDefaults(db)
                 btr.AppendEntity(ar1)
+                tr.AddNewlyCreatedDBObject(ar1, True)
 
                 Dim ar2 As New Arc((PolarPoint(test, KUT90, (150 / 1000))), (150 / 1000), KUT180, KUT270)
                 ar2.SetDatabaseDefaults(db)
                 btr.AppendEntity(ar2)
+                tr.AddNewlyCreatedDBObject(ar2, True)
 
                 Dim lnUVV1 As Point3d = PolarPoint(test, KUT90, (240 / 1000))
                 Dim lnUVV2 As Point3d = PolarPoint(test, KUT270, (240 / 1000))
@@ -249,6 +257,7 @@ Partial Module FM_Module1
                 ln5.SetDatabaseDefaults(db)
                 ln5.Layer = IME_LEJERA
                 btr.AppendEntity(ln5)
+                tr.AddNewlyCreatedDBObject(ln5, True)
 
                 Dim btrid As New ObjectId
                 btrid = bt.Item(btr.Name)

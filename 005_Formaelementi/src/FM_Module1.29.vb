@@ -52,6 +52,7 @@ Partial Module FM_Module1
 
                 acCirc1.SetDatabaseDefaults(acCurDb)
                 acBlkTblRec.AppendEntity(acCirc1)
+                acTrans.AddNewlyCreatedDBObject(acCirc1, True)
 
                 tocka6 = PolarPoint(Ptc1, KUT0, 0.5)
                 ' tocka7 is 0.35 out along the same KUT180 direction as tocka5 (0.5), so the two
@@ -65,6 +66,7 @@ Partial Module FM_Module1
                 ' SetDatabaseDefaults.
                 acLin.Layer = IME_LEJERA
                 acBlkTblRec.AppendEntity(acLin)
+                acTrans.AddNewlyCreatedDBObject(acLin, True)
 
                 Dim acObjIdBlk As ObjectId
                 acObjIdBlk = acBlkTbl.Item(acBlkTblRec.Name)

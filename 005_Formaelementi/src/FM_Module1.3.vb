@@ -35,6 +35,7 @@ Partial Module FM_Module1
                 poligono0.Center = ptOrigen
                 poligono0.Radius = 0.1
                 btr.AppendEntity(poligono0)
+                tr.AddNewlyCreatedDBObject(poligono0, True)
                 ' If the KUT values are the four axis directions, p2 and p7 sit 0.3 either side of
                 ' the origin. p3, p5, p8 and p10 lie 0.2 off the axis and p4, p6, p9 and p1 lie
                 ' 0.24 off it. The first two lines then cross at the origin, and the last two are
@@ -55,21 +56,25 @@ Partial Module FM_Module1
                 cev.SetDatabaseDefaults(db)
                 cev.Layer = IME_LEJERA
                 btr.AppendEntity(cev)
+                tr.AddNewlyCreatedDBObject(cev, True)
 
                 cev = New Line(p5, p8)
                 cev.SetDatabaseDefaults(db)
                 cev.Layer = IME_LEJERA
                 btr.AppendEntity(cev)
+                tr.AddNewlyCreatedDBObject(cev, True)
 
                 cev = New Line(p4, p6)
                 cev.SetDatabaseDefaults(db)
                 cev.Layer = IME_LEJERA
                 btr.AppendEntity(cev)
+                tr.AddNewlyCreatedDBObject(cev, True)
 
                 cev = New Line(p9, p1)
                 cev.SetDatabaseDefaults(db)
                 cev.Layer = IME_LEJERA
                 btr.AppendEntity(cev)
+                tr.AddNewlyCreatedDBObject(cev, True)
                 Dim btrid As ObjectId = bt(btr.Name)
                 Dim blkRef As New BlockReference(ptOrigen, btrid)
                 ' Reset so a value left by an earlier call is not taken as acceptance; only 1

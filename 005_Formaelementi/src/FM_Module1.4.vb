@@ -48,6 +48,7 @@ Partial Module FM_Module1
                 ' half-axis is 0.075. The angles 0 to 2π give a closed ellipse.
                 Dim B As New Ellipse(insertionPoint, NormalVector, New Vector3d(0, 0.15, 0), 0.5, 0, 2 * PI)
                 blockDef.AppendEntity(B)
+                btr.AddNewlyCreatedDBObject(B, True)
                 ' p1 and p3 lie 0.3 from the insertion point in directions KUT0 and KUT180. The
                 ' plain points are offset 0.2 to either side of them and the "a" points 0.24.
                 Dim p1 As Point3d = PolarPoint(insertionPoint, KUT0, 0.3)
@@ -71,21 +72,25 @@ Partial Module FM_Module1
                 aLine.SetDatabaseDefaults(ADb)
                 aLine.Layer = IME_LEJERA
                 blockDef.AppendEntity(aLine)
+                btr.AddNewlyCreatedDBObject(aLine, True)
 
                 aLine = New Line(p5, p4)
                 aLine.SetDatabaseDefaults(ADb)
                 aLine.Layer = IME_LEJERA
                 blockDef.AppendEntity(aLine)
+                btr.AddNewlyCreatedDBObject(aLine, True)
 
                 aLine = New Line(p2a, p5a)
                 aLine.SetDatabaseDefaults(ADb)
                 aLine.Layer = IME_LEJERA
                 blockDef.AppendEntity(aLine)
+                btr.AddNewlyCreatedDBObject(aLine, True)
 
                 aLine = New Line(p4a, p6a)
                 aLine.SetDatabaseDefaults(ADb)
                 aLine.Layer = IME_LEJERA
                 blockDef.AppendEntity(aLine)
+                btr.AddNewlyCreatedDBObject(aLine, True)
 
                 Dim aObjectId As ObjectId = _
                 Block_table(blockDef.Name)

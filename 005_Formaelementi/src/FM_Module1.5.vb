@@ -58,22 +58,26 @@ Partial Module FM_Module1
                 ' the current layer. IME_LEJERA must already exist in the drawing.
                 DrawLinie.Layer = IME_LEJERA
                 bltrec.AppendEntity(DrawLinie)
+                tr.AddNewlyCreatedDBObject(DrawLinie, True)
 
 
                 DrawLinie = New Line(pt12, pt6)
                 DrawLinie.SetDatabaseDefaults(dwg)
                 DrawLinie.Layer = IME_LEJERA
                 bltrec.AppendEntity(DrawLinie)
+                tr.AddNewlyCreatedDBObject(DrawLinie, True)
 
                 DrawLinie = New Line(pt9, pt13)
                 DrawLinie.SetDatabaseDefaults(dwg)
                 DrawLinie.Layer = IME_LEJERA
                 bltrec.AppendEntity(DrawLinie)
+                tr.AddNewlyCreatedDBObject(DrawLinie, True)
 
                 DrawLinie = New Line(pt7, pt11)
                 DrawLinie.SetDatabaseDefaults(dwg)
                 DrawLinie.Layer = IME_LEJERA
                 bltrec.AppendEntity(DrawLinie)
+                tr.AddNewlyCreatedDBObject(DrawLinie, True)
 
                 ' pt9------pt13
 
@@ -93,21 +97,25 @@ Partial Module FM_Module1
                 DrawLinie.SetDatabaseDefaults(dwg)
                 DrawLinie.Layer = IME_LEJERA
                 bltrec.AppendEntity(DrawLinie)
+                tr.AddNewlyCreatedDBObject(DrawLinie, True)
 
                 DrawLinie = New Line(pt2, pt14)
                 DrawLinie.SetDatabaseDefaults(dwg)
                 DrawLinie.Layer = IME_LEJERA
                 bltrec.AppendEntity(DrawLinie)
+                tr.AddNewlyCreatedDBObject(DrawLinie, True)
 
                 DrawLinie = New Line(pt2, pt15)
                 DrawLinie.SetDatabaseDefaults(dwg)
                 DrawLinie.Layer = IME_LEJERA
                 bltrec.AppendEntity(DrawLinie)
+                tr.AddNewlyCreatedDBObject(DrawLinie, True)
 
                 DrawLinie = New Line(pt1, pt15)
                 DrawLinie.SetDatabaseDefaults(dwg)
                 DrawLinie.Layer = IME_LEJERA
                 bltrec.AppendEntity(DrawLinie)
+                tr.AddNewlyCreatedDBObject(DrawLinie, True)
                 ' pt1, pt2,pt14, pt15
 
                 Dim objID As ObjectId = bt(bltrec.Name) 'definira ime objekta

@@ -56,18 +56,22 @@ Partial Module FM_Module1
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.Layer = IME_LEJERA
                 acBlkTblRec.AppendEntity(acLine)
+                myT.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(desni_g, desni_k)
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.Layer = IME_LEJERA
                 acBlkTblRec.AppendEntity(acLine)
+                myT.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(kraj, ponovo_obr)
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.Layer = IME_LEJERA
                 acBlkTblRec.AppendEntity(acLine)
+                myT.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(kraj1, kraj2)
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.Layer = IME_LEJERA
                 acBlkTblRec.AppendEntity(acLine)
+                myT.AddNewlyCreatedDBObject(acLine, True)
 
                 ' The second figure is a 0.2 by 0.3 rectangle centred on the origin. The corner
                 ' variables from above are reused for it.
@@ -82,18 +86,22 @@ Partial Module FM_Module1
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.Layer = IME_LEJERA
                 acBlkTblRec.AppendEntity(acLine)
+                myT.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(lijevi_k, lijevi_g)
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.Layer = IME_LEJERA
                 acBlkTblRec.AppendEntity(acLine)
+                myT.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(desni_k, lijevi_k)
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.Layer = IME_LEJERA
                 acBlkTblRec.AppendEntity(acLine)
+                myT.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(desni_g, lijevi_g)
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.Layer = IME_LEJERA
                 acBlkTblRec.AppendEntity(acLine)
+                myT.AddNewlyCreatedDBObject(acLine, True)
 
                 Dim poid As Teigha.DatabaseServices.ObjectId
                 poid = acBlkTbl(acBlkTblRec.Name)

@@ -41,6 +41,7 @@ Partial Module FM_Module1
                 Dim arc = New Arc(centar, 0.15, KUT90, KUT270)
                 arc.SetDatabaseDefaults(db)
                 btr.AppendEntity(arc)
+                tr.AddNewlyCreatedDBObject(arc, True)
                 ' p1 and p6 lie 0.3 either side of the centre along KUT0/KUT180. The other points
                 ' sit 0.2 (p2, p4, p7, p9) or 0.24 (p3, p5, p8, p10) off them along KUT270/KUT90.
                 Dim p1 As Point3d = PolarPoint(centar, KUT0, 0.3)
@@ -59,18 +60,22 @@ Partial Module FM_Module1
                 lin.SetDatabaseDefaults(db)
                 lin.Layer = IME_LEJERA
                 btr.AppendEntity(lin)
+                tr.AddNewlyCreatedDBObject(lin, True)
                 lin = New Line(p4, p7)
                 lin.SetDatabaseDefaults(db)
                 lin.Layer = IME_LEJERA
                 btr.AppendEntity(lin)
+                tr.AddNewlyCreatedDBObject(lin, True)
                 lin = New Line(p3, p5)
                 lin.SetDatabaseDefaults(db)
                 lin.Layer = IME_LEJERA
                 btr.AppendEntity(lin)
+                tr.AddNewlyCreatedDBObject(lin, True)
                 lin = New Line(p8, p10)
                 lin.SetDatabaseDefaults(db)
                 lin.Layer = IME_LEJERA
                 btr.AppendEntity(lin)
+                tr.AddNewlyCreatedDBObject(lin, True)
                 ' The disc line spans 0.15 each way, matching the arc radius.
                 Dim p11 As Point3d = PolarPoint(centar, KUT90, 0.15)
                 Dim p12 As Point3d = PolarPoint(centar, KUT270, 0.15)
@@ -78,6 +83,7 @@ Partial Module FM_Module1
                 lin.SetDatabaseDefaults(db)
                 lin.Layer = IME_LEJERA
                 btr.AppendEntity(lin)
+                tr.AddNewlyCreatedDBObject(lin, True)
 
                 Dim izbor As ObjectId = bt(btr.Name)
                 Dim br_ref As New BlockReference(centar, izbor)

@@ -77,6 +77,7 @@ Partial Module FM_Module1
                 acCirc.Center = o_tocka
                 acCirc.Radius = 0.1
                 acBlkTblRec.AppendEntity(acCirc)
+                acTrans.AddNewlyCreatedDBObject(acCirc, True)
                 '-----------------------------------
                 tocka1 = PolarPoint(o_tocka, KUT0, 0.3)
                 tocka2 = PolarPoint(tocka1, KUT270, 0.2)
@@ -94,18 +95,22 @@ Partial Module FM_Module1
                 lineObj23.SetDatabaseDefaults(acCurDb)
                 lineObj23.Layer = IME_LEJERA
                 acBlkTblRec.AppendEntity(lineObj23)
+                acTrans.AddNewlyCreatedDBObject(lineObj23, True)
                 Dim lineObj4 As Line = New Line(tocka4, tocka7)
                 lineObj4.SetDatabaseDefaults(acCurDb)
                 lineObj4.Layer = IME_LEJERA
                 acBlkTblRec.AppendEntity(lineObj4)
+                acTrans.AddNewlyCreatedDBObject(lineObj4, True)
                 Dim lineObj5 As Line = New Line(tocka3, tocka5)
                 lineObj5.SetDatabaseDefaults(acCurDb)
                 lineObj5.Layer = IME_LEJERA
                 acBlkTblRec.AppendEntity(lineObj5)
+                acTrans.AddNewlyCreatedDBObject(lineObj5, True)
                 Dim lineObj6 As Line = New Line(tocka8, tocka10)
                 lineObj6.SetDatabaseDefaults(acCurDb)
                 lineObj6.Layer = IME_LEJERA
                 acBlkTblRec.AppendEntity(lineObj6)
+                acTrans.AddNewlyCreatedDBObject(lineObj6, True)
                 '-----------------------------------
                 tocka11 = PolarPoint(o_tocka, KUT270, 0.15)
                 tocka12 = PolarPoint(tocka11, KUT0, 0.08)
@@ -114,10 +119,12 @@ Partial Module FM_Module1
                 lineObj24.SetDatabaseDefaults(acCurDb)
                 lineObj24.Layer = IME_LEJERA
                 acBlkTblRec.AppendEntity(lineObj24)
+                acTrans.AddNewlyCreatedDBObject(lineObj24, True)
                 Dim lineObj25 As Line = New Line(tocka11, tocka12)
                 lineObj25.SetDatabaseDefaults(acCurDb)
                 lineObj25.Layer = IME_LEJERA
                 acBlkTblRec.AppendEntity(lineObj25)
+                acTrans.AddNewlyCreatedDBObject(lineObj25, True)
                 Dim blockId2 As ObjectId = acBlkTbl.Item(acBlkTblRec.Name)
                 Dim acBlkRef1 As BlockReference = New BlockReference(o_tocka, blockId2)
                 ' Reset before dragging so that a 1 left over from an earlier placement cannot
@@ -269,6 +276,7 @@ Partial Module FM_Module1
                 ' across.
                 acCirc.Radius = 0.3
                 acBlkTblRec.AppendEntity(acCirc)
+                acTrans.AddNewlyCreatedDBObject(acCirc, True)
                 '-----------------------------------
                 '-----------------------------------
                 Dim blockId2 As ObjectId = acBlkTbl.Item(acBlkTblRec.Name)

@@ -41,12 +41,14 @@ Partial Module FM_Module1
                 krug.Center = tocka1
                 krug.Radius = 0.3
                 zapis.AppendEntity(krug)
+                vcadtrans.AddNewlyCreatedDBObject(krug, True)
 
                 Dim krug1 As New Circle()
                 krug1.SetDatabaseDefaults(VcadBaza)
                 krug1.Center = tocka1
                 krug1.Radius = 0.1
                 zapis.AppendEntity(krug1)
+                vcadtrans.AddNewlyCreatedDBObject(krug1, True)
 
                 Dim vrijednost As ObjectId = odgovor(zapis.Name)
                 Dim blokcina As New BlockReference(tocka1, vrijednost)
@@ -223,11 +225,13 @@ Partial Module FM_Module1
                 ' circles, which take the current layer.
                 pravac.Layer = IME_LEJERA
                 zapis.AppendEntity(pravac)
+                vcadtrans.AddNewlyCreatedDBObject(pravac, True)
 
                 Dim pravac1 As New Line(tocka9, tocka12)
                 pravac1.SetDatabaseDefaults(VcadBaza)
                 pravac1.Layer = IME_LEJERA
                 zapis.AppendEntity(pravac1)
+                vcadtrans.AddNewlyCreatedDBObject(pravac1, True)
 
                 Dim vrijednost As ObjectId = odgovor(zapis.Name)
                 Dim blokcina As New BlockReference(tocka1, vrijednost)
