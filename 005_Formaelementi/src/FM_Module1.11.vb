@@ -157,6 +157,8 @@ Partial Module FM_Module1
                     t.Dispose()
 
 
+                Else
+                    br1.Dispose()
                 End If
 
             Else
@@ -226,6 +228,8 @@ Partial Module FM_Module1
                     t.Dispose()
 
 
+                Else
+                    br1.Dispose()
                 End If
             End If
 
@@ -365,6 +369,8 @@ Partial Module FM_Module1
                     t.Dispose()
 
 
+                Else
+                    br1.Dispose()
                 End If
 
             Else
@@ -434,6 +440,8 @@ Partial Module FM_Module1
                     t.Dispose()
 
 
+                Else
+                    br1.Dispose()
                 End If
             End If
 

@@ -156,6 +156,8 @@ Partial Module FM_Module1
                     rAppTbl.Dispose()
                     acTrans.Dispose()
 
+                Else
+                    acBlkRef.Dispose()
                 End If
 
 
@@ -224,6 +226,8 @@ Partial Module FM_Module1
                     rAppTbl.Dispose()
                     acTrans.Dispose()
 
+                Else
+                    acBlkRef.Dispose()
                 End If
 
             End If
@@ -360,6 +364,8 @@ Partial Module FM_Module1
                     rAppTbl.Dispose()
                     acTrans.Dispose()
 
+                Else
+                    acBlkRef.Dispose()
                 End If
 
 
@@ -424,6 +430,8 @@ Partial Module FM_Module1
                     rAppTbl.Dispose()
                     acTrans.Dispose()
 
+                Else
+                    acBlkRef.Dispose()
                 End If
 
             End If

@@ -94,6 +94,8 @@ Partial Module FM_Module1
                     tr.Commit()
                     acRegAppTbl.Dispose()
                     tr.Dispose()
+                Else
+                    blkRef.Dispose()
                 End If
             Else
                 ' An existing definition is reused as stored, so none of the geometry above runs.
@@ -143,6 +145,8 @@ Partial Module FM_Module1
                     tr.Commit()
                     acRegAppTbl.Dispose()
                     tr.Dispose()
+                Else
+                    blkRef.Dispose()
                 End If
             End If
         End Using
@@ -265,6 +269,8 @@ Partial Module FM_Module1
                     tr.Commit()
                     acRegAppTbl.Dispose()
                     tr.Dispose()
+                Else
+                    blkRef.Dispose()
                 End If
             Else
                 Dim imebloka As String = "Vcad" & NAREDBA & IME_LEJERA
@@ -314,6 +320,8 @@ Partial Module FM_Module1
                     tr.Commit()
                     acRegAppTbl.Dispose()
                     tr.Dispose()
+                Else
+                    blkRef.Dispose()
                 End If
             End If
         End Using

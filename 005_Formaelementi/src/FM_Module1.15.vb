@@ -143,6 +143,8 @@ Partial Module FM_Module1
 
                     Gl1_2d.Commit()
                     Gl1_Reg.Dispose()
+                Else
+                    Gl1_Ref.Dispose()
                 End If
             Else
                 ' An existing definition is reused as stored. Changing the geometry code above
@@ -197,6 +199,8 @@ Partial Module FM_Module1
 
                     Gl1_2d.Commit()
                     Gl1_Reg.Dispose()
+                Else
+                    Gl1_Ref.Dispose()
                 End If
             End If
         End Using
@@ -319,6 +323,8 @@ Partial Module FM_Module1
 
                     Gl1_2d.Commit()
                     Gl1_Reg.Dispose()
+                Else
+                    Gl1_Ref.Dispose()
                 End If
             Else
                 Dim Gl1_Blok As String
@@ -374,6 +380,8 @@ Partial Module FM_Module1
 
                     Gl1_2d.Commit()
                     Gl1_Reg.Dispose()
+                Else
+                    Gl1_Ref.Dispose()
                 End If
             End If
         End Using

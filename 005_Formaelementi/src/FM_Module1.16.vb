@@ -606,6 +606,8 @@ Partial Module FM_Module1
 
                     acTrans.Dispose()
 
+                Else
+                    acBlkRef.Dispose()
                 End If
 
             Else
@@ -708,6 +710,8 @@ Partial Module FM_Module1
 
                     acTrans.Dispose()
 
+                Else
+                    acBlkRef.Dispose()
                 End If
 
             End If

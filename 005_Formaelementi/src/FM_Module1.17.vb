@@ -154,6 +154,8 @@ Partial Module FM_Module1
                     tr.Dispose()
                     Exit Sub
 
+                Else
+                    br.Dispose()
                 End If
 
             Else
@@ -209,6 +211,8 @@ Partial Module FM_Module1
                     rat.Dispose()
                     tr.Dispose()
 
+                Else
+                    br.Dispose()
                 End If
 
             End If
@@ -322,6 +326,8 @@ Partial Module FM_Module1
                     tr.Dispose()
                     Exit Sub
 
+                Else
+                    br.Dispose()
                 End If
 
             Else
@@ -375,6 +381,8 @@ Partial Module FM_Module1
                     rat.Dispose()
                     tr.Dispose()
 
+                Else
+                    br.Dispose()
                 End If
 
             End If

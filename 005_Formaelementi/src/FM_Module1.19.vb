@@ -152,6 +152,8 @@ Public Sub Q_KOMAD()
                 trans.Commit()
                 rat.Dispose()
                 trans.Dispose()
+            Else
+                acBlkRef.Dispose()
             End If
         Else
 

@@ -157,6 +157,8 @@ Partial Module FM_Module1
                     regAppTbl.Dispose()
                     tr.Dispose()
                     Return
+                Else
+                    br.Dispose()
                 End If
             Else
                 ' Only the name is checked, so an existing definition is reused as stored.
@@ -206,6 +208,8 @@ Partial Module FM_Module1
                     tr.Commit()
                     regAppTbl.Dispose()
                     tr.Dispose()
+                Else
+                    br.Dispose()
                 End If
 
             End If

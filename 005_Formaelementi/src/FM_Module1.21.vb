@@ -129,6 +129,8 @@ Partial Module FM_Module1
                     rat.Dispose()
                     t.Dispose()
                     Exit Sub
+                Else
+                    bref.Dispose()
                 End If
             Else
                 Dim naziv As String
@@ -177,6 +179,8 @@ Partial Module FM_Module1
                     t.Commit()
                     rat.Dispose()
                     t.Dispose()
+                Else
+                    bref.Dispose()
                 End If
             End If
         End Using

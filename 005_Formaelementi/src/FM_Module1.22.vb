@@ -144,6 +144,8 @@ Partial Module FM_Module1
                     trans.Commit()
                     rat.Dispose()
                     trans.Dispose()
+                Else
+                    ikona.Dispose()
                 End If
             Else
                 Dim imebl = "Vcad" & NAREDBA & IME_LEJERA

@@ -156,6 +156,8 @@ Partial Module FM_Module1
                     trana.Commit()
                     rat.Dispose()
                     trana.Dispose()
+                Else
+                    blkRef.Dispose()
                 End If
             Else
                 'Ako postoji Blok table record provjera da li postoji record s točnom dužinom
@@ -211,6 +213,8 @@ Partial Module FM_Module1
                     trana.Commit()
                     rat.Dispose()
                     trana.Dispose()
+                Else
+                    blkRef.Dispose()
                 End If
             End If
         End Using
@@ -348,6 +352,8 @@ Partial Module FM_Module1
                     trana.Commit()
                     rat.Dispose()
                     trana.Dispose()
+                Else
+                    blkRef.Dispose()
                 End If
             Else 'Ako postoji Blok table record provjera da li postoji record s točnom dužinom
                 Dim unssta As String = "Vcad" & NAREDBA & IME_LEJERA
@@ -402,6 +408,8 @@ Partial Module FM_Module1
                     trana.Commit()
                     rat.Dispose()
                     trana.Dispose()
+                Else
+                    blkRef.Dispose()
                 End If
             End If
         End Using

@@ -152,6 +152,8 @@ Partial Module FM_Module1
                     regTab.Dispose()
                     tr.Dispose()
                     Exit Sub
+                Else
+                    myBlockRef.Dispose()
                 End If
             Else
 
@@ -207,6 +209,8 @@ Partial Module FM_Module1
                     regTab.Dispose()
                     tr.Dispose()
 
+                Else
+                    myBlockRef.Dispose()
                 End If
             End If
         End Using
@@ -326,6 +330,8 @@ Partial Module FM_Module1
                     regTab.Dispose()
                     tr.Dispose()
                     Exit Sub
+                Else
+                    myBlockRef.Dispose()
                 End If
             Else
 
@@ -380,6 +386,8 @@ Partial Module FM_Module1
                     regTab.Dispose()
                     tr.Dispose()
 
+                Else
+                    myBlockRef.Dispose()
                 End If
             End If
         End Using

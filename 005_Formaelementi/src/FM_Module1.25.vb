@@ -223,6 +223,8 @@ Module FM_Module1
                     myT.Commit()
                     acRegAppTbl.Dispose()
                     myT.Dispose()
+                Else
+                    acBlkRef.Dispose()
                 End If
                 '------------------------------------------------------------------------------
                 '	 					Ako blok postoji u bazi podataka
@@ -307,6 +309,8 @@ Module FM_Module1
                     myT.Commit()
                     acRegAppTbl.Dispose()
                     myT.Dispose()
+                Else
+                    acBlkRef.Dispose()
                 End If
             End If
         End Using
@@ -455,6 +459,8 @@ Module FM_Module1
                     myT.Commit()
                     acRegAppTbl.Dispose()
                     myT.Dispose()
+                Else
+                    acBlkRef.Dispose()
                 End If
                 '------------------------------------------------------------------------------
                 '	 					Ako blok postoji u bazi podataka
@@ -536,6 +542,8 @@ Module FM_Module1
                     myT.Commit()
                     acRegAppTbl.Dispose()
                     myT.Dispose()
+                Else
+                    acBlkRef.Dispose()
                 End If
             End If
         End Using

@@ -149,6 +149,8 @@ Partial Module FM_Module1
                     acRegTbl.Dispose()
                     acTrans.Dispose()
 
+                Else
+                    acBlkRef.Dispose()
                 End If
             Else
                 ' These are the same placement steps as above, used when the definition already
@@ -209,6 +211,8 @@ Partial Module FM_Module1
                     acRegTbl.Dispose()
                     acTrans.Dispose()
 
+                Else
+                    acBlkRef.Dispose()
                 End If
 
             End If
@@ -341,6 +345,8 @@ Partial Module FM_Module1
                     acRegTbl.Dispose()
                     acTrans.Dispose()
 
+                Else
+                    acBlkRef.Dispose()
                 End If
             Else
                 Dim ime As String = "Vcad" & NAREDBA & IME_LEJERA
@@ -399,6 +405,8 @@ Partial Module FM_Module1
                     acRegTbl.Dispose()
                     acTrans.Dispose()
 
+                Else
+                    acBlkRef.Dispose()
                 End If
 
             End If

@@ -190,6 +190,8 @@ Partial Module FM_Module1
 
                     Exit Sub
 
+                Else
+                    aRef1.Dispose()
                 End If
 
             Else
@@ -260,6 +262,8 @@ Partial Module FM_Module1
                     acRegAppTbl.Dispose()
                     acTrans.Dispose()
 
+                Else
+                    aRef1.Dispose()
                 End If
 
 

@@ -148,6 +148,8 @@ Partial Module FM_Module1
                     tr.Commit()
                     rat.Dispose()
                     tr.Dispose()
+                Else
+                    br.Dispose()
                 End If
 
             Else
@@ -202,6 +204,8 @@ Partial Module FM_Module1
                     tr.Commit()
                     rat.Dispose()
                     tr.Dispose()
+                Else
+                    br.Dispose()
                 End If
 
             End If
@@ -305,6 +309,8 @@ Partial Module FM_Module1
                     tr.Commit()
                     rat.Dispose()
                     tr.Dispose()
+                Else
+                    br.Dispose()
                 End If
 
             Else
@@ -355,6 +361,8 @@ Partial Module FM_Module1
                     tr.Commit()
                     rat.Dispose()
                     tr.Dispose()
+                Else
+                    br.Dispose()
                 End If
 
             End If

@@ -154,6 +154,8 @@ Partial Module FM_Module1
                     acRegAppTbl.Dispose()
                     acTrans.Dispose()
 
+                Else
+                    acBlkRef.Dispose()
                 End If
 
             Else
@@ -228,6 +230,8 @@ Partial Module FM_Module1
                     acRegAppTbl.Dispose()
                     acTrans.Dispose()
 
+                Else
+                    acBlkRef.Dispose()
                 End If
             End If
         End Using

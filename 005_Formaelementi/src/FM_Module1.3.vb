@@ -127,6 +127,8 @@ Partial Module FM_Module1
                     regAppTbl.Dispose()
                     tr.Dispose()
                     Exit Sub
+                Else
+                    blkRef.Dispose()
                 End If
             Else
                 Dim btrid As ObjectId = bt("Vcad" & NAREDBA & IME_LEJERA)
@@ -171,6 +173,8 @@ Partial Module FM_Module1
                     tr.Commit()
                     regAppTbl.Dispose()
                     tr.Dispose()
+                Else
+                    blkRef.Dispose()
                 End If
             End If
 

@@ -177,6 +177,8 @@ Partial Module FM_Module1
                     regTable.Dispose()
                     btr.Dispose()
 
+                Else
+                    aBlkRef.Dispose()
                 End If
 
 
@@ -251,6 +253,8 @@ Partial Module FM_Module1
                     regTable.Dispose()
                     btr.Dispose()
 
+                Else
+                    aBlkRef.Dispose()
                 End If
             End If
 

@@ -176,6 +176,8 @@ Partial Module FM_Module1
                     tr.Commit()
                     regAppTable.Dispose()
                     tr.Dispose()
+                Else
+                    acBlkRef.Dispose()
                 End If
             Else 'ako blok već postoji
 
@@ -232,6 +234,8 @@ Partial Module FM_Module1
                     tr.Commit()
                     regAppTable.Dispose()
                     tr.Dispose()
+                Else
+                    acBlkRef.Dispose()
                 End If
 
             End If

@@ -168,6 +168,7 @@ Partial Module FM_Module1
                 Else
                     ' Leaving without Commit lets Using abort the transaction. That also discards
                     ' the block definition made above, so the next call builds it again.
+                    acBlkRef.Dispose()
                     Exit Sub
                 End If
             Else
@@ -223,6 +224,8 @@ Partial Module FM_Module1
                     myT.Commit()
                     acRegAppTbl.Dispose()
                     myT.Dispose()
+                Else
+                    acBlkRef.Dispose()
                 End If
             End If
         End Using

@@ -141,6 +141,8 @@ Partial Module FM_Module1
                     tr.Commit()
                     rat.Dispose()
                     tr.Dispose()
+                Else
+                    br_ref.Dispose()
                 End If
             Else
                 Dim izabrani_element As String
@@ -185,6 +187,8 @@ Partial Module FM_Module1
                     tr.Commit()
                     rat.Dispose()
                     tr.Dispose()
+                Else
+                    br_ref.Dispose()
                 End If
             End If
         End Using

@@ -188,6 +188,7 @@ Partial Module FM_Module1
                     acTrans.Dispose()
                     Exit Sub
                 Else
+                    acBlkRef1.Dispose()
                     Exit Sub
                 End If
             Else
@@ -236,6 +237,8 @@ Partial Module FM_Module1
                     acTrans.Commit()
                     acRegAppTbl.Dispose()
                     acTrans.Dispose()
+                Else
+                    acBlkRef.Dispose()
                 End If
             End If
         End Using
@@ -323,6 +326,7 @@ Partial Module FM_Module1
                     acTrans.Dispose()
                     Exit Sub
                 Else
+                    acBlkRef1.Dispose()
                     Exit Sub
                 End If
             Else
@@ -367,6 +371,8 @@ Partial Module FM_Module1
                     acTrans.Commit()
                     acRegAppTbl.Dispose()
                     acTrans.Dispose()
+                Else
+                    acBlkRef.Dispose()
                 End If
             End If
         End Using

@@ -109,6 +109,8 @@ Partial Module FM_Module1
                     tablica.Dispose()
                     vcadtrans.Dispose()
                     Exit Sub
+                Else
+                    blokcina.Dispose()
                 End If
             Else
                 'bloček postoji pa se koristi
@@ -159,6 +161,8 @@ Partial Module FM_Module1
                     tablica.Dispose()
                     vcadtrans.Dispose()
                     Exit Sub
+                Else
+                    blokcina.Dispose()
                 End If
 
 
@@ -281,6 +285,8 @@ Partial Module FM_Module1
                     tablica.Dispose()
                     vcadtrans.Dispose()
                     Exit Sub
+                Else
+                    blokcina.Dispose()
                 End If
             Else
                 'bloček postoji pa se koristi
@@ -331,6 +337,8 @@ Partial Module FM_Module1
                     tablica.Dispose()
                     vcadtrans.Dispose()
                     Exit Sub
+                Else
+                    blokcina.Dispose()
                 End If
 
 

@@ -236,6 +236,8 @@ Partial Module FM_Module1
                     acTrans.Commit()
                     acRegAppTbl.Dispose()
                     acTrans.Dispose()
+                Else
+                    blkRef.Dispose()
                 End If
             Else
                 Dim blkvalue As String = "Vcad" + NAREDBA + IME_LEJERA
@@ -288,6 +290,8 @@ Partial Module FM_Module1
                     acTrans.Commit()
                     acRegAppTbl.Dispose()
                     acTrans.Dispose()
+                Else
+                    blkRef.Dispose()
                 End If
             End If
         End Using
