@@ -74,6 +74,7 @@ Partial Module Module1
                     acCirOne.Layer = "ESS_RO"
 
                     acBlkTblRec.AppendEntity(acCirOne)
+                    tr.AddNewlyCreatedDBObject(acCirOne, True)
 
                     ' The outer ring is drawn only for sizes above 10. It sits 0.06 * sfaktor
                     ' outside the inner circle, so 20 in "m" gives 0.1 + 0.06 = 0.16.
@@ -85,6 +86,7 @@ Partial Module Module1
                         acCirTwo.Radius = (CDec(G_PODATAK_11) / 100) * sfaktor / 2 + (0.06 * sfaktor)
                         acCirTwo.Layer = "ESS_RO"
                         acBlkTblRec.AppendEntity(acCirTwo)
+                        tr.AddNewlyCreatedDBObject(acCirTwo, True)
                     End If
 
                 Else
@@ -102,18 +104,22 @@ Partial Module Module1
                     acLin.SetDatabaseDefaults(db)
                     acLin.Layer = "ESS_RO"
                     acBlkTblRec.AppendEntity(acLin)
+                    tr.AddNewlyCreatedDBObject(acLin, True)
                     acLin = New Line(cord4, cord5)
                     acLin.SetDatabaseDefaults(db)
                     acLin.Layer = "ESS_RO"
                     acBlkTblRec.AppendEntity(acLin)
+                    tr.AddNewlyCreatedDBObject(acLin, True)
                     acLin = New Line(cord5, cord6)
                     acLin.SetDatabaseDefaults(db)
                     acLin.Layer = "ESS_RO"
                     acBlkTblRec.AppendEntity(acLin)
+                    tr.AddNewlyCreatedDBObject(acLin, True)
                     acLin = New Line(cord6, cord3)
                     acLin.SetDatabaseDefaults(db)
                     acLin.Layer = "ESS_RO"
                     acBlkTblRec.AppendEntity(acLin)
+                    tr.AddNewlyCreatedDBObject(acLin, True)
 
 
                     ' The outer rectangle grows by 0.1 * sfaktor on every side. Width and height
@@ -132,18 +138,22 @@ Partial Module Module1
                         acLin.SetDatabaseDefaults(db)
                         acLin.Layer = "ESS_RO"
                         acBlkTblRec.AppendEntity(acLin)
+                        tr.AddNewlyCreatedDBObject(acLin, True)
                         acLin = New Line(cord31, cord41)
                         acLin.SetDatabaseDefaults(db)
                         acLin.Layer = "ESS_RO"
                         acBlkTblRec.AppendEntity(acLin)
+                        tr.AddNewlyCreatedDBObject(acLin, True)
                         acLin = New Line(cord41, cord51)
                         acLin.SetDatabaseDefaults(db)
                         acLin.Layer = "ESS_RO"
                         acBlkTblRec.AppendEntity(acLin)
+                        tr.AddNewlyCreatedDBObject(acLin, True)
                         acLin = New Line(cord51, cord21)
                         acLin.SetDatabaseDefaults(db)
                         acLin.Layer = "ESS_RO"
                         acBlkTblRec.AppendEntity(acLin)
+                        tr.AddNewlyCreatedDBObject(acLin, True)
                     End If
 
                 End If
