@@ -152,7 +152,6 @@ Partial Module crtanje_uzduznog_module
                 Dim acBlkTblRec2 As BlockTableRecord
                 acBlkTblRec2 = acTrans.GetObject(acBlkTbl(BlockTableRecord.ModelSpace),
                                                  OpenMode.ForWrite)
-                acBlkTblRec2.Origin = tocka
 
                 acBlkTblRec2.AppendEntity(KOTA_DIN_Pok)
                 KOTA_DIN_Pok.Rotation = 0
@@ -229,7 +228,6 @@ Partial Module crtanje_uzduznog_module
                 Dim acBlkTblRec2 As BlockTableRecord
                 acBlkTblRec2 = acTrans.GetObject(acBlkTbl(BlockTableRecord.ModelSpace),
                                                  OpenMode.ForWrite)
-                acBlkTblRec2.Origin = tocka
                 acBlkTblRec2.AppendEntity(KOTA_DIN_Pok)
                 KOTA_DIN_Pok.Rotation = 0
                 KOTA_DIN_Pok.Position = tocka
@@ -349,7 +347,6 @@ Partial Module crtanje_uzduznog_module
                 Dim acBlkTblRec2 As BlockTableRecord
                 acBlkTblRec2 = acTrans.GetObject(acBlkTbl(BlockTableRecord.ModelSpace),
                                                  OpenMode.ForWrite)
-                acBlkTblRec2.Origin = tocka
                 acBlkTblRec2.AppendEntity(EleLevel)
                 EleLevel.Rotation = 0
                 EleLevel.Position = tocka
@@ -413,7 +410,6 @@ Partial Module crtanje_uzduznog_module
                 Dim acBlkTblRec2 As BlockTableRecord
                 acBlkTblRec2 = acTrans.GetObject(acBlkTbl(BlockTableRecord.ModelSpace),
                                                  OpenMode.ForWrite)
-                acBlkTblRec2.Origin = tocka
                 acBlkTblRec2.AppendEntity(KOTA_DIN_Pok)
                 KOTA_DIN_Pok.Rotation = 0
                 KOTA_DIN_Pok.Position = tocka

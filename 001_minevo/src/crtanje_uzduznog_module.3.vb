@@ -117,7 +117,6 @@ Partial Module crtanje_uzduznog_module
                 '''''''''''''''''''''''''''''''''''''''''''''''' U MODEL SPACE upisuje se kreirani blok 
                 Dim acBlkTblRec_d As BlockTableRecord
                 acBlkTblRec_d = Trans.GetObject(acBlkTbl(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
-                acBlkTblRec_d.Origin = tocka
 
                 acBlkTblRec_d.AppendEntity(acBlkRef)
                 acBlkRef.Rotation = 0
@@ -203,7 +202,6 @@ Partial Module crtanje_uzduznog_module
                 '''''''''''''''''''''''''''''''''''''''''''''''' U MODEL SPACE upisuje se kreirani blok 
                 Dim acBlkTblRec_d As BlockTableRecord
                 acBlkTblRec_d = Trans.GetObject(acBlkTbl(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
-                acBlkTblRec_d.Origin = tocka
 
                 acBlkTblRec_d.AppendEntity(acBlkRef)
                 acBlkRef.Rotation = 0
@@ -374,7 +372,6 @@ Partial Module crtanje_uzduznog_module
                 '''''''''''''''''''''''''''''''''''''''''''''''' U MODEL SPACE upisuje se kreirani blok 
                 Dim acBlkTblRec_d As BlockTableRecord
                 acBlkTblRec_d = Trans.GetObject(acBlkTbl(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
-                acBlkTblRec_d.Origin = tocka
 
                 acBlkTblRec_d.AppendEntity(acBlkRef)
                 acBlkRef.Rotation = 0
@@ -460,7 +457,6 @@ Partial Module crtanje_uzduznog_module
                 '''''''''''''''''''''''''''''''''''''''''''''''' U MODEL SPACE upisuje se kreirani blok 
                 Dim acBlkTblRec_d As BlockTableRecord
                 acBlkTblRec_d = Trans.GetObject(acBlkTbl(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
-                acBlkTblRec_d.Origin = tocka
 
                 acBlkTblRec_d.AppendEntity(acBlkRef)
                 acBlkRef.Rotation = 0
