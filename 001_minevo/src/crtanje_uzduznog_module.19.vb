@@ -207,7 +207,7 @@ Partial Module crtanje_uzduznog_module
                 filterList_2 = New ObjectIdCollection(acSSet_2.GetObjectIds)
                 Dim xdata_m As String = ""
                 For Each ii_objId_2 In filterList_2
-                    Dim ent_2 As Entity = acTrans.GetObject(ii_objId_2, OpenMode.ForWrite)
+                    Dim ent_2 As Entity = acTrans.GetObject(ii_objId_2, OpenMode.ForRead)
                     Dim i As Integer = 0
                     Dim rb As ResultBuffer = ent_2.GetXDataForApplication("ESScad_KANAL" + broj_s)
                     ' The selection filter already requires this xdata, so a missing buffer ends
@@ -263,7 +263,7 @@ Partial Module crtanje_uzduznog_module
                 filterList_2 = New ObjectIdCollection(acSSet_2.GetObjectIds)
                 oib_m = ""
                 For Each ii_objId_2 In filterList_2
-                    Dim ent_2 As Entity = acTrans.GetObject(ii_objId_2, OpenMode.ForWrite)
+                    Dim ent_2 As Entity = acTrans.GetObject(ii_objId_2, OpenMode.ForRead)
                     Dim i As Integer = 0
                     Dim rb As ResultBuffer = ent_2.GetXDataForApplication("ESScad_KANAL" + broj_s)
                     If rb Is Nothing Then
@@ -312,7 +312,7 @@ Partial Module crtanje_uzduznog_module
                 filterList_2 = New ObjectIdCollection(acSSet_2.GetObjectIds)
                 Dim xdata_m As String = ""
                 For Each ii_objId_2 In filterList_2
-                    Dim ent_2 As Entity = acTrans.GetObject(ii_objId_2, OpenMode.ForWrite)
+                    Dim ent_2 As Entity = acTrans.GetObject(ii_objId_2, OpenMode.ForRead)
                     Dim i As Integer = 0
                     Dim rb As ResultBuffer = ent_2.GetXDataForApplication("ESScad_KANAL" + broj_s)
                     If rb Is Nothing Then

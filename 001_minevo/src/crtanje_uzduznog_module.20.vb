@@ -58,7 +58,7 @@ Partial Module crtanje_uzduznog_module
                 ' No loop exits on a match, so when several circles hold the oib, the last one
                 ' read decides the result.
                 For Each objId In mjesto_kanala
-                    Dim linija_krug As Entity = acTrans.GetObject(objId, OpenMode.ForWrite)
+                    Dim linija_krug As Entity = acTrans.GetObject(objId, OpenMode.ForRead)
                     Dim i As Integer
                     i = 0
                     Dim resBuffer As ResultBuffer = linija_krug.GetXDataForApplication("ESScad_KANAL" + broj_s)
@@ -152,7 +152,7 @@ Partial Module crtanje_uzduznog_module
                 mjesto_kanala = New ObjectIdCollection(SelectionSet.GetObjectIds())
                 Dim equal As String = ""
                 For Each objId In mjesto_kanala
-                    Dim linija_krug As Entity = acTrans.GetObject(objId, OpenMode.ForWrite)
+                    Dim linija_krug As Entity = acTrans.GetObject(objId, OpenMode.ForRead)
                     Dim i As Integer
                     i = 0
                     Dim resBuffer As ResultBuffer = linija_krug.GetXDataForApplication("ESScad_KANAL" + broj_s)
@@ -240,7 +240,7 @@ Partial Module crtanje_uzduznog_module
                 mjesto_kanala = New ObjectIdCollection(SelectionSet.GetObjectIds())
                 Dim equal As String = ""
                 For Each objId In mjesto_kanala
-                    Dim linija_krug As Entity = acTrans.GetObject(objId, OpenMode.ForWrite)
+                    Dim linija_krug As Entity = acTrans.GetObject(objId, OpenMode.ForRead)
                     Dim i As Integer
                     i = 0
                     Dim resBuffer As ResultBuffer = linija_krug.GetXDataForApplication("ESScad_KANAL" + broj_s)
@@ -325,7 +325,7 @@ Partial Module crtanje_uzduznog_module
                 mjesto_kanala = New ObjectIdCollection(SelectionSet.GetObjectIds())
                 Dim equal As String = ""
                 For Each objId In mjesto_kanala
-                    Dim linija_krug As Entity = acTrans.GetObject(objId, OpenMode.ForWrite)
+                    Dim linija_krug As Entity = acTrans.GetObject(objId, OpenMode.ForRead)
                     Dim i As Integer
                     i = 0
                     Dim resBuffer As ResultBuffer = linija_krug.GetXDataForApplication("ESScad_KANAL" + broj_s)
@@ -415,7 +415,7 @@ Partial Module crtanje_uzduznog_module
                 mjesto_kanala = New ObjectIdCollection(SelectionSet.GetObjectIds())
                 Dim equal As String = ""
                 For Each objId In mjesto_kanala
-                    Dim linija_krug As Entity = acTrans.GetObject(objId, OpenMode.ForWrite)
+                    Dim linija_krug As Entity = acTrans.GetObject(objId, OpenMode.ForRead)
                     Dim i As Integer
                     i = 0
                     Dim resBuffer As ResultBuffer = linija_krug.GetXDataForApplication("ESScad_KANAL" + broj_s)
