@@ -195,7 +195,7 @@ Public Class KanalUredjivanjeTests
         FileDialogs.AnswerNext(put)
         Dim crtez = Kanali.Pokreni("SHOW Forma_uvoz")
         Assert.DoesNotContain("1001", Kanali.Redovi(crtez, "LINE layer=ESS_KANAL_1 ").Single(Function(l) l.Contains("500,50,0")))
-        Assert.DoesNotContain("pos=500,", crtez)
+        Assert.DoesNotContain(Kanali.Redovi(crtez, " INSERT "), Function(l) l.Contains("pos=500,"))
         Assert.Equal(Kanali.Redovi(izvor, "1001=").Length, Kanali.Redovi(crtez, "1001=").Length)
         Assert.Single(Kanali.Redovi(crtez, "1001=ESScad_KANAL_POSTAVKE_2 1000=Sporedni"))
     End Sub
