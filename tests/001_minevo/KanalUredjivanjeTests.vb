@@ -200,4 +200,20 @@ Public Class KanalUredjivanjeTests
         Assert.Single(Kanali.Redovi(crtez, "1001=ESScad_KANAL_POSTAVKE_2 1000=Sporedni"))
     End Sub
 
+    ' ESSuvoz on a tagged text of the default alignment (left, on its baseline), with an empty
+    ' drawing to import: the plain text that replaces it stays at its insertion point.
+    <Fact>
+    Public Sub ESSuvozLeavesAConvertedTextInItsPlace()
+        Dim put = Path.Combine(Path.GetTempPath(), "tekst" & Guid.NewGuid().ToString("N") & ".txt")
+        File.WriteAllText(put, "TEXT layer=0 pos=500,10,0 text=RO9 height=0.25 1001=ESScad 1000=x" & vbLf)
+        File.WriteAllText(put & ".prazan.txt", "")
+        HostProgram.Load(GetType(UserControl1).Assembly)
+        HostProgram.Open(put)
+        HostProgram.Execute("ESScad")
+        FileDialogs.WhenShown(Function(f) TypeOf f Is Forma_uvoz, Sub(f) CType(f, Forma_uvoz).Button2.PerformClick())
+        FileDialogs.AnswerNext(put & ".prazan.txt")
+        Dim crtez = Kanali.Pokreni("SHOW Forma_uvoz")
+        Assert.EndsWith(" TEXT layer=0 color=256 pos=500,10,0 text=RO9 height=0.25 rot=0", Kanali.Redovi(crtez, "text=RO9").Single())
+    End Sub
+
 End Class
