@@ -149,4 +149,39 @@ Public Class OknaCijeviTests
         End Using
     End Sub
 
+    ' ESSspec on a DN/ID pipe whose record holds SN 12, a maker of its own and a note with a
+    ' comma, then the form's Button3 on that pipe: the form shows the record's SN and maker, and
+    ' all three are written back as they were. Form1 is one for the session; it starts from the
+    ' DN/OD basis, where an earlier pipe may leave it.
+    <Fact>
+    Public Sub UredjivanaCijevZadrzavaSvojSNProizvodacaINapomenu()
+        Dim crtez = Kanali.DvaKanala()
+        Dim cijev = Kanali.Rucka(crtez, "LINE layer=ESS_KANAL_2 ")
+        Dim oib = Kanali.Red(crtez, cijev).Split({"1000="}, StringSplitOptions.None)(1).Trim()
+        Using tr = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction()
+            Dim zapis = tr.GetObject(Module2.nadi_objekt_kanala(oib), Teigha.DatabaseServices.OpenMode.ForWrite)
+            Module2.upisi_podatak(zapis, "ESScad", 3, "MOJ")
+            Module2.upisi_podatak(zapis, "ESScad", 6, "12")
+            Module2.upisi_podatak(zapis, "ESScad", 26, "dionica 2, lijevo")
+            Module2.upisi_podatak(zapis, "ESScad", 30, "ID")
+            tr.Commit()
+        End Using
+        frm_cijev.RadioButton1.Checked = True
+        frm_cijev.RadioButton5.Checked = True
+        Dim vidjeno As String = Nothing
+        FileDialogs.WhenShown(Function(f) TypeOf f Is Form1,
+            Sub(f)
+                vidjeno = frm_cijev.ComboBox1.Text & " " & frm_cijev.NumericUpDown1.Value
+                ' The label options, which Button3 passes on to the palette, as the palette has them.
+                frm_cijev.CheckBox1.Checked = mypalleteWD.CheckBox3.Checked
+                frm_cijev.CheckBox2.Checked = mypalleteWD.CheckBox4.Checked
+                frm_cijev.CheckBox3.Checked = mypalleteWD.CheckBox5.Checked
+                frm_cijev.Button3.PerformClick()
+            End Sub)
+        crtez = Kanali.Pokreni("CALL Module1.Specifikacija", cijev, cijev)
+        Assert.Equal("MOJ 12", vidjeno)
+        Assert.Contains("1000=CIJEV 1000=MOJ 1000=PVC 1000=250 1000=12 ", Kanali.Red(crtez, cijev))
+        Assert.Contains(" 1000=""dionica 2, lijevo"" ", Kanali.Red(crtez, cijev))
+    End Sub
+
 End Class
