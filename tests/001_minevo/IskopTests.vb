@@ -154,4 +154,27 @@ Public Class IskopTests
             Next
         Next
     End Sub
+
+    ' A channel of 19 manholes: its report ends with the SUMA row at index 39 and is placed on
+    ' two pages of 20 rows (rows 0 to 20 and 20 to 40), with no third page.
+    <Fact>
+    Public Sub ReportOf39RowsTakesTwoPages()
+        HostProgram.Load(GetType(UserControl1).Assembly)
+        HostProgram.NewDocument()
+        HostProgram.Execute("ESScad")
+        Dim crtez = Kanali.Crtaj("Dugi", Enumerable.Range(0, 19).Select(Function(i) (i * 10) & ",0").ToArray())
+        HostProgram.Input.Enqueue(Kanali.Rucka(crtez, "1000=CIJEV"))
+        HostProgram.Input.Enqueue("0,-50")
+        HostProgram.Execute("CALL crtanje_uzduznog_module.crtaj_uzduzni")
+        Dim pointer = Kanali.Redovi(HostProgram.DumpText(), "block=ESSO_POINTER").Single().Split(" "c)(0)
+        Dim redovi = Iskop(pointer, Sub(f) Postavke(f, 90, False),
+            Sub(f)
+                HostProgram.Input.Enqueue("0,-80")
+                f.Button2.PerformClick()
+            End Sub)
+        Assert.Equal("SUMA", redovi(39)(0))
+        Dim stranice = Kanali.Redovi(HostProgram.DumpText(), "text=""Stranica ")
+        Assert.Equal(2, stranice.Length)
+        Assert.Single(stranice, Function(l) l.Contains("text=""Stranica 2 / 2"""))
+    End Sub
 End Class
