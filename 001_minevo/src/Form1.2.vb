@@ -846,7 +846,7 @@ Partial Public Class Form1
                                                 ' KOR" becomes "PVC", giving "PVC DN300".
                                                 If Strings.Right(ComboBox2.Text, 3) = "KOR" Then
 
-                                                    acText.TextString = Strings.Left(ComboBox2.Text, ComboBox2.Text.Length - 4) & " DN" & ComboBox3.Text
+                                                    acText.TextString = Strings.Left(ComboBox2.Text, System.Math.Max(0, ComboBox2.Text.Length - 4)) & " DN" & ComboBox3.Text
 
                                                 Else
 
@@ -865,11 +865,11 @@ Partial Public Class Form1
                                                         ' "PVC DN/ID 300 SN8". RadioButton4 selects ID; any
                                                         ' other state gives OD. This must stay consistent
                                                         ' with refID written to slot 30.
-                                                        acText.TextString = Strings.Left(ComboBox2.Text, ComboBox2.Text.Length - 4) & " DN/ID " & ComboBox3.Text & " SN" & NumericUpDown1.Value.ToString
+                                                        acText.TextString = Strings.Left(ComboBox2.Text, System.Math.Max(0, ComboBox2.Text.Length - 4)) & " DN/ID " & ComboBox3.Text & " SN" & NumericUpDown1.Value.ToString
 
                                                     Else
 
-                                                        acText.TextString = Strings.Left(ComboBox2.Text, ComboBox2.Text.Length - 4) & " DN/OD " & ComboBox3.Text & " SN" & NumericUpDown1.Value.ToString
+                                                        acText.TextString = Strings.Left(ComboBox2.Text, System.Math.Max(0, ComboBox2.Text.Length - 4)) & " DN/OD " & ComboBox3.Text & " SN" & NumericUpDown1.Value.ToString
 
                                                     End If
 
