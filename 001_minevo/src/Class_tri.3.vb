@@ -127,17 +127,23 @@ Partial Public Class Class_tri
 
         Try
             p = 0
+            Dim vidjene As New HashSet(Of Tuple(Of Double, Double))
             For i = 0 To br_objekata - 1 Step 1
-                pt = CType(tr.GetObject(idPointArray(p), OpenMode.ForWrite, False), DBPoint)
-                X(i) = pt.Position.X
-                Y(i) = pt.Position.Y
-                Z(i) = pt.Position.Z
-                p = p + 1
+                pt = CType(tr.GetObject(idPointArray(i), OpenMode.ForWrite, False), DBPoint)
+                X(p) = pt.Position.X
+                Y(p) = pt.Position.Y
+                Z(p) = pt.Position.Z
+                If vidjene.Add(Tuple.Create(X(p), Y(p))) Then
+                    p = p + 1
+                Else
+                    br_tocaka_nista = br_tocaka_nista + 1
+                End If
             Next
             tr.Commit()
         Finally
             If tr IsNot Nothing Then tr.Dispose()
         End Try
+        br_objekata = p
 
         If br_tocaka_nista > 0 Then
             ed.WriteMessage("Ignorirane su tocke s istim koordinatama.", br_tocaka_nista)
@@ -389,8 +395,8 @@ Partial Public Class Class_tri
     ''' <summary>
     ''' Returns the terrain elevation under tocka_interesa, taken from the first 3D face on
     ''' CP_POSTOJECI_TEREN whose XY projection contains the point. The result is rounded to 2
-    ''' decimals. It returns 0 when no face contains the point, when no faces are found, or when the
-    ''' face is degenerate.
+    ''' decimals. It returns 0 when no face contains the point, when no faces are found, or when only
+    ''' degenerate faces contain it.
     ''' </summary>
     Public Shared Function visina_POSTOJECEG_terena_3d(ByVal tocka_interesa As Point3d) As Double
 
@@ -453,7 +459,7 @@ Partial Public Class Class_tri
             Try
 
                 bt = CType(trans.GetObject(db.BlockTableId, OpenMode.ForRead, False), BlockTable)
-                btr = CType(trans.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite, False), BlockTableRecord)
+                btr = CType(trans.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForRead, False), BlockTableRecord)
 
                 TVs = New TypedValue(1) {}
                 TVs.SetValue(New TypedValue(DxfCode.LayerName, "CP_POSTOJECI_TEREN"), 0)
@@ -477,7 +483,7 @@ Partial Public Class Class_tri
 
                         For Each en In acOL
 
-                            ent_objekt = trans.GetObject(en, OpenMode.ForWrite)
+                            ent_objekt = trans.GetObject(en, OpenMode.ForRead)
 
                             provjera_SP_lejera(ent_objekt.Layer)
 
@@ -625,11 +631,11 @@ Partial Public Class Class_tri
                     plD = (t3.X - t1.X)
                     plF = plA * plB - plC * plD
 
-                    ' When all three components are zero the corners are collinear or coincident,
-                    ' and no plane is defined.
-                    If prF = 0.0 And gsF = 0.0 And plF = 0.0 Then
+                    ' When the z component is zero the corners are collinear or coincident in
+                    ' plan, and no plane gives Z over XY: the next face is tried.
+                    If plF = 0.0 Then
 
-                        Return 0
+                        Continue For
 
                     Else
 
@@ -762,9 +768,9 @@ Partial Public Class Class_tri
                     plD = (t3.X - t1.X)
                     plF = plA * plB - plC * plD
 
-                    If prF = 0.0 And gsF = 0.0 And plF = 0.0 Then
+                    If plF = 0.0 Then
 
-                        Return 0
+                        Continue For
 
                     Else
 

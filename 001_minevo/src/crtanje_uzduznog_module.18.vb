@@ -53,6 +53,7 @@ Partial Friend Module crtanje_uzduznog_module
                     line1.Visible = True
                     line1.Layer = lejer_t & "_T_RO"
                     btr.AppendEntity(line1)
+                    tr.AddNewlyCreatedDBObject(line1, True)
 
                     ' Each application name must be in the RegAppTable before XData tagged with it
                     ' is assigned, so registration always comes first.
@@ -90,6 +91,7 @@ Partial Friend Module crtanje_uzduznog_module
                     End If
 
                     btr.AppendEntity(cirkl)
+                    tr.AddNewlyCreatedDBObject(cirkl, True)
 
                     If rat.Has("KRUG") = False Then
                         rat.UpgradeOpen()
@@ -117,8 +119,8 @@ Partial Friend Module crtanje_uzduznog_module
                     Else
                         tekst1.HorizontalMode = TextHorizontalMode.TextRight
                         tekst1.VerticalMode = TextVerticalMode.TextVerticalMid
-                        ' This point is in fixed block units and is not multiplied by faktor1.
-                        tekst1.AlignmentPoint = New Point3d(-0.3, 2.3, 0)
+                        ' This point is multiplied by faktor1 like every other size.
+                        tekst1.AlignmentPoint = New Point3d(-0.3 * faktor1, 2.3 * faktor1, 0)
                     End If
                     tekst1.Rotation = 1.57079633
                     tekst1.Height = 0.25 * faktor1
@@ -128,6 +130,7 @@ Partial Friend Module crtanje_uzduznog_module
                     ' "_T_RO" layer.
                     tekst1.Layer = lejer_t
                     btr.AppendEntity(tekst1)
+                    tr.AddNewlyCreatedDBObject(tekst1, True)
                     If rat.Has("IME") = False Then
                         rat.UpgradeOpen()
                         Dim ratr As New RegAppTableRecord()
@@ -155,12 +158,12 @@ Partial Friend Module crtanje_uzduznog_module
                     ' The chainage is split into kilometres and metres. For example, 12345.68
                     ' gives "12" and "345.68", shown as "12+345.68". Format pads the metre part to
                     ' three integer digits, so 5.2 gives "005.20".
-                    If CLng(oVerticalOffset) \ 1000 = 0 Then
+                    If CLng(Math.Truncate(oVerticalOffset)) \ 1000 = 0 Then
                         stacJed1000 = "0"
                         stacStotine = CStr(Round(oVerticalOffset Mod 1000, 2))
                         stacStotine = Format((oVerticalOffset Mod 1000), "000.00")
                     Else
-                        stacJed1000 = CStr(CLng(oVerticalOffset) \ 1000)
+                        stacJed1000 = CStr(CLng(Math.Truncate(oVerticalOffset)) \ 1000)
                         stacStotine = CStr(Round(oVerticalOffset Mod 1000, 2))
                         stacStotine = Format((oVerticalOffset Mod 1000), "000.00")
                     End If
@@ -176,6 +179,7 @@ Partial Friend Module crtanje_uzduznog_module
                     tekst2.TextString = stacJed1000 & "+" & stacStotine
                     tekst2.Layer = lejer_t & "_T_RO"
                     btr.AppendEntity(tekst2)
+                    tr.AddNewlyCreatedDBObject(tekst2, True)
                     If rat.Has("STAC") = False Then
                         rat.UpgradeOpen()
                         Dim ratr As New RegAppTableRecord()
@@ -202,6 +206,7 @@ Partial Friend Module crtanje_uzduznog_module
                     tekst3.Layer = lejer_t & "_T_RO"
                     tekst3.Visible = False
                     btr.AppendEntity(tekst3)
+                    tr.AddNewlyCreatedDBObject(tekst3, True)
                     If rat.Has("STAC0") = False Then
                         rat.UpgradeOpen()
                         Dim ratr As New RegAppTableRecord()

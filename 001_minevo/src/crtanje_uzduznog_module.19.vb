@@ -207,7 +207,7 @@ Partial Module crtanje_uzduznog_module
                 filterList_2 = New ObjectIdCollection(acSSet_2.GetObjectIds)
                 Dim xdata_m As String = ""
                 For Each ii_objId_2 In filterList_2
-                    Dim ent_2 As Entity = acTrans.GetObject(ii_objId_2, OpenMode.ForWrite)
+                    Dim ent_2 As Entity = acTrans.GetObject(ii_objId_2, OpenMode.ForRead)
                     Dim i As Integer = 0
                     Dim rb As ResultBuffer = ent_2.GetXDataForApplication("ESScad_KANAL" + broj_s)
                     ' The selection filter already requires this xdata, so a missing buffer ends
@@ -229,7 +229,7 @@ Partial Module crtanje_uzduznog_module
                     ' Each match overwrites the result, so the last occurrence across all selected
                     ' circles wins.
                     For i_2 = 0 To UBound(lines)
-                        If i_2 <> 0 And lines(i_2) = oib_m_poslje Then
+                        If i_2 > 1 And lines(i_2) = oib_m_poslje Then
                             oib_m = lines(i_2 - 2)
                         End If
                     Next
@@ -263,7 +263,7 @@ Partial Module crtanje_uzduznog_module
                 filterList_2 = New ObjectIdCollection(acSSet_2.GetObjectIds)
                 oib_m = ""
                 For Each ii_objId_2 In filterList_2
-                    Dim ent_2 As Entity = acTrans.GetObject(ii_objId_2, OpenMode.ForWrite)
+                    Dim ent_2 As Entity = acTrans.GetObject(ii_objId_2, OpenMode.ForRead)
                     Dim i As Integer = 0
                     Dim rb As ResultBuffer = ent_2.GetXDataForApplication("ESScad_KANAL" + broj_s)
                     If rb Is Nothing Then
@@ -312,7 +312,7 @@ Partial Module crtanje_uzduznog_module
                 filterList_2 = New ObjectIdCollection(acSSet_2.GetObjectIds)
                 Dim xdata_m As String = ""
                 For Each ii_objId_2 In filterList_2
-                    Dim ent_2 As Entity = acTrans.GetObject(ii_objId_2, OpenMode.ForWrite)
+                    Dim ent_2 As Entity = acTrans.GetObject(ii_objId_2, OpenMode.ForRead)
                     Dim i As Integer = 0
                     Dim rb As ResultBuffer = ent_2.GetXDataForApplication("ESScad_KANAL" + broj_s)
                     If rb Is Nothing Then

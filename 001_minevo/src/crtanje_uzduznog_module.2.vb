@@ -96,22 +96,26 @@ Partial Module crtanje_uzduznog_module
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.Layer = "ESS_RO"
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
 
                 acLine = New Line(tocka3, tocka4)
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.Layer = "ESS_RO"
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(tocka4, tocka5)
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.Layer = "ESS_RO"
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(tocka5, tocka2)
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.Layer = "ESS_RO"
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
                 Dim KOTA_DIN_POS As ObjectId = acBlkTbl(acBlkTblRec.Name)
                 Dim KOTA_DIN_Pok As New BlockReference(BazniPont, KOTA_DIN_POS)
@@ -148,7 +152,6 @@ Partial Module crtanje_uzduznog_module
                 Dim acBlkTblRec2 As BlockTableRecord
                 acBlkTblRec2 = acTrans.GetObject(acBlkTbl(BlockTableRecord.ModelSpace),
                                                  OpenMode.ForWrite)
-                acBlkTblRec2.Origin = tocka
 
                 acBlkTblRec2.AppendEntity(KOTA_DIN_Pok)
                 KOTA_DIN_Pok.Rotation = 0
@@ -225,7 +228,6 @@ Partial Module crtanje_uzduznog_module
                 Dim acBlkTblRec2 As BlockTableRecord
                 acBlkTblRec2 = acTrans.GetObject(acBlkTbl(BlockTableRecord.ModelSpace),
                                                  OpenMode.ForWrite)
-                acBlkTblRec2.Origin = tocka
                 acBlkTblRec2.AppendEntity(KOTA_DIN_Pok)
                 KOTA_DIN_Pok.Rotation = 0
                 KOTA_DIN_Pok.Position = tocka
@@ -312,6 +314,7 @@ Partial Module crtanje_uzduznog_module
                 acCircle.Layer = "ESS_RO"
                 acCircle.ColorIndex = 5
                 acBlkTblRec.AppendEntity(acCircle)
+                acTrans.AddNewlyCreatedDBObject(acCircle, True)
 
 
                 Dim ElePos As ObjectId = acBlkTbl(acBlkTblRec.Name)
@@ -344,7 +347,6 @@ Partial Module crtanje_uzduznog_module
                 Dim acBlkTblRec2 As BlockTableRecord
                 acBlkTblRec2 = acTrans.GetObject(acBlkTbl(BlockTableRecord.ModelSpace),
                                                  OpenMode.ForWrite)
-                acBlkTblRec2.Origin = tocka
                 acBlkTblRec2.AppendEntity(EleLevel)
                 EleLevel.Rotation = 0
                 EleLevel.Position = tocka
@@ -408,7 +410,6 @@ Partial Module crtanje_uzduznog_module
                 Dim acBlkTblRec2 As BlockTableRecord
                 acBlkTblRec2 = acTrans.GetObject(acBlkTbl(BlockTableRecord.ModelSpace),
                                                  OpenMode.ForWrite)
-                acBlkTblRec2.Origin = tocka
                 acBlkTblRec2.AppendEntity(KOTA_DIN_Pok)
                 KOTA_DIN_Pok.Rotation = 0
                 KOTA_DIN_Pok.Position = tocka

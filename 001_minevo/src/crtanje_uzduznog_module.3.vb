@@ -73,6 +73,7 @@ Partial Module crtanje_uzduznog_module
                 acCirc.Layer = "ESS_RO"     ' crtež se prebacuje u layer robe (privremeni layer)
                 acCirc.ColorIndex = 1
                 acBlkTblRec.AppendEntity(acCirc)
+                Trans.AddNewlyCreatedDBObject(acCirc, True)
 
                 '''''''''''''''''''''''''''''''''''''''''''''''' kreira se atributivni blok kao grafaka repr.
                 blkrecid = acBlkTbl(acBlkTblRec.Name)
@@ -116,7 +117,6 @@ Partial Module crtanje_uzduznog_module
                 '''''''''''''''''''''''''''''''''''''''''''''''' U MODEL SPACE upisuje se kreirani blok 
                 Dim acBlkTblRec_d As BlockTableRecord
                 acBlkTblRec_d = Trans.GetObject(acBlkTbl(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
-                acBlkTblRec_d.Origin = tocka
 
                 acBlkTblRec_d.AppendEntity(acBlkRef)
                 acBlkRef.Rotation = 0
@@ -202,7 +202,6 @@ Partial Module crtanje_uzduznog_module
                 '''''''''''''''''''''''''''''''''''''''''''''''' U MODEL SPACE upisuje se kreirani blok 
                 Dim acBlkTblRec_d As BlockTableRecord
                 acBlkTblRec_d = Trans.GetObject(acBlkTbl(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
-                acBlkTblRec_d.Origin = tocka
 
                 acBlkTblRec_d.AppendEntity(acBlkRef)
                 acBlkRef.Rotation = 0
@@ -319,18 +318,22 @@ Partial Module crtanje_uzduznog_module
                 acLine.SetDatabaseDefaults(db)
                 acLine.Layer = "ESS_RO"
                 acBlkTblRec.AppendEntity(acLine)
+                Trans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(plt_tocka_3, plt_tocka_4)
                 acLine.SetDatabaseDefaults(db)
                 acLine.Layer = "ESS_RO"
                 acBlkTblRec.AppendEntity(acLine)
+                Trans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(plt_tocka_4, plt_tocka_5)
                 acLine.SetDatabaseDefaults(db)
                 acLine.Layer = "ESS_RO"
                 acBlkTblRec.AppendEntity(acLine)
+                Trans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(plt_tocka_5, plt_tocka_2)
                 acLine.SetDatabaseDefaults(db)
                 acLine.Layer = "ESS_RO"
                 acBlkTblRec.AppendEntity(acLine)
+                Trans.AddNewlyCreatedDBObject(acLine, True)
 
                 '''''''''''''''''''''''''''''''''''''''''''''''' kreira se atributivni blok kao grafaka repr.
                 blkrecid = acBlkTbl(acBlkTblRec.Name)
@@ -369,7 +372,6 @@ Partial Module crtanje_uzduznog_module
                 '''''''''''''''''''''''''''''''''''''''''''''''' U MODEL SPACE upisuje se kreirani blok 
                 Dim acBlkTblRec_d As BlockTableRecord
                 acBlkTblRec_d = Trans.GetObject(acBlkTbl(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
-                acBlkTblRec_d.Origin = tocka
 
                 acBlkTblRec_d.AppendEntity(acBlkRef)
                 acBlkRef.Rotation = 0
@@ -455,7 +457,6 @@ Partial Module crtanje_uzduznog_module
                 '''''''''''''''''''''''''''''''''''''''''''''''' U MODEL SPACE upisuje se kreirani blok 
                 Dim acBlkTblRec_d As BlockTableRecord
                 acBlkTblRec_d = Trans.GetObject(acBlkTbl(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
-                acBlkTblRec_d.Origin = tocka
 
                 acBlkTblRec_d.AppendEntity(acBlkRef)
                 acBlkRef.Rotation = 0

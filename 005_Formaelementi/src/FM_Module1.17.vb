@@ -63,6 +63,7 @@ Partial Module FM_Module1
                 linija.SetDatabaseDefaults(db)
                 linija.Layer = IME_LEJERA
                 btr.AppendEntity(linija)
+                tr.AddNewlyCreatedDBObject(linija, True)
 
                 ' Adding and subtracting KUT90 to the leg angle makes the second flange bar
                 ' perpendicular to the angled leg, again 0.48 long and centred on tocka2.
@@ -72,16 +73,19 @@ Partial Module FM_Module1
                 linija.SetDatabaseDefaults(db)
                 linija.Layer = IME_LEJERA
                 btr.AppendEntity(linija)
+                tr.AddNewlyCreatedDBObject(linija, True)
 
                 linija = New Line(tocka1, tocka2)
                 linija.SetDatabaseDefaults(db)
                 linija.Layer = IME_LEJERA
                 btr.AppendEntity(linija)
+                tr.AddNewlyCreatedDBObject(linija, True)
 
                 linija = New Line(tocka4, tocka1)
                 linija.SetDatabaseDefaults(db)
                 linija.Layer = IME_LEJERA
                 btr.AppendEntity(linija)
+                tr.AddNewlyCreatedDBObject(linija, True)
 
                 ' The definition was added to the block table above, so this lookup finds the
                 ' record just created.
@@ -150,6 +154,8 @@ Partial Module FM_Module1
                     tr.Dispose()
                     Exit Sub
 
+                Else
+                    br.Dispose()
                 End If
 
             Else
@@ -205,6 +211,8 @@ Partial Module FM_Module1
                     rat.Dispose()
                     tr.Dispose()
 
+                Else
+                    br.Dispose()
                 End If
 
             End If
@@ -249,6 +257,7 @@ Partial Module FM_Module1
                 linija.SetDatabaseDefaults(db)
                 linija.Layer = IME_LEJERA
                 btr.AppendEntity(linija)
+                tr.AddNewlyCreatedDBObject(linija, True)
 
                 tocka3 = PolarPoint(tocka2, FM_Module1.KUT30 + FM_Module1.KUT90, 0.24)
                 tocka6 = PolarPoint(tocka2, FM_Module1.KUT30 - FM_Module1.KUT90, 0.24)
@@ -256,16 +265,19 @@ Partial Module FM_Module1
                 linija.SetDatabaseDefaults(db)
                 linija.Layer = IME_LEJERA
                 btr.AppendEntity(linija)
+                tr.AddNewlyCreatedDBObject(linija, True)
 
                 linija = New Line(tocka1, tocka2)
                 linija.SetDatabaseDefaults(db)
                 linija.Layer = IME_LEJERA
                 btr.AppendEntity(linija)
+                tr.AddNewlyCreatedDBObject(linija, True)
 
                 linija = New Line(tocka4, tocka1)
                 linija.SetDatabaseDefaults(db)
                 linija.Layer = IME_LEJERA
                 btr.AppendEntity(linija)
+                tr.AddNewlyCreatedDBObject(linija, True)
 
                 Dim id1 As ObjectId = bt.Item(btr.Name)
                 Dim br As New BlockReference(tocka1, id1)
@@ -314,6 +326,8 @@ Partial Module FM_Module1
                     tr.Dispose()
                     Exit Sub
 
+                Else
+                    br.Dispose()
                 End If
 
             Else
@@ -367,6 +381,8 @@ Partial Module FM_Module1
                     rat.Dispose()
                     tr.Dispose()
 
+                Else
+                    br.Dispose()
                 End If
 
             End If

@@ -56,18 +56,22 @@ Partial Module FM_Module1
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.Layer = IME_LEJERA
                 acBlkTblRec.AppendEntity(acLine)
+                myT.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(desni_g, desni_k)
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.Layer = IME_LEJERA
                 acBlkTblRec.AppendEntity(acLine)
+                myT.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(kraj, ponovo_obr)
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.Layer = IME_LEJERA
                 acBlkTblRec.AppendEntity(acLine)
+                myT.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(kraj1, kraj2)
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.Layer = IME_LEJERA
                 acBlkTblRec.AppendEntity(acLine)
+                myT.AddNewlyCreatedDBObject(acLine, True)
 
                 ' The second figure is a 0.2 by 0.3 rectangle centred on the origin. The corner
                 ' variables from above are reused for it.
@@ -82,18 +86,22 @@ Partial Module FM_Module1
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.Layer = IME_LEJERA
                 acBlkTblRec.AppendEntity(acLine)
+                myT.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(lijevi_k, lijevi_g)
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.Layer = IME_LEJERA
                 acBlkTblRec.AppendEntity(acLine)
+                myT.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(desni_k, lijevi_k)
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.Layer = IME_LEJERA
                 acBlkTblRec.AppendEntity(acLine)
+                myT.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(desni_g, lijevi_g)
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.Layer = IME_LEJERA
                 acBlkTblRec.AppendEntity(acLine)
+                myT.AddNewlyCreatedDBObject(acLine, True)
 
                 Dim poid As Teigha.DatabaseServices.ObjectId
                 poid = acBlkTbl(acBlkTblRec.Name)
@@ -160,6 +168,7 @@ Partial Module FM_Module1
                 Else
                     ' Leaving without Commit lets Using abort the transaction. That also discards
                     ' the block definition made above, so the next call builds it again.
+                    acBlkRef.Dispose()
                     Exit Sub
                 End If
             Else
@@ -215,6 +224,8 @@ Partial Module FM_Module1
                     myT.Commit()
                     acRegAppTbl.Dispose()
                     myT.Dispose()
+                Else
+                    acBlkRef.Dispose()
                 End If
             End If
         End Using

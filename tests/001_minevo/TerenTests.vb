@@ -175,4 +175,47 @@ Public Class TerenTests
             Assert.Equal(New Drawing.Size(200, 100), png.Size)
         End Using
     End Sub
+
+    ' ESSobrisidtm erases the terrain that ESSsakrijdtm hid, too.
+    <Fact>
+    Public Sub HiddenTerrainErased()
+        Crtez("POINT")
+        Trianguliraj("ESSTriangulate_postojeci_teren")
+        HostProgram.Execute("CALL Class_tri.sakrij_3d_teren")
+        HostProgram.Execute("CALL Class_tri.obrisi_3d_teren")
+        Assert.Empty(Plohe())
+    End Sub
+
+    ' A second point at a corner's X and Y, at another height, is left out with a message: no face
+    ' takes its height and no narrow triangle is warned of.
+    <Theory>
+    <InlineData("POINT pos={0},{1},{2}", "ESSTriangulate_postojeci_teren")>
+    <InlineData("POINT pos={0},{1},{2}", "ESSTriangulate_uredeni_teren")>
+    <InlineData("TEXT layer=KOTE pos={0},{1},0 text={2} height=1 rot=0", "ESSTriangulate_uredeni_teren_tekst")>
+    <InlineData("INSERT block=KOTA pos={0},{1},{2} rot=0 scale=1", "ESSTriangulate_postojeci_teren_blok")>
+    Public Sub APointAtTheSameXAndYIsLeftOut(oblik As String, rutina As String)
+        Dim put = Path.Combine(dir, "dvije.txt")
+        File.WriteAllLines(put, From t In {"0,0", "10,0", "0,10", "10,10", "10,10,150", "5,5"} Let k = t.Split(","c)
+                                Select String.Format(Inv, oblik, k(0), k(1), If(k.Length > 2, CDbl(k(2)), Ravnina(CDbl(k(0)), CDbl(k(1))))))
+        HostProgram.Open(put)
+        HostProgram.Output.Clear()
+        Trianguliraj(rutina)
+        Assert.Contains("Ignorirane su tocke s istim koordinatama.", HostProgram.Output.ToString())
+        Assert.DoesNotContain("uski trokut", HostProgram.Output.ToString())
+        Assert.Equal(4, Plohe().Length)
+        Assert.All(Plohe(), Sub(p) Assert.DoesNotContain(",150", p))
+    End Sub
+
+    ' A face upright over the diagonal, collinear in plan and first in the drawing, gives no height
+    ' at its corner (5,5): the face behind it that holds the point does, on both terrains.
+    <Fact>
+    Public Sub HeightFromTheFaceBehindAnUprightOne()
+        Dim put = Path.Combine(dir, "uspravna.txt")
+        File.WriteAllLines(put, From lejer In {"CP_POSTOJECI_TEREN", "CP_UREDENI_TEREN"}
+                                From v In {"0,0,100 v=10,10,100 v=5,5,110", "0,0,100 v=10,0,101 v=10,10,103", "0,0,100 v=10,10,103 v=0,10,102"}
+                                Select "3DFACE layer=" & lejer & " v=" & v & v.Substring(v.LastIndexOf(" ")))
+        HostProgram.Open(put)
+        Assert.Equal(Ravnina(5, 5), Class_tri.visina_POSTOJECEG_terena_3d(New Point3d(5, 5, 0)), 9)
+        Assert.Equal(Ravnina(5, 5), Class_tri.visina_uredenog_terena_3d(New Point3d(5, 5, 0)), 9)
+    End Sub
 End Class

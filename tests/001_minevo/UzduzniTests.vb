@@ -221,4 +221,54 @@ Public Class UzduzniTests
         HostProgram.Execute("CALL crtanje_uzduznog_module.inst1_uzduzni")
         Assert.Equal(crtez, HostProgram.DumpText())
     End Sub
+
+    ' A manhole 999.7 m up its channel: its chainage reads 0+999.70 in the profile and on its
+    ' plan marker, not a kilometre more.
+    <Fact>
+    Public Sub AChainageJustBelowAKilometreKeepsItsKilometre()
+        HostProgram.Load(GetType(UserControl1).Assembly)
+        HostProgram.NewDocument()
+        HostProgram.Execute("ESScad")
+        Dim crtez = Profil(Kanali.Rucka(Kanali.Crtaj("Dugi", "0,0", "999.7,0"), "1000=CIJEV"), "0,-50")
+        Assert.Equal("0+999.70", Tekst(crtez, 2, "TST"))
+        Dim oib = Kanali.Redovi(crtez, "1000=RO2 ").First().Split({"1000="}, StringSplitOptions.None)(1).Trim()
+        Dim db = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database
+        Using tr = db.TransactionManager.StartTransaction()
+            Dim bt = CType(tr.GetObject(db.BlockTableId, Teigha.DatabaseServices.OpenMode.ForRead), Teigha.DatabaseServices.BlockTable)
+            Dim btr = CType(tr.GetObject(bt("ESSOroT_" & oib & "m"), Teigha.DatabaseServices.OpenMode.ForRead), Teigha.DatabaseServices.BlockTableRecord)
+            Dim stac = btr.Cast(Of Teigha.DatabaseServices.ObjectId)().Select(Function(id) tr.GetObject(id, Teigha.DatabaseServices.OpenMode.ForRead)).Single(Function(t) t.GetXDataForApplication("STAC") IsNot Nothing)
+            Assert.Equal("0+999.70", CType(stac, Teigha.DatabaseServices.DBText).TextString)
+        End Using
+    End Sub
+
+    ' A pipe whose record holds no DN: the profile is drawn all the same.
+    <Fact>
+    Public Sub APipeWithoutADnInItsRecordStillGetsItsProfile()
+        Dim crtez = Kanali.DvaKanala()
+        Dim oib = Kanali.Redovi(crtez, "1000=CIJEV").First().Split({"1000="}, StringSplitOptions.None)(1).Trim()
+        Using tr = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction()
+            Module2.upisi_podatak(tr.GetObject(Module2.nadi_objekt_kanala(oib), Teigha.DatabaseServices.OpenMode.ForWrite), "ESScad", 5, "")
+            tr.Commit()
+        End Using
+        crtez = Profil(Kanali.Rucka(crtez, "1000=CIJEV", "=60,40,0 "), "0,-50")
+        Assert.Equal({"98.00", "98.50", "98.80"}, {1, 2, 3}.Select(Function(o) Tekst(crtez, o, "TKN")))
+    End Sub
+
+    ' With the setting that leaves the profile undrawn again (FUZDUZNI), ESSrackota1 writes the
+    ' slope labels itself: 98.00 to 99.10 over 80 m is 1.375 %, to round_posto's 3 decimals, not
+    ' 1.38 padded to 1.380.
+    <Fact>
+    Public Sub ESSrackota1WithoutRedrawLabelsTheSlopeToItsDecimals()
+        Dim crtez = Kanal1()
+        HostProgram.Execute("SET Module1.v19_farbaj_uzduzni 1")
+        Try
+            HostProgram.Input.Enqueue(Kota(crtez, 1, "KN"))
+            HostProgram.Input.Enqueue(Kota(crtez, 3, "KU"))
+            HostProgram.Input.Enqueue("82,-45.9")
+            HostProgram.Execute("CALL crtanje_uzduznog_module.racunanje_kota1")
+            Assert.Equal(2, Kanali.Redovi(HostProgram.DumpText(), "1000=PC ").Count(Function(l) l.Contains("text=1.375 ")))
+        Finally
+            HostProgram.Execute("SET Module1.v19_farbaj_uzduzni 0")
+        End Try
+    End Sub
 End Class
