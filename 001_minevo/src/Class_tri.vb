@@ -6,7 +6,6 @@ Imports Bricscad.EditorInput
 Imports System.Math
 Imports System.Drawing
 Imports Newtonsoft.Json
-Imports System.Collections.Generic
 Partial Public Class Class_tri
     Public Shared Sub geoESS()
         ' Any runtime error jumps to the handler, which reports it and discards the open

@@ -411,15 +411,7 @@ Partial Module crtanje_uzduznog_module
                                 If i_N = 2 Then
                                     ' The scale is brought to the local separator, as item 3 is,
                                     ' before it goes into a Double.
-                                    Dim podaci_mjerila_string As String = tv_N.Value.ToString()
-                                    pom = 0.6
-                                    If Mid(pom.ToString(), 2, 1) = "," Then
-                                        podaci_mjerila_string = podaci_mjerila_string.Replace(".", ",")
-                                    End If
-                                    If Mid(pom.ToString(), 2, 1) = "." Then
-                                        podaci_mjerila_string = podaci_mjerila_string.Replace(",", ".")
-                                    End If
-                                    podaci_mjerila_cijevi = podaci_mjerila_string
+                                    podaci_mjerila_cijevi = Module2.pretvori_separator(tv_N.Value.ToString())
                                 End If
                                 If i_N = 3 Then
                                     Dim podaci_za_rezervacije_string As String = tv_N.Value.ToString()
@@ -2057,15 +2049,7 @@ Partial Module crtanje_uzduznog_module
                                         ' The scale is brought to the local separator before the
                                         ' conversion. Its value carries over into the next
                                         ' channel if that channel's pointer has no item 2.
-                                        Dim podaci_mjerila_string As String = tv_N.Value.ToString()
-                                        pom = 0.6
-                                        If Mid(pom.ToString(), 2, 1) = "," Then
-                                            podaci_mjerila_string = podaci_mjerila_string.Replace(".", ",")
-                                        End If
-                                        If Mid(pom.ToString(), 2, 1) = "." Then
-                                            podaci_mjerila_string = podaci_mjerila_string.Replace(",", ".")
-                                        End If
-                                        podaci_mjerila_cijevi = podaci_mjerila_string
+                                        podaci_mjerila_cijevi = Module2.pretvori_separator(tv_N.Value.ToString())
                                     End If
                                     If i_N = 3 Then
                                         Dim podaci_za_rezervacije_string As String = tv_N.Value.ToString()
