@@ -300,10 +300,10 @@ Partial Module FM_Module1
         giorno = System.DateTime.Now.Day.ToString
         mese = System.DateTime.Now.Month.ToString
         anno = System.DateTime.Now.Year.ToString
-        ore = TimeOfDay.Hour.ToString
-        minuti = TimeOfDay.Minute.ToString
-        secondi = TimeOfDay.Second.ToString
-        millisecondi = TimeOfDay.Millisecond.ToString
+        ore = System.DateTime.Now.Hour.ToString
+        minuti = System.DateTime.Now.Minute.ToString
+        secondi = System.DateTime.Now.Second.ToString
+        millisecondi = System.DateTime.Now.Millisecond.ToString
 
         ' The parts are joined without padding or separators, so the length varies. Day 1 month 12
         ' and day 11 month 2 both begin "112".
