@@ -40,6 +40,7 @@ Partial Module FM_Module1
                 tr.AddNewlyCreatedDBObject(btr, True)
                 Dim arc = New Arc(centar, 0.15, KUT90, KUT270)
                 arc.SetDatabaseDefaults(db)
+                arc.Layer = IME_LEJERA
                 btr.AppendEntity(arc)
                 tr.AddNewlyCreatedDBObject(arc, True)
                 ' p1 and p6 lie 0.3 either side of the centre along KUT0/KUT180. The other points
