@@ -59,6 +59,7 @@ Partial Module FM_Module1
         g.RotateTransform(angle)
         g.TranslateTransform(-bmp.Width / 2, -bmp.Height / 2)
         g.DrawImage(bmp, New Point(0, 0))
+        g.Dispose()
         Return dest
     End Function
     '========================================================================================
@@ -98,6 +99,7 @@ Partial Module FM_Module1
                     acLyrTblRec.IsHidden = False
                     acLyrTblRec.IsLocked = False
                     acLyrTblRec.IsOff = False
+                    acTrans.Commit()
                     Return True
                 End If
             Next
