@@ -57,9 +57,9 @@ Public Class FormZbroj
 
             Dim p1 As New Point3d(minx.X, minx.Y, 0)
 
-            ' On Escape the transaction is discarded before anything is appended, so the drawing
-            ' stays unchanged.
-            If ppr.Status = PromptStatus.Cancel Then
+            ' Without a point the transaction is discarded before anything is appended, so the
+            ' drawing stays unchanged.
+            If ppr.Status <> PromptStatus.OK Then
                 tr.Dispose()
                 Exit Sub
             End If
@@ -339,11 +339,10 @@ Public Class FormZbroj
                 txt.Rotation = 0
                 txt.Height = 0.2 * scalefactor
                 txt.WidthFactor = 0.8
-                ' Each listed row needs all four cells filled. An empty cell leaves Value as
-                ' Nothing and ToString throws, so Commit is never reached and nothing from this
-                ' run is drawn. Cells(0) to Cells(3) follow the grid's column order, so reordering
+                ' An empty cell leaves Value as Nothing, and it is written as empty text.
+                ' Cells(0) to Cells(3) follow the grid's column order, so reordering
                 ' the columns changes what lands under each header.
-                txt.TextString = DataGridView1.Rows(i).Cells(0).Value.ToString()
+                txt.TextString = Convert.ToString(DataGridView1.Rows(i).Cells(0).Value)
                 btr.AppendEntity(txt)
                 tr.AddNewlyCreatedDBObject(txt, True)
 
@@ -356,7 +355,7 @@ Public Class FormZbroj
                 txt.Rotation = 0
                 txt.Height = 0.2 * scalefactor
                 txt.WidthFactor = 0.8
-                txt.TextString = DataGridView1.Rows(i).Cells(1).Value.ToString()
+                txt.TextString = Convert.ToString(DataGridView1.Rows(i).Cells(1).Value)
                 btr.AppendEntity(txt)
                 tr.AddNewlyCreatedDBObject(txt, True)
 
@@ -369,7 +368,7 @@ Public Class FormZbroj
                 txt.Rotation = 0
                 txt.Height = 0.2 * scalefactor
                 txt.WidthFactor = 0.8
-                txt.TextString = DataGridView1.Rows(i).Cells(2).Value.ToString()
+                txt.TextString = Convert.ToString(DataGridView1.Rows(i).Cells(2).Value)
                 btr.AppendEntity(txt)
                 tr.AddNewlyCreatedDBObject(txt, True)
 
@@ -382,7 +381,7 @@ Public Class FormZbroj
                 txt.Rotation = 0
                 txt.Height = 0.2 * scalefactor
                 txt.WidthFactor = 0.8
-                txt.TextString = DataGridView1.Rows(i).Cells(3).Value.ToString()
+                txt.TextString = Convert.ToString(DataGridView1.Rows(i).Cells(3).Value)
                 btr.AppendEntity(txt)
                 tr.AddNewlyCreatedDBObject(txt, True)
 
