@@ -14,8 +14,8 @@ Public Class Form_ispis_tocaka
     End Sub
 
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
-        ' Any failure is passed over silently, so a failed write leaves a partial file and the
-        ' form still closes.
+        ' Other failures are passed over silently, but a failed write is reported and the form
+        ' stays open.
         On Error Resume Next
         Dim txt_error As String = ""
 
@@ -24,7 +24,9 @@ Public Class Form_ispis_tocaka
         If SaveFileDialog1.ShowDialog() = Windows.Forms.DialogResult.OK Then
             ' Writing an empty text creates or empties the file first; the append helper writes
             ' only to a file that already exists.
+            Err.Clear()
             My.Computer.FileSystem.WriteAllText(SaveFileDialog1.FileName, txt_error, False)
+            If Err.Number <> 0 Then MsgBox(Err.Description) : Exit Sub
         Else
             Exit Sub
         End If
@@ -36,7 +38,9 @@ Public Class Form_ispis_tocaka
 
             txt_error = brisi_visak_razmaka(txt_error)
 
+            Err.Clear()
             dodaj_upis_u_datoteku(txt_error)
+            If Err.Number <> 0 Then MsgBox(Err.Description) : Exit Sub
         Next
 
         Me.Close()
@@ -77,7 +81,9 @@ Public Class Form_ispis_tocaka
         SaveFileDialog1.Filter = "CSV Files (*.csv*)|*.csv"
 
         If SaveFileDialog1.ShowDialog() = Windows.Forms.DialogResult.OK Then
+            Err.Clear()
             My.Computer.FileSystem.WriteAllText(SaveFileDialog1.FileName, txt_error, False)
+            If Err.Number <> 0 Then MsgBox(Err.Description) : Exit Sub
         Else
             Exit Sub
         End If
@@ -95,7 +101,9 @@ Public Class Form_ispis_tocaka
 
             txt_error = brisi_visak_razmaka(txt_error)
 
+            Err.Clear()
             dodaj_upis_u_datoteku(txt_error)
+            If Err.Number <> 0 Then MsgBox(Err.Description) : Exit Sub
         Next
 
         Me.Close()
@@ -164,65 +172,67 @@ Public Class Form_ispis_tocaka
             Dim INPUTLS As String
             Dim fileReader As System.IO.StreamReader
 
-            ' FileName holds only the first of the selected files, so one file is read.
-            fileReader = System.IO.File.OpenText(OpenFileDialog1.FileName)
+            ' Each of the selected files is read in turn.
+            For Each ime_datoteke As String In OpenFileDialog1.FileNames
+                fileReader = System.IO.File.OpenText(ime_datoteke)
 
-            Do While fileReader.Peek() >= 0
+                Do While fileReader.Peek() >= 0
 
-                INPUTLS = fileReader.ReadLine()
+                    INPUTLS = fileReader.ReadLine()
 
-                INPUTLS = brisi_visak_razmaka(INPUTLS)
+                    INPUTLS = brisi_visak_razmaka(INPUTLS)
 
-                ' Lines without a separator are skipped.
-                If InStr(1, INPUTLS, " ") = 0 Then Continue Do 'ako je tekst bez tog znaka, idi dalje
+                    ' Lines without a separator are skipped.
+                    If InStr(1, INPUTLS, " ") = 0 Then Continue Do 'ako je tekst bez tog znaka, idi dalje
 
-                Dim words() As String = INPUTLS.Split(" ")
+                    Dim words() As String = INPUTLS.Split(" ")
 
-                ' RADI!
-                Dim newitems As New ListViewItem
-                ' The row is added before the coordinates are read, so with a short line the row
-                ' keeps its name and, under Resume Next, just lacks the missing columns.
-                newitems = ListView1.Items.Add(words(0))
-
-
-                'korekcija ako postoje uvjeti u kojima nema nule prije decimalnih znamenki
-                If Strings.Left(words(1).ToString(), 1) = "." Then
-                    ' A leading dot gets a zero, for example ".5" becomes "0.5".
-                    words(1) = "0" & words(1)
-                    words(1) = words(1).Replace(" ", "")
-                End If
-                If Strings.Left(words(1).ToString(), 2) = "-." Then
-                    ' After a minus sign the zero goes between sign and dot, for example "-.5"
-                    ' becomes "-0.5".
-                    words(1) = Strings.Left(words(1).ToString(), 1) & "0" & Strings.Right(words(1), words(1).Length - 1)
-                    words(1) = words(1).Replace(" ", "")
-                End If
+                    ' RADI!
+                    Dim newitems As New ListViewItem
+                    ' The row is added before the coordinates are read, so with a short line the row
+                    ' keeps its name and, under Resume Next, just lacks the missing columns.
+                    newitems = ListView1.Items.Add(words(0))
 
 
-                If Strings.Left(words(2).ToString(), 1) = "." Then
-                    words(2) = "0" & words(2)
-                    words(2) = words(2).Replace(" ", "")
-                End If
-                If Strings.Left(words(2).ToString(), 2) = "-." Then
-                    words(2) = Strings.Left(words(2).ToString(), 1) & "0" & Strings.Right(words(2), words(2).Length - 1)
-                    words(2) = words(2).Replace(" ", "")
-                End If
+                    'korekcija ako postoje uvjeti u kojima nema nule prije decimalnih znamenki
+                    If Strings.Left(words(1).ToString(), 1) = "." Then
+                        ' A leading dot gets a zero, for example ".5" becomes "0.5".
+                        words(1) = "0" & words(1)
+                        words(1) = words(1).Replace(" ", "")
+                    End If
+                    If Strings.Left(words(1).ToString(), 2) = "-." Then
+                        ' After a minus sign the zero goes between sign and dot, for example "-.5"
+                        ' becomes "-0.5".
+                        words(1) = Strings.Left(words(1).ToString(), 1) & "0" & Strings.Right(words(1), words(1).Length - 1)
+                        words(1) = words(1).Replace(" ", "")
+                    End If
 
 
-                If Strings.Left(words(3).ToString(), 1) = "." Then
-                    words(3) = "0" & words(3)
-                    words(3) = words(3).Replace(" ", "")
-                End If
-                If Strings.Left(words(3).ToString(), 2) = "-." Then
-                    words(3) = Strings.Left(words(3).ToString(), 1) & "0" & Strings.Right(words(3), words(3).Length - 1)
-                    words(3) = words(3).Replace(" ", "")
-                End If
+                    If Strings.Left(words(2).ToString(), 1) = "." Then
+                        words(2) = "0" & words(2)
+                        words(2) = words(2).Replace(" ", "")
+                    End If
+                    If Strings.Left(words(2).ToString(), 2) = "-." Then
+                        words(2) = Strings.Left(words(2).ToString(), 1) & "0" & Strings.Right(words(2), words(2).Length - 1)
+                        words(2) = words(2).Replace(" ", "")
+                    End If
 
-                newitems.SubItems.Add(words(1))
-                newitems.SubItems.Add(words(2))
-                newitems.SubItems.Add(words(3))
-            Loop
-            fileReader.Close()
+
+                    If Strings.Left(words(3).ToString(), 1) = "." Then
+                        words(3) = "0" & words(3)
+                        words(3) = words(3).Replace(" ", "")
+                    End If
+                    If Strings.Left(words(3).ToString(), 2) = "-." Then
+                        words(3) = Strings.Left(words(3).ToString(), 1) & "0" & Strings.Right(words(3), words(3).Length - 1)
+                        words(3) = words(3).Replace(" ", "")
+                    End If
+
+                    newitems.SubItems.Add(words(1))
+                    newitems.SubItems.Add(words(2))
+                    newitems.SubItems.Add(words(3))
+                Loop
+                fileReader.Close()
+            Next
         End If
     End Sub
 
@@ -310,9 +320,9 @@ Public Class Form_ispis_tocaka
 
         'upisi x,y,z u list
         For index As Integer = 0 To ListView1.Items.Count - 1 Step 1
-            ' Rows with an empty X are skipped whole, so the three lists stay the same length and
-            ' aligned by index.
-            If ListView1.Items(index).SubItems(1).Text <> "" Then 'ako ima zapisa
+            ' Rows with missing coordinates or an empty X are skipped whole, so the three lists stay
+            ' the same length and aligned by index.
+            If ListView1.Items(index).SubItems.Count > 3 AndAlso ListView1.Items(index).SubItems(1).Text <> "" Then 'ako ima zapisa
                 LIST_x.Add(ListView1.Items(index).SubItems(1).Text)
                 LIST_y.Add(ListView1.Items(index).SubItems(2).Text)
                 LIST_z.Add(ListView1.Items(index).SubItems(3).Text)
