@@ -52,6 +52,7 @@ Partial Module FM_Module1
                 Dim circle As Arc = New Arc(CircleCenter, 0.1, KUT270, KUT315) ' New circle
                 circle.SetDatabaseDefaults(acCurDb) ' Set circle to datbase default
                 btr.AppendEntity(circle) ' Add circle to block
+                acTrans.AddNewlyCreatedDBObject(circle, True)
                 '*****************************************
                 '     LINIJE, UCRTU NA 6.428 - 8.692
                 '*****************************************
@@ -70,11 +71,13 @@ Partial Module FM_Module1
                 ' layer.
                 LCilLuk.Layer = IME_LEJERA
                 btr.AppendEntity(LCilLuk) ' Add line to block
+                acTrans.AddNewlyCreatedDBObject(LCilLuk, True)
 
                 Dim DCilLuk As Line = New Line(LineDeskno_P, LineLijevo_P) ' New line
                 DCilLuk.SetDatabaseDefaults(acCurDb) ' Set line to datbase default
                 DCilLuk.Layer = IME_LEJERA
                 btr.AppendEntity(DCilLuk) ' Add line to block
+                acTrans.AddNewlyCreatedDBObject(DCilLuk, True)
 
                 ' Dodaje blok zapornici u tablicu blokova
                 oid = bt(btr.Name)
@@ -278,6 +281,7 @@ Partial Module FM_Module1
                 Dim circle As Arc = New Arc(CircleCenter, 0.1, KUT270, KUT0) ' New circle
                 circle.SetDatabaseDefaults(acCurDb) ' Set circle to datbase default
                 btr.AppendEntity(circle) ' Add circle to block
+                acTrans.AddNewlyCreatedDBObject(circle, True)
                 '*****************
                 '     LINIJE, UCRTU NA 6.428 - 8.692
                 '** DESNA STRANA, VRH
@@ -295,11 +299,13 @@ Partial Module FM_Module1
                 ' layer.
                 LCilLuk.Layer = IME_LEJERA
                 btr.AppendEntity(LCilLuk) ' Add line to block
+                acTrans.AddNewlyCreatedDBObject(LCilLuk, True)
 
                 Dim DCilLuk As Line = New Line(LineDeskno_P, LineLijevo_P) ' New line
                 DCilLuk.SetDatabaseDefaults(acCurDb) ' Set line to datbase default
                 DCilLuk.Layer = IME_LEJERA
                 btr.AppendEntity(DCilLuk) ' Add line to block
+                acTrans.AddNewlyCreatedDBObject(DCilLuk, True)
 
 
                 ' Dodaje blok zapornici u tablicu blokova
