@@ -383,10 +383,9 @@ Partial Module Module2
 										Dim pPtRes As PromptPointResult = mydwg.Editor.GetPoint(pPtOpts)
 										Dim pPtTacka As Point3d = pPtRes.Value
 										' The picked point is flattened to Z 0, and only its X and
-										' Y feed the distances. Only Cancel stops here; other
-										' statuses continue with whatever Value holds.
+										' Y feed the distances. Any status but OK stops here.
 										Primljena = New Point3d(pPtTacka.X, pPtTacka.Y, 0)
-										If pPtRes.Status = PromptStatus.Cancel Then
+										If pPtRes.Status <> PromptStatus.OK Then
 											tr.Dispose()
 											Exit Sub
 										End If

@@ -368,7 +368,7 @@ KOTA_RJESENJA_NIVELETE:
                                 ' Value is read before this test but only used after it. Returning
                                 ' here disposes acTransOsi uncommitted, so nothing from this run
                                 ' is kept.
-                                If PromtPoints4.Status = PromptStatus.Cancel Then Return
+                                If PromtPoints4.Status <> PromptStatus.OK Then Return
                                 promptOpcije_osa.Message = vbLf & "Oznacite drugu tocku linije presjeka (ili pritisnite ESC za izlaz): "
 
 
@@ -386,7 +386,7 @@ KOTA_RJESENJA_NIVELETE:
 
                                 ' Same rule as for the first point: a cancel leaves the drawing
                                 ' unchanged.
-                                If PromtPoints4.Status = PromptStatus.Cancel Then Return
+                                If PromtPoints4.Status <> PromptStatus.OK Then Return
 
                                 'Projekcija osi u liniju presjeka
                                 Dim ddX As Double
@@ -416,7 +416,7 @@ KOTA_RJESENJA_NIVELETE:
 
                                 ' Cancelling the insertion point still ends the run before any
                                 ' table or section geometry is created.
-                                If PromtPoints4.Status = PromptStatus.Cancel Then Return
+                                If PromtPoints4.Status <> PromptStatus.OK Then Return
 
                                 Using acTrans As Transaction = acCurDb.TransactionManager.StartTransaction
 

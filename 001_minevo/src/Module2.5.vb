@@ -125,7 +125,7 @@ Partial Module Module2
                 Dim ptpoint As Point3d = resPoint.Value
                 ' Z is dropped so the label lies in the XY plane whatever the picked depth.
                 Dim pttmeta As Point3d = New Point3d(ptpoint.x, ptpoint.y, 0)
-                If resPoint.Status = PromptStatus.Cancel Then
+                If resPoint.Status <> PromptStatus.OK Then
                     trans.Dispose()
                     Exit Sub
                 End If
@@ -138,7 +138,7 @@ Partial Module Module2
                 resPoint = oDoc.Editor.GetPoint(optPoint)
                 Dim ptmeta_tekst As Point3d = resPoint.Value
                 Dim pttmeta_tekst As Point3d = New Point3d(ptmeta_tekst.x, ptmeta_tekst.y, 0)
-                If resPoint.Status = PromptStatus.Cancel Then
+                If resPoint.Status <> PromptStatus.OK Then
                     trans.Dispose()
                     Exit Sub
                 End If
@@ -257,7 +257,7 @@ Partial Module Module2
                                 resPoint = oDoc.Editor.GetPoint(optPoint)
                                 Dim ptmeta As Point3d = resPoint.Value
                                 Dim pttmeta As Point3d = New Point3d(ptmeta.x, ptmeta.y, 0)
-                                If resPoint.Status = PromptStatus.Cancel Then
+                                If resPoint.Status <> PromptStatus.OK Then
                                     trans.Dispose()
                                     Exit Sub
                                 End If
@@ -274,7 +274,7 @@ Partial Module Module2
                                 resPoint = oDoc.Editor.GetPoint(optPoint)
                                 Dim ptmeta_tekst As Point3d = resPoint.Value
                                 Dim pttmeta_tekst As Point3d = New Point3d(ptmeta_tekst.x, ptmeta_tekst.y, 0)
-                                If resPoint.Status = PromptStatus.Cancel Then
+                                If resPoint.Status <> PromptStatus.OK Then
                                     trans.Dispose()
                                     Exit Sub
                                 End If

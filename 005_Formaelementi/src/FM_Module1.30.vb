@@ -146,7 +146,7 @@ Partial Module FM_Module1
                             ' The first point is flattened to Z = 0. Both leader lines start from
                             ' this flattened point.
                             p1_ = New Point3d(p2_.X, p2_.Y, 0)
-                            If prez.Status = PromptStatus.Cancel Then
+                            If prez.Status <> PromptStatus.OK Then
                                 Exit Sub
                             End If
                         End If
@@ -196,7 +196,7 @@ Partial Module FM_Module1
                 Dim prez As Bricscad.EditorInput.PromptPointResult = thisDrawing.Editor.GetPoint(ppr_2)
                 Dim p2_2 As Point3d = prez.Value
                 Dim p1_2 As New Point3d(p2_.X, p2_.Y, 0)
-                If prez.Status = PromptStatus.Cancel Then
+                If prez.Status <> PromptStatus.OK Then
                     Exit Sub
                 End If
                 If Not postav_priklj = "NOVI" Then
