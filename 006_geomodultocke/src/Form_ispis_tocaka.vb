@@ -116,8 +116,9 @@ Public Class Form_ispis_tocaka
             Dim cvor_arrayCVOR(ListView1.Items.Count - 1) As String
             For index As Integer = 0 To ListView1.Items.Count - 1 Step 1
                 ' Fields are joined with "/" and split again after sorting, so a name containing
-                ' "/" would shift its coordinates into the wrong columns.
-                cvor_arrayCVOR(index) = ListView1.Items(index).SubItems(0).Text & "/" & ListView1.Items(index).SubItems(1).Text & "/" & ListView1.Items(index).SubItems(2).Text & "/" & ListView1.Items(index).SubItems(3).Text
+                ' "/" would shift its coordinates into the wrong columns. A row read from a short line
+                ' keeps just the columns it has.
+                cvor_arrayCVOR(index) = String.Join("/", ListView1.Items(index).SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(s) s.Text))
             Next
 
 
@@ -254,63 +255,66 @@ Public Class Form_ispis_tocaka
             Dim INPUTLS As String
             Dim fileReader As System.IO.StreamReader
 
-            fileReader = System.IO.File.OpenText(OpenFileDialog1.FileName)
+            ' Each of the selected files is read in turn.
+            For Each ime_datoteke As String In OpenFileDialog1.FileNames
+                fileReader = System.IO.File.OpenText(ime_datoteke)
 
-            Do While fileReader.Peek() >= 0
+                Do While fileReader.Peek() >= 0
 
-                INPUTLS = fileReader.ReadLine()
+                    INPUTLS = fileReader.ReadLine()
 
-                INPUTLS = brisi_visak_razmaka(INPUTLS)
+                    INPUTLS = brisi_visak_razmaka(INPUTLS)
 
-                ' Lines without a comma are skipped.
-                If InStr(1, INPUTLS, ",") = 0 Then Continue Do 'ako je tekst bez tog znaka, idi dalje
+                    ' Lines without a comma are skipped.
+                    If InStr(1, INPUTLS, ",") = 0 Then Continue Do 'ako je tekst bez tog znaka, idi dalje
 
-                Dim words() As String = INPUTLS.Split(",")
+                    Dim words() As String = INPUTLS.Split(",")
 
-                ' RADI!
-                Dim newitems As New ListViewItem
-                ' The row is added before the coordinates are read, so with a short line the row
-                ' keeps its name and, under Resume Next, just lacks the missing columns.
-                newitems = ListView1.Items.Add(words(0))
+                    ' RADI!
+                    Dim newitems As New ListViewItem
+                    ' The row is added before the coordinates are read, so with a short line the row
+                    ' keeps its name and, under Resume Next, just lacks the missing columns.
+                    newitems = ListView1.Items.Add(words(0))
 
-                'korekcija ako postoje uvjeti u kojima nema nule prije decimalnih znamenki
-                If Strings.Left(words(1).ToString(), 1) = "." Then
-                    ' A leading dot gets a zero, for example ".5" becomes "0.5".
-                    words(1) = "0" & words(1)
-                    words(1) = words(1).Replace(" ", "")
-                End If
-                If Strings.Left(words(1).ToString(), 2) = "-." Then
-                    ' After a minus sign the zero goes between sign and dot, for example "-.5"
-                    ' becomes "-0.5".
-                    words(1) = Strings.Left(words(1).ToString(), 1) & "0" & Strings.Right(words(1), words(1).Length - 1)
-                    words(1) = words(1).Replace(" ", "")
-                End If
-
-
-                If Strings.Left(words(2).ToString(), 1) = "." Then
-                    words(2) = "0" & words(2)
-                    words(2) = words(2).Replace(" ", "")
-                End If
-                If Strings.Left(words(2).ToString(), 2) = "-." Then
-                    words(2) = Strings.Left(words(2).ToString(), 1) & "0" & Strings.Right(words(2), words(2).Length - 1)
-                    words(2) = words(2).Replace(" ", "")
-                End If
+                    'korekcija ako postoje uvjeti u kojima nema nule prije decimalnih znamenki
+                    If Strings.Left(words(1).ToString(), 1) = "." Then
+                        ' A leading dot gets a zero, for example ".5" becomes "0.5".
+                        words(1) = "0" & words(1)
+                        words(1) = words(1).Replace(" ", "")
+                    End If
+                    If Strings.Left(words(1).ToString(), 2) = "-." Then
+                        ' After a minus sign the zero goes between sign and dot, for example "-.5"
+                        ' becomes "-0.5".
+                        words(1) = Strings.Left(words(1).ToString(), 1) & "0" & Strings.Right(words(1), words(1).Length - 1)
+                        words(1) = words(1).Replace(" ", "")
+                    End If
 
 
-                If Strings.Left(words(3).ToString(), 1) = "." Then
-                    words(3) = "0" & words(3)
-                    words(3) = words(3).Replace(" ", "")
-                End If
-                If Strings.Left(words(3).ToString(), 2) = "-." Then
-                    words(3) = Strings.Left(words(3).ToString(), 1) & "0" & Strings.Right(words(3), words(3).Length - 1)
-                    words(3) = words(3).Replace(" ", "")
-                End If
+                    If Strings.Left(words(2).ToString(), 1) = "." Then
+                        words(2) = "0" & words(2)
+                        words(2) = words(2).Replace(" ", "")
+                    End If
+                    If Strings.Left(words(2).ToString(), 2) = "-." Then
+                        words(2) = Strings.Left(words(2).ToString(), 1) & "0" & Strings.Right(words(2), words(2).Length - 1)
+                        words(2) = words(2).Replace(" ", "")
+                    End If
 
-                newitems.SubItems.Add(words(1))
-                newitems.SubItems.Add(words(2))
-                newitems.SubItems.Add(words(3))
-            Loop
-            fileReader.Close()
+
+                    If Strings.Left(words(3).ToString(), 1) = "." Then
+                        words(3) = "0" & words(3)
+                        words(3) = words(3).Replace(" ", "")
+                    End If
+                    If Strings.Left(words(3).ToString(), 2) = "-." Then
+                        words(3) = Strings.Left(words(3).ToString(), 1) & "0" & Strings.Right(words(3), words(3).Length - 1)
+                        words(3) = words(3).Replace(" ", "")
+                    End If
+
+                    newitems.SubItems.Add(words(1))
+                    newitems.SubItems.Add(words(2))
+                    newitems.SubItems.Add(words(3))
+                Loop
+                fileReader.Close()
+            Next
         End If
     End Sub
 
