@@ -139,6 +139,19 @@ Public Class ElementiTests
         Next
     End Sub
 
+    ' A cell left empty in the count is drawn as an empty text; the rest of the table is drawn.
+    <Fact>
+    Public Sub AnEmptyCellOfTheCountIsDrawnEmpty()
+        FileDialogs.WhenShown(Function(f) TypeOf f Is FormZbroj,
+            Sub(f)
+                frm_zbroj.DataGridView1.Rows(1).Cells(1).Value = Nothing
+                frm_zbroj.Button2.PerformClick()
+            End Sub)
+        Dim dump = Klik(P.Button12, "ALL", "50,0")
+        Assert.Contains("text=KOMADA", dump) : Assert.Contains("text=""T komad""", dump)
+        Assert.DoesNotContain("DN 100x80", dump.Substring(dump.IndexOf("text=KOMADA")))
+    End Sub
+
     ' Aktiviraj ESScad: the palette closes and the sewer palette's command is queued.
     <Fact>
     Public Sub OtvoriEssGoesBackToTheSewerPalette()
