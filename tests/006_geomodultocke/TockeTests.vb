@@ -80,4 +80,20 @@ Public Class TockeTests
         Assert.Contains("POINT", tocke(0)) : Assert.Contains("pos=-0.75,0.5,7", tocke(0))
         Assert.Contains("pos=1.5,2,3", tocke(1))
     End Sub
+    ' Two selected files are both read; a short line keeps its row through the sort and is not drawn.
+    <Fact>
+    Public Sub ImportsEachSelectedFileAndSkipsAShortLine()
+        File.WriteAllLines(Path.Combine(dir, "a.txt"), {"A2 1 2 3", "A1 5"})
+        File.WriteAllLines(Path.Combine(dir, "b.txt"), {"B1 7 8 9"})
+        HostProgram.Execute("ESSUPISTERENA")
+        Dim form = Application.OpenForms.OfType(Of Form_ispis_tocaka)().Last()
+        FileDialogs.AnswerNext("""" & Path.Combine(dir, "a.txt") & """ """ & Path.Combine(dir, "b.txt") & """")
+        form.Button7.PerformClick()
+        form.Button4.PerformClick()
+        Assert.Equal({"A1 5", "A2 1 2 3", "B1 7 8 9"}, form.ListView1.Items.Cast(Of ListViewItem)().Select(Function(i) String.Join(" ", i.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(s) s.Text))))
+        form.Button8.PerformClick()
+        Dim tocke = HostProgram.DumpText().Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Skip(Crtez.Length).ToArray()
+        Assert.Equal(2, tocke.Length)
+        Assert.Contains("pos=1,2,3", tocke(0)) : Assert.Contains("pos=7,8,9", tocke(1))
+    End Sub
 End Class
