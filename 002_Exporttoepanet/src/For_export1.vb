@@ -712,6 +712,7 @@ Public Class For_export1
             ' The three files are created or emptied first, because dodaj_upis_u_datoteku only
             ' appends to a file that already exists and writes nothing otherwise. The lines
             ' appended later go through File.AppendText, which writes UTF-8.
+            Err.Clear()
             My.Computer.FileSystem.WriteAllText(nazivd, prepis, False, System.Text.Encoding.Default)
 
             nazivd = nazivd2 & "_Uzorak_2.inp"
@@ -719,6 +720,8 @@ Public Class For_export1
 
             nazivd = nazivd2 & "_Uzorak_3.inp"
             My.Computer.FileSystem.WriteAllText(nazivd, prepis, False, System.Text.Encoding.Default)
+            ' A file that can't be written is reported, and the command ends.
+            If Err.Number <> 0 Then MsgBox(Err.Description) : Exit Sub
 
         Else
             Exit Sub
