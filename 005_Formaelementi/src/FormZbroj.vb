@@ -108,17 +108,17 @@ Public Class FormZbroj
 
             p6 = PolarPoint(p5, 0, 4 * scalefactor)
 
-            ' 4.71238898 is 3π/2, which points down when angles are in radians from +X, and 0
+            ' KUT270 is 3π/2, which points down when angles are in radians from +X, and 0
             ' points right. The header row is 2 units tall, with verticals at x = 0, 4, 8, 12 and
             ' 16 from the picked point.
-            p3_1 = PolarPoint(p1, 4.71238898, 2 * scalefactor)
+            p3_1 = PolarPoint(p1, KUT270, 2 * scalefactor)
             ent = New Teigha.DatabaseServices.Line(p1, p3_1)
             ent.SetDatabaseDefaults(docDB)
             ent.Visible = True
             btr.AppendEntity(ent)
             tr.AddNewlyCreatedDBObject(ent, True)
 
-            p4_1 = PolarPoint(p1_1, 4.71238898, 2 * scalefactor)
+            p4_1 = PolarPoint(p1_1, KUT270, 2 * scalefactor)
             ent = New Teigha.DatabaseServices.Line(p1_1, p4_1)
             ent.SetDatabaseDefaults(docDB)
             ent.Visible = True
@@ -128,14 +128,14 @@ Public Class FormZbroj
             Dim p5_1 As Point3d
             Dim p5_2 As Point3d
 
-            p5_1 = PolarPoint(p2, 4.71238898, 2 * scalefactor)
+            p5_1 = PolarPoint(p2, KUT270, 2 * scalefactor)
             ent = New Teigha.DatabaseServices.Line(p2, p5_1)
             ent.SetDatabaseDefaults(docDB)
             ent.Visible = True
             btr.AppendEntity(ent)
             tr.AddNewlyCreatedDBObject(ent, True)
 
-            p5_2 = PolarPoint(p3, 4.71238898, 2 * scalefactor)
+            p5_2 = PolarPoint(p3, KUT270, 2 * scalefactor)
             ent = New Teigha.DatabaseServices.Line(p3, p5_2)
             ent.SetDatabaseDefaults(docDB)
             ent.Visible = True
@@ -146,16 +146,16 @@ Public Class FormZbroj
             Dim p6_2 As Point3d
             Dim p7_1 As Point3d
 
-            p6_1 = PolarPoint(p4, 4.71238898, 2 * scalefactor)
+            p6_1 = PolarPoint(p4, KUT270, 2 * scalefactor)
             ent = New Teigha.DatabaseServices.Line(p4, p6_1)
             ent.SetDatabaseDefaults(docDB)
             ent.Visible = True
             btr.AppendEntity(ent)
             tr.AddNewlyCreatedDBObject(ent, True)
 
-            p6_2 = PolarPoint(p5, 4.71238898, 2 * scalefactor)
+            p6_2 = PolarPoint(p5, KUT270, 2 * scalefactor)
 
-            p7_1 = PolarPoint(p6, 4.71238898, 2 * scalefactor)
+            p7_1 = PolarPoint(p6, KUT270, 2 * scalefactor)
 
             ' These four segments close the header along y = -2 by joining the bottoms of the five
             ' verticals. Data rows start below this line.
@@ -191,7 +191,7 @@ Public Class FormZbroj
             ' Header labels are centred in their cells. One unit down is mid-height of the 2-unit
             ' row, and 2 units right is the middle of the first 4-unit column. The labels sit at x
             ' = 2, 6, 10 and 14.
-            p1_nap = PolarPoint(p1, 4.71238898, 1 * scalefactor)
+            p1_nap = PolarPoint(p1, KUT270, 1 * scalefactor)
             p2_nap = PolarPoint(p1_nap, 0, 2 * scalefactor)
             p3_nap = PolarPoint(p2_nap, 0, 4 * scalefactor)
             p4_nap = PolarPoint(p3_nap, 0, 4 * scalefactor)
@@ -267,13 +267,13 @@ Public Class FormZbroj
                 Dim p6_2_1 As Point3d
                 Dim p7_2_1 As Point3d
 
-                p1_2 = PolarPoint(temp_p1, 4.71238898, 1 * scalefactor)
-                p2_2 = PolarPoint(temp_p2, 4.71238898, 1 * scalefactor)
-                p3_2 = PolarPoint(temp_p3, 4.71238898, 1 * scalefactor)
-                p4_2 = PolarPoint(temp_p4, 4.71238898, 1 * scalefactor)
-                p5_2_1 = PolarPoint(temp_p5, 4.71238898, 1 * scalefactor)
-                p6_2_1 = PolarPoint(temp_p6, 4.71238898, 1 * scalefactor)
-                p7_2_1 = PolarPoint(temp_p7, 4.71238898, 1 * scalefactor)
+                p1_2 = PolarPoint(temp_p1, KUT270, 1 * scalefactor)
+                p2_2 = PolarPoint(temp_p2, KUT270, 1 * scalefactor)
+                p3_2 = PolarPoint(temp_p3, KUT270, 1 * scalefactor)
+                p4_2 = PolarPoint(temp_p4, KUT270, 1 * scalefactor)
+                p5_2_1 = PolarPoint(temp_p5, KUT270, 1 * scalefactor)
+                p6_2_1 = PolarPoint(temp_p6, KUT270, 1 * scalefactor)
+                p7_2_1 = PolarPoint(temp_p7, KUT270, 1 * scalefactor)
 
                 ' Each row draws only its verticals and its bottom edge. Its top edge is the
                 ' header line or the previous row's bottom, so no line is drawn twice. With
@@ -327,7 +327,7 @@ Public Class FormZbroj
                 tr.AddNewlyCreatedDBObject(ent, True)
 
                 'Varijable vrijednosti koje upisujemo u tablicu pri crtanju
-                Dim naziv_p As Point3d = PolarPoint(temp_p1, 4.71238898, 0.5 * scalefactor)
+                Dim naziv_p As Point3d = PolarPoint(temp_p1, KUT270, 0.5 * scalefactor)
                 Dim naziv_p_center As Point3d = PolarPoint(naziv_p, 0, 2 * scalefactor)
 
                 'Ispisuje u tablicu i naziv u tablici
