@@ -133,10 +133,10 @@ Partial Public Class Form1
             'define an array of type typedvalue
             Dim args_menu(1) As Teigha.DatabaseServices.TypedValue
             'define the different arguments from the ActiveX / LSP command
-            args_menu.SetValue(New Teigha.DatabaseServices.TypedValue(CInt(0), "Line,"), 0)
+            args_menu.SetValue(New Teigha.DatabaseServices.TypedValue(0, "Line,"), 0)
             ' Only Line entities carrying XData under ElneVo can be picked. Other entities are
             ' left out of the selection rather than rejected later.
-            args_menu.SetValue(New Teigha.DatabaseServices.TypedValue(CInt(1001), "ESScad"), 1)
+            args_menu.SetValue(New Teigha.DatabaseServices.TypedValue(1001, "ESScad"), 1)
             'define the selection with filter
             Dim selres As Bricscad.EditorInput.SelectionFilter = New Bricscad.EditorInput.SelectionFilter(args_menu)
             'define the editor
@@ -465,42 +465,42 @@ Partial Public Class Form1
                             ' S). The values read into T and U are replaced by refX and refID.
                             Dim args(30) As Teigha.DatabaseServices.TypedValue
                             'define the different arguments from the ActiveX / LSP command
-                            args.SetValue(New Teigha.DatabaseServices.TypedValue(CInt(1001), regAppName), 0)
-                            args.SetValue(New Teigha.DatabaseServices.TypedValue(CInt(1000), customerID), 1)
-                            args.SetValue(New Teigha.DatabaseServices.TypedValue(CInt(1000), cijev), 2)
-                            args.SetValue(New Teigha.DatabaseServices.TypedValue(CInt(1000), zona), 3)
+                            args.SetValue(New Teigha.DatabaseServices.TypedValue(1001, regAppName), 0)
+                            args.SetValue(New Teigha.DatabaseServices.TypedValue(1000, customerID), 1)
+                            args.SetValue(New Teigha.DatabaseServices.TypedValue(1000, cijev), 2)
+                            args.SetValue(New Teigha.DatabaseServices.TypedValue(1000, zona), 3)
                             ' Material is stored exactly as shown in the combo box, including any
                             ' "KOR" suffix. Only the labels drop it.
-                            args.SetValue(New Teigha.DatabaseServices.TypedValue(CInt(1000), materijal), 4)
-                            args.SetValue(New Teigha.DatabaseServices.TypedValue(CInt(1000), profil), 5)
-                            args.SetValue(New Teigha.DatabaseServices.TypedValue(CInt(1000), duljina), 6)
-                            args.SetValue(New Teigha.DatabaseServices.TypedValue(CInt(1000), nagib), 7)
-                            args.SetValue(New Teigha.DatabaseServices.TypedValue(CInt(1000), nagib_vrijednost), 8)
-                            args.SetValue(New Teigha.DatabaseServices.TypedValue(CInt(1000), smjer_nadvisenja), 9)
-                            args.SetValue(New Teigha.DatabaseServices.TypedValue(CInt(1000), udaljenost_od_vertikalne_koordinatne_osi_L), 10)
-                            args.SetValue(New Teigha.DatabaseServices.TypedValue(CInt(1000), udaljenost_od_koord_metode_uzduz), 11)
-                            args.SetValue(New Teigha.DatabaseServices.TypedValue(CInt(1000), udaljenost_od_koord_metode_popreko), 12)
-                            args.SetValue(New Teigha.DatabaseServices.TypedValue(CInt(1000), udaljenost_od_koordinatnog_sustava_reperne_tocke), 13)
-                            args.SetValue(New Teigha.DatabaseServices.TypedValue(CInt(1000), preko_gornji_rub_novog_tla_L), 14)
-                            args.SetValue(New Teigha.DatabaseServices.TypedValue(CInt(1000), elev_gornjeg_ruba_novog_tla_L), 15)
-                            args.SetValue(New Teigha.DatabaseServices.TypedValue(CInt(1000), preko_donji_rub_novog_tla_L), 16)
-                            args.SetValue(New Teigha.DatabaseServices.TypedValue(CInt(1000), elev_donjeg_ruba_novog_tla_L), 17)
-                            args.SetValue(New Teigha.DatabaseServices.TypedValue(CInt(1000), udaljenost_od_vertikalne_koordinatne_osi_D), 18)
-                            args.SetValue(New Teigha.DatabaseServices.TypedValue(CInt(1000), udaljenost_od_koord_metode_uzduz_D), 19)
-                            args.SetValue(New Teigha.DatabaseServices.TypedValue(CInt(1000), udaljenost_od_koord_metode_popreko_D), 20)
-                            args.SetValue(New Teigha.DatabaseServices.TypedValue(CInt(1000), udaljenost_od_koordinatnog_sustava_reperne_tocke_D), 21)
-                            args.SetValue(New Teigha.DatabaseServices.TypedValue(CInt(1000), preko_gornji_rub_novog_tla_D), 22)
-                            args.SetValue(New Teigha.DatabaseServices.TypedValue(CInt(1000), elev_gornjeg_ruba_novog_tla_D), 23)
-                            args.SetValue(New Teigha.DatabaseServices.TypedValue(CInt(1000), preko_donji_rub_novog_tla_D), 24)
-                            args.SetValue(New Teigha.DatabaseServices.TypedValue(CInt(1000), elev_donjeg_ruba_novog_tla_D), 25)
-                            args.SetValue(New Teigha.DatabaseServices.TypedValue(CInt(1000), napomena), 26)
-                            args.SetValue(New Teigha.DatabaseServices.TypedValue(CInt(1000), R), 27)
-                            args.SetValue(New Teigha.DatabaseServices.TypedValue(CInt(1000), duljina_zaokruzenje), 28)
-                            args.SetValue(New Teigha.DatabaseServices.TypedValue(CInt(1000), refX), 29)
+                            args.SetValue(New Teigha.DatabaseServices.TypedValue(1000, materijal), 4)
+                            args.SetValue(New Teigha.DatabaseServices.TypedValue(1000, profil), 5)
+                            args.SetValue(New Teigha.DatabaseServices.TypedValue(1000, duljina), 6)
+                            args.SetValue(New Teigha.DatabaseServices.TypedValue(1000, nagib), 7)
+                            args.SetValue(New Teigha.DatabaseServices.TypedValue(1000, nagib_vrijednost), 8)
+                            args.SetValue(New Teigha.DatabaseServices.TypedValue(1000, smjer_nadvisenja), 9)
+                            args.SetValue(New Teigha.DatabaseServices.TypedValue(1000, udaljenost_od_vertikalne_koordinatne_osi_L), 10)
+                            args.SetValue(New Teigha.DatabaseServices.TypedValue(1000, udaljenost_od_koord_metode_uzduz), 11)
+                            args.SetValue(New Teigha.DatabaseServices.TypedValue(1000, udaljenost_od_koord_metode_popreko), 12)
+                            args.SetValue(New Teigha.DatabaseServices.TypedValue(1000, udaljenost_od_koordinatnog_sustava_reperne_tocke), 13)
+                            args.SetValue(New Teigha.DatabaseServices.TypedValue(1000, preko_gornji_rub_novog_tla_L), 14)
+                            args.SetValue(New Teigha.DatabaseServices.TypedValue(1000, elev_gornjeg_ruba_novog_tla_L), 15)
+                            args.SetValue(New Teigha.DatabaseServices.TypedValue(1000, preko_donji_rub_novog_tla_L), 16)
+                            args.SetValue(New Teigha.DatabaseServices.TypedValue(1000, elev_donjeg_ruba_novog_tla_L), 17)
+                            args.SetValue(New Teigha.DatabaseServices.TypedValue(1000, udaljenost_od_vertikalne_koordinatne_osi_D), 18)
+                            args.SetValue(New Teigha.DatabaseServices.TypedValue(1000, udaljenost_od_koord_metode_uzduz_D), 19)
+                            args.SetValue(New Teigha.DatabaseServices.TypedValue(1000, udaljenost_od_koord_metode_popreko_D), 20)
+                            args.SetValue(New Teigha.DatabaseServices.TypedValue(1000, udaljenost_od_koordinatnog_sustava_reperne_tocke_D), 21)
+                            args.SetValue(New Teigha.DatabaseServices.TypedValue(1000, preko_gornji_rub_novog_tla_D), 22)
+                            args.SetValue(New Teigha.DatabaseServices.TypedValue(1000, elev_gornjeg_ruba_novog_tla_D), 23)
+                            args.SetValue(New Teigha.DatabaseServices.TypedValue(1000, preko_donji_rub_novog_tla_D), 24)
+                            args.SetValue(New Teigha.DatabaseServices.TypedValue(1000, elev_donjeg_ruba_novog_tla_D), 25)
+                            args.SetValue(New Teigha.DatabaseServices.TypedValue(1000, napomena), 26)
+                            args.SetValue(New Teigha.DatabaseServices.TypedValue(1000, R), 27)
+                            args.SetValue(New Teigha.DatabaseServices.TypedValue(1000, duljina_zaokruzenje), 28)
+                            args.SetValue(New Teigha.DatabaseServices.TypedValue(1000, refX), 29)
                             ' The refID in slot 30 and refX in slot 29 are also passed to the
                             ' longitudinal-section update below, so the stored values and the
                             ' section stay in step.
-                            args.SetValue(New Teigha.DatabaseServices.TypedValue(CInt(1000), refID), 30)
+                            args.SetValue(New Teigha.DatabaseServices.TypedValue(1000, refID), 30)
 
                             'Gets all the typedvalues (arguments) from the args into the resultbuffer as a single object
                             Dim argsBuffer As New Teigha.DatabaseServices.ResultBuffer(args)
@@ -527,10 +527,10 @@ Partial Public Class Form1
 
                             Dim args1(1) As Teigha.DatabaseServices.TypedValue
                             'define the different arguments from the ActiveX / LSP command
-                            args1.SetValue(New Teigha.DatabaseServices.TypedValue(CInt(1001), customerID), 0)
+                            args1.SetValue(New Teigha.DatabaseServices.TypedValue(1001, customerID), 0)
                             ' This one-value group holds nothing but the id. The full field list
                             ' stays under ElneVo.
-                            args1.SetValue(New Teigha.DatabaseServices.TypedValue(CInt(1000), customerID), 1)
+                            args1.SetValue(New Teigha.DatabaseServices.TypedValue(1000, customerID), 1)
 
                             'Gets all the typedvalues (arguments) from the args into the resultbuffer as a single object
                             Dim argsBuffer1 As New Teigha.DatabaseServices.ResultBuffer(args1)
@@ -592,11 +592,11 @@ Partial Public Class Form1
             Dim args_menu(5) As Teigha.DatabaseServices.TypedValue
             'define the different arguments from the ActiveX / LSP command
             args_menu.SetValue(New Teigha.DatabaseServices.TypedValue(CInt(-4), "<or"), 0)
-            args_menu.SetValue(New Teigha.DatabaseServices.TypedValue(CInt(0), "Line,"), 1)
-            args_menu.SetValue(New Teigha.DatabaseServices.TypedValue(CInt(0), "Text,"), 2)
+            args_menu.SetValue(New Teigha.DatabaseServices.TypedValue(0, "Line,"), 1)
+            args_menu.SetValue(New Teigha.DatabaseServices.TypedValue(0, "Text,"), 2)
             args_menu.SetValue(New Teigha.DatabaseServices.TypedValue(CInt(-4), "or>"), 3)
-            args_menu.SetValue(New Teigha.DatabaseServices.TypedValue(CInt(1001), "ESScad"), 4)
-            args_menu.SetValue(New Teigha.DatabaseServices.TypedValue(CInt(8), Module1.LEJER_GL_OBJEKTA & "_T_CIJEVI"), 5)
+            args_menu.SetValue(New Teigha.DatabaseServices.TypedValue(1001, "ESScad"), 4)
+            args_menu.SetValue(New Teigha.DatabaseServices.TypedValue(8, Module1.LEJER_GL_OBJEKTA & "_T_CIJEVI"), 5)
             'define the selection with filter
             Dim selres As Bricscad.EditorInput.SelectionFilter = New Bricscad.EditorInput.SelectionFilter(args_menu)
             'define the editor

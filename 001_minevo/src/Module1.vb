@@ -326,7 +326,7 @@ Partial Module Module1
 
         ' start bar
         ' kad se fla pokrece
-        Bricscad.ApplicationServices.Application.SetSystemVariable("STARTUP", CInt(0))
+        Bricscad.ApplicationServices.Application.SetSystemVariable("STARTUP", 0)
 
     End Sub
 

@@ -102,8 +102,8 @@ Public Class For_export1
         ' The operator pair wraps the two entity types, so both lines and block inserts pass the
         ' filter.
         AcTypRec(1) = New TypedValue(CInt(DxfCode.Operator), "<or")
-        AcTypRec(2) = New TypedValue(CInt(0), "Line,")
-        AcTypRec(3) = New TypedValue(CInt(0), "INSERT")
+        AcTypRec(2) = New TypedValue(0, "Line,")
+        AcTypRec(3) = New TypedValue(0, "INSERT")
         AcTypRec(4) = New TypedValue(CInt(DxfCode.Operator), "or>")
 
         Dim acSelFtrPrev As New SelectionFilter(AcTypRec)
