@@ -66,8 +66,7 @@ Partial Module FM_Module1
     Function PolarPoint(pPt As Point3d, dAng As Double, dDist As Double)
         ' From (0, 0, 0) at KUT0 with a distance of 0.30 the result is (0.30, 0, 0). Z is always
         ' carried over unchanged.
-        Dim pt3line = New Point3d(pPt.X + dDist * Math.Cos(dAng), pPt.Y + dDist * Math.Sin(dAng), pPt.Z)
-        Return pt3line
+        Return New Point3d(pPt.X + dDist * Math.Cos(dAng), pPt.Y + dDist * Math.Sin(dAng), pPt.Z)
     End Function
 
     ''' <summary>
