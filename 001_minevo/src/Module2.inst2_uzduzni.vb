@@ -554,22 +554,22 @@ Partial Module Module2
 
 														Dim tacka_podatak As Point3d
 														tacka_podatak = New Point3d(xtacka, ytacka, 0)
-														Dim vrssrr1 As String = "ID"
-														Dim ffff1 As String = "0"
+														Dim oznaka_promjera As String = "ID"
+														Dim debljina_stjenke As String = "0"
 														' Only "ID" and "OD" in field 30 change the result.
 														' Any other value leaves offset_y and offset_y2
 														' equal.
 														If pjetermo_1 = "ID" Then
-															vrssrr1 = "ID"
+															oznaka_promjera = "ID"
 														End If
 														If pjetermo_1 = "OD" Then
-															vrssrr1 = "OD"
+															oznaka_promjera = "OD"
 														End If
 
 														If pjetermo_1 = "ID" Or pjetermo_1 = "OD" Then
-															ffff1 = peTyp_1
+															debljina_stjenke = peTyp_1
 														Else
-															ffff1 = "0"
+															debljina_stjenke = "0"
 														End If
 														' Field 5 is halved and multiplied by 0.001 to give
 														' a radius in drawing units, so 300 gives 0.15. With
@@ -579,23 +579,23 @@ Partial Module Module2
 														' field 30 sets the wall to 0, so both circles
 														' coincide.
 														Dim offset_y As Double = prikljucak1_1 * 0.001 * 0.5
-														Dim offset_y2 As Double = prikljucak1_1 * 0.001 * 0.5 + ffff1 * 0.001
+														Dim offset_y2 As Double = prikljucak1_1 * 0.001 * 0.5 + debljina_stjenke * 0.001
 
-														If pjetermo_1 = "ID" Then offset_y = prikljucak1_1 * 0.001 * 0.5 : offset_y2 = prikljucak1_1 * 0.001 * 0.5 + ffff1 * 0.001
-														If pjetermo_1 = "OD" Then offset_y = prikljucak1_1 * 0.001 * 0.5 - ffff1 * 0.001 : offset_y2 = prikljucak1_1 * 0.001 * 0.5
+														If pjetermo_1 = "ID" Then offset_y = prikljucak1_1 * 0.001 * 0.5 : offset_y2 = prikljucak1_1 * 0.001 * 0.5 + debljina_stjenke * 0.001
+														If pjetermo_1 = "OD" Then offset_y = prikljucak1_1 * 0.001 * 0.5 - debljina_stjenke * 0.001 : offset_y2 = prikljucak1_1 * 0.001 * 0.5
 
-														Dim pppppp1 As Double
-														Dim pppppp2 As Double
+														Dim x_presjeka As Double
+														Dim y_presjeka As Double
 														start_tacka = bbr.Position
-														pppppp1 = start_tacka.X + 2 + ((pppOK1 + pokareje_oib1)) / CDbl(scale4)
+														x_presjeka = start_tacka.X + 2 + ((pppOK1 + pokareje_oib1)) / CDbl(scale4)
 														start_tacka = bbr.Position
 														' The centre is raised by offset_y, the inner radius
 														' in both cases, so the inner circle touches the
 														' interpolated level at its bottom.
-														pppppp2 = start_tacka.Y + ((tacka2_final) - CDbl(scale1)) + offset_y
+														y_presjeka = start_tacka.Y + ((tacka2_final) - CDbl(scale1)) + offset_y
 
 
-														Dim tacka_2_podatak As New Point3d(pppppp1, pppppp2, 0)
+														Dim tacka_2_podatak As New Point3d(x_presjeka, y_presjeka, 0)
 														Dim acVec3d As Vector3d = mdb.Ucsxdir
 														Dim avec3s As Vector3d = mdb.Ucsydir
 														Dim normal_vector As Vector3d
@@ -640,48 +640,48 @@ Partial Module Module2
 														btr.AppendEntity(line1Offset)
 														tr.AddNewlyCreatedDBObject(line1Offset, True)
 
-														Dim dbptlrrr1 As New DBText
-														dbptlrrr1.SetDatabaseDefaults(mdb)
-														dbptlrrr1.VerticalMode = TextVerticalMode.TextVerticalMid
-														dbptlrrr1.HorizontalMode = TextHorizontalMode.TextLeft
+														Dim tekst_dimenzije As New DBText
+														tekst_dimenzije.SetDatabaseDefaults(mdb)
+														tekst_dimenzije.VerticalMode = TextVerticalMode.TextVerticalMid
+														tekst_dimenzije.HorizontalMode = TextHorizontalMode.TextLeft
 														' The size label sits 0.3 above the data point on
 														' this profile, vertically centred on its alignment
 														' point.
-														dbptlrrr1.AlignmentPoint = New Point3d(tacka_podatak.X, tacka_podatak.Y + 0.3, 0)
+														tekst_dimenzije.AlignmentPoint = New Point3d(tacka_podatak.X, tacka_podatak.Y + 0.3, 0)
 
 														'kut sijecenja
-														dbptlrrr1.Rotation = kut90
-														dbptlrrr1.Height = 0.2
-														dbptlrrr1.WidthFactor = 0.8
-														dbptlrrr1.TextString = "DN" & prikljucak1_1
+														tekst_dimenzije.Rotation = kut90
+														tekst_dimenzije.Height = 0.2
+														tekst_dimenzije.WidthFactor = 0.8
+														tekst_dimenzije.TextString = "DN" & prikljucak1_1
 														' The palette row whose first column equals the
 														' trimmed layer name supplies a prefix for the size
 														' label. When several rows match, the last one wins.
 														For i2 As Integer = 0 To mypalleteWD.ListView1.Items.Count - 1
 															If pppL2 = mypalleteWD.ListView1.Items.Item(i2).SubItems.Item(0).Text Then
-																dbptlrrr1.TextString = mypalleteWD.ListView1.Items.Item(i2).SubItems.Item(1).Text & " DN" & prikljucak1_1
+																tekst_dimenzije.TextString = mypalleteWD.ListView1.Items.Item(i2).SubItems.Item(1).Text & " DN" & prikljucak1_1
 															End If
 														Next
-														dbptlrrr1.Layer = line2.Layer
-														btr.AppendEntity(dbptlrrr1)
-														tr.AddNewlyCreatedDBObject(dbptlrrr1, True)
-														Dim dddddrrrr1 As String = "0"
-														Dim dddddrrrr3 As String = "0"
-														Dim dddss1_ss As Double = pppOK1 + pokareje_oib1
+														tekst_dimenzije.Layer = line2.Layer
+														btr.AppendEntity(tekst_dimenzije)
+														tr.AddNewlyCreatedDBObject(tekst_dimenzije, True)
+														Dim stacionaza_km As String = "0"
+														Dim stacionaza_m As String = "0"
+														Dim stacionaza_presjeka As Double = pppOK1 + pokareje_oib1
 														' The chainage is split into thousands and
 														' remainder. Example: 1234.567 gives "1+234.57", and
 														' 87.5 gives "0+087.50".
-														If CLng(Math.Truncate(dddss1_ss)) \ 1000 = 0 Then
-															dddddrrrr1 = "0"
+														If CLng(Math.Truncate(stacionaza_presjeka)) \ 1000 = 0 Then
+															stacionaza_km = "0"
 
-															dddddrrrr3 = Math.Round(dddss1_ss Mod 1000, 2)
-															dddddrrrr3 = Format(dddss1_ss Mod 1000, "000.00")
+															stacionaza_m = Math.Round(stacionaza_presjeka Mod 1000, 2)
+															stacionaza_m = Format(stacionaza_presjeka Mod 1000, "000.00")
 														Else
-															dddddrrrr1 = CLng(Math.Truncate(dddss1_ss)) \ 1000
-															dddddrrrr3 = Math.Round(dddss1_ss Mod 1000, 2)
-															dddddrrrr3 = Format(dddss1_ss Mod 1000, "000.00")
+															stacionaza_km = CLng(Math.Truncate(stacionaza_presjeka)) \ 1000
+															stacionaza_m = Math.Round(stacionaza_presjeka Mod 1000, 2)
+															stacionaza_m = Format(stacionaza_presjeka Mod 1000, "000.00")
 														End If
-														Dim rracunn As String = dddddrrrr1 & "+" & dddddrrrr3
+														Dim stacionaza_tekst As String = stacionaza_km & "+" & stacionaza_m
 
 
 														Dim text_pozicija As New DBText
@@ -700,7 +700,7 @@ Partial Module Module2
 														text_pozicija.Rotation = kut90
 														text_pozicija.Height = 0.15
 														text_pozicija.WidthFactor = 0.8
-														text_pozicija.TextString = rracunn
+														text_pozicija.TextString = stacionaza_tekst
 														text_pozicija.Layer = line2.Layer
 														btr.AppendEntity(text_pozicija)
 														tr.AddNewlyCreatedDBObject(text_pozicija, True)
@@ -790,35 +790,35 @@ Partial Module Module2
 
 														Dim tacka_podatak As Point3d
 														tacka_podatak = New Point3d(xtacka, ytacka, 0)
-														Dim vrssrr1 As String = "ID"
-														Dim ffff1 As String = "0"
+														Dim oznaka_promjera As String = "ID"
+														Dim debljina_stjenke As String = "0"
 														If pjetermo = "ID" Then
-															vrssrr1 = "ID"
+															oznaka_promjera = "ID"
 														End If
 														If pjetermo = "OD" Then
-															vrssrr1 = "OD"
+															oznaka_promjera = "OD"
 														End If
 
 														If pjetermo = "ID" Or pjetermo = "OD" Then
-															ffff1 = peTyp
+															debljina_stjenke = peTyp
 														Else
-															ffff1 = "0"
+															debljina_stjenke = "0"
 														End If
 														Dim offset_y As Double = prikljucak1 * 0.001 * 0.5
-														Dim offset_y2 As Double = prikljucak1 * 0.001 * 0.5 + ffff1 * 0.001
+														Dim offset_y2 As Double = prikljucak1 * 0.001 * 0.5 + debljina_stjenke * 0.001
 
-														If pjetermo = "ID" Then offset_y = prikljucak1 * 0.001 * 0.5 : offset_y2 = prikljucak1 * 0.001 * 0.5 + ffff1 * 0.001
-														If pjetermo = "OD" Then offset_y = prikljucak1 * 0.001 * 0.5 - ffff1 * 0.001 : offset_y2 = prikljucak1 * 0.001 * 0.5
+														If pjetermo = "ID" Then offset_y = prikljucak1 * 0.001 * 0.5 : offset_y2 = prikljucak1 * 0.001 * 0.5 + debljina_stjenke * 0.001
+														If pjetermo = "OD" Then offset_y = prikljucak1 * 0.001 * 0.5 - debljina_stjenke * 0.001 : offset_y2 = prikljucak1 * 0.001 * 0.5
 
-														Dim pppppp1 As Double
-														Dim pppppp2 As Double
+														Dim x_presjeka As Double
+														Dim y_presjeka As Double
 														start_tacka = bbr.Position
-														pppppp1 = start_tacka.X + 2 + ((pppOK3 + pokareje_oib3)) / CDbl(scale4)
+														x_presjeka = start_tacka.X + 2 + ((pppOK3 + pokareje_oib3)) / CDbl(scale4)
 														start_tacka = bbr.Position
-														pppppp2 = start_tacka.Y + ((tacka2_final) - CDbl(scale1)) + offset_y
+														y_presjeka = start_tacka.Y + ((tacka2_final) - CDbl(scale1)) + offset_y
 
 
-														Dim tacka_2_podatak As New Point3d(pppppp1, pppppp2, 0)
+														Dim tacka_2_podatak As New Point3d(x_presjeka, y_presjeka, 0)
 														Dim acVec3d As Vector3d = mdb.Ucsxdir
 														Dim avec3s As Vector3d = mdb.Ucsydir
 														Dim normal_vector As Vector3d
@@ -850,39 +850,39 @@ Partial Module Module2
 														btr.AppendEntity(line1Offset)
 														tr.AddNewlyCreatedDBObject(line1Offset, True)
 
-														Dim dbptlrrr1 As New DBText
-														dbptlrrr1.SetDatabaseDefaults(mdb)
-														dbptlrrr1.VerticalMode = TextVerticalMode.TextVerticalMid
-														dbptlrrr1.HorizontalMode = TextHorizontalMode.TextLeft
-														dbptlrrr1.AlignmentPoint = New Point3d(tacka_podatak.X, tacka_podatak.Y + 0.3, 0)
+														Dim tekst_dimenzije As New DBText
+														tekst_dimenzije.SetDatabaseDefaults(mdb)
+														tekst_dimenzije.VerticalMode = TextVerticalMode.TextVerticalMid
+														tekst_dimenzije.HorizontalMode = TextHorizontalMode.TextLeft
+														tekst_dimenzije.AlignmentPoint = New Point3d(tacka_podatak.X, tacka_podatak.Y + 0.3, 0)
 
 														'kut sijecenja
-														dbptlrrr1.Rotation = kut90
-														dbptlrrr1.Height = 0.2
-														dbptlrrr1.WidthFactor = 0.8
-														dbptlrrr1.TextString = "DN" & prikljucak1
+														tekst_dimenzije.Rotation = kut90
+														tekst_dimenzije.Height = 0.2
+														tekst_dimenzije.WidthFactor = 0.8
+														tekst_dimenzije.TextString = "DN" & prikljucak1
 														For i2 As Integer = 0 To mypalleteWD.ListView1.Items.Count - 1
 															If pppL1 = mypalleteWD.ListView1.Items.Item(i2).SubItems.Item(0).Text Then
-																dbptlrrr1.TextString = mypalleteWD.ListView1.Items.Item(i2).SubItems.Item(1).Text & " DN" & prikljucak1
+																tekst_dimenzije.TextString = mypalleteWD.ListView1.Items.Item(i2).SubItems.Item(1).Text & " DN" & prikljucak1
 															End If
 														Next
-														dbptlrrr1.Layer = line1.Layer
-														btr.AppendEntity(dbptlrrr1)
-														tr.AddNewlyCreatedDBObject(dbptlrrr1, True)
-														Dim dddddrrrr1 As String = "0"
-														Dim dddddrrrr3 As String = "0"
-														Dim dddss1_ss As Double = pppOK3 + pokareje_oib3
-														If CLng(Math.Truncate(dddss1_ss)) \ 1000 = 0 Then
-															dddddrrrr1 = "0"
+														tekst_dimenzije.Layer = line1.Layer
+														btr.AppendEntity(tekst_dimenzije)
+														tr.AddNewlyCreatedDBObject(tekst_dimenzije, True)
+														Dim stacionaza_km As String = "0"
+														Dim stacionaza_m As String = "0"
+														Dim stacionaza_presjeka As Double = pppOK3 + pokareje_oib3
+														If CLng(Math.Truncate(stacionaza_presjeka)) \ 1000 = 0 Then
+															stacionaza_km = "0"
 
-															dddddrrrr3 = Math.Round(dddss1_ss Mod 1000, 2)
-															dddddrrrr3 = Format(dddss1_ss Mod 1000, "000.00")
+															stacionaza_m = Math.Round(stacionaza_presjeka Mod 1000, 2)
+															stacionaza_m = Format(stacionaza_presjeka Mod 1000, "000.00")
 														Else
-															dddddrrrr1 = CLng(Math.Truncate(dddss1_ss)) \ 1000
-															dddddrrrr3 = Math.Round(dddss1_ss Mod 1000, 2)
-															dddddrrrr3 = Format(dddss1_ss Mod 1000, "000.00")
+															stacionaza_km = CLng(Math.Truncate(stacionaza_presjeka)) \ 1000
+															stacionaza_m = Math.Round(stacionaza_presjeka Mod 1000, 2)
+															stacionaza_m = Format(stacionaza_presjeka Mod 1000, "000.00")
 														End If
-														Dim rracunn As String = dddddrrrr1 & "+" & dddddrrrr3
+														Dim stacionaza_tekst As String = stacionaza_km & "+" & stacionaza_m
 
 														Dim text_pozicija As New DBText
 														text_pozicija.SetDatabaseDefaults(mdb)
@@ -897,7 +897,7 @@ Partial Module Module2
 														text_pozicija.Rotation = kut90
 														text_pozicija.Height = 0.15
 														text_pozicija.WidthFactor = 0.8
-														text_pozicija.TextString = rracunn
+														text_pozicija.TextString = stacionaza_tekst
 														text_pozicija.Layer = line1.Layer
 														btr.AppendEntity(text_pozicija)
 														tr.AddNewlyCreatedDBObject(text_pozicija, True)
