@@ -328,10 +328,10 @@ Public Class For_export1
                         ' the same node, and only the first one found is kept.
                         If id_p_c_z = "REVIZIJSKO OKNO" Then
                             Dim postojeci_cvor As Integer = 0
-                            For iii = 0 To l.Count - 1
-                                If acBr.Position.Y < cvorovi_y(iii) + 0.15 And acBr.Position.Y > cvorovi_y(iii) - 0.15 Then
+                            For indeks_cvora = 0 To l.Count - 1
+                                If acBr.Position.Y < cvorovi_y(indeks_cvora) + 0.15 And acBr.Position.Y > cvorovi_y(indeks_cvora) - 0.15 Then
 
-                                    If acBr.Position.X < cvorovi_x(iii) + 0.15 And acBr.Position.X > cvorovi_x(iii) - 0.15 Then
+                                    If acBr.Position.X < cvorovi_x(indeks_cvora) + 0.15 And acBr.Position.X > cvorovi_x(indeks_cvora) - 0.15 Then
 
                                         postojeci_cvor = 1
 
@@ -578,25 +578,25 @@ Public Class For_export1
                                 ' The loop does not stop at the first match. Matches at both ends
                                 ' are counted together. If more than one node lies within the
                                 ' tolerance of an end, the last one's name is used.
-                                For iii = 0 To l.Count - 1
-                                    If acBr.StartPoint.Y < cvorovi_y(iii) + 0.15 And acBr.StartPoint.Y > cvorovi_y(iii) - 0.15 Then
-                                        If acBr.StartPoint.X < cvorovi_x(iii) + 0.15 And acBr.StartPoint.X > cvorovi_x(iii) - 0.15 Then
+                                For indeks_cvora = 0 To l.Count - 1
+                                    If acBr.StartPoint.Y < cvorovi_y(indeks_cvora) + 0.15 And acBr.StartPoint.Y > cvorovi_y(indeks_cvora) - 0.15 Then
+                                        If acBr.StartPoint.X < cvorovi_x(indeks_cvora) + 0.15 And acBr.StartPoint.X > cvorovi_x(indeks_cvora) - 0.15 Then
 
-                                            imeC = l(iii)
+                                            imeC = l(indeks_cvora)
                                             ' The node is marked as connected as soon as an end
                                             ' matches, even if the pipe is later rejected for not
                                             ' having exactly two matches.
-                                            id_c(iii) = 1
+                                            id_c(indeks_cvora) = 1
                                             brojAC += 1
                                         End If
                                     End If
 
 
-                                    If acBr.EndPoint.Y < cvorovi_y(iii) + 0.15 And acBr.EndPoint.Y > cvorovi_y(iii) - 0.15 Then
-                                        If acBr.EndPoint.X < cvorovi_x(iii) + 0.15 And acBr.EndPoint.X > cvorovi_x(iii) - 0.15 Then
+                                    If acBr.EndPoint.Y < cvorovi_y(indeks_cvora) + 0.15 And acBr.EndPoint.Y > cvorovi_y(indeks_cvora) - 0.15 Then
+                                        If acBr.EndPoint.X < cvorovi_x(indeks_cvora) + 0.15 And acBr.EndPoint.X > cvorovi_x(indeks_cvora) - 0.15 Then
 
-                                            imeK = l(iii)
-                                            id_c(iii) = 1
+                                            imeK = l(indeks_cvora)
+                                            id_c(indeks_cvora) = 1
                                             brojAC += 1
                                         End If
                                     End If
@@ -618,24 +618,24 @@ Public Class For_export1
                                     imena_c_pripadajuci.Add(imeC)
                                     imena_c.Add(imeK)
 
-                                    Dim xr, yr, dkr, dkr1 As Double
+                                    Dim xr, yr, duljina_cijevi, duljina_cijevi_zaokruzena As Double
 
                                     ' Length is the planar distance between the line ends,
                                     ' ignoring Z, rounded to 2 decimals. For example, (0,0) to
                                     ' (3,4) gives 5.
                                     xr = (acBr.StartPoint.X - acBr.EndPoint.X) ^ 2
                                     yr = (acBr.StartPoint.Y - acBr.EndPoint.Y) ^ 2
-                                    dkr = Math.Sqrt(xr + yr)
-                                    dkr1 = Math.Round(dkr, 2)
+                                    duljina_cijevi = Math.Sqrt(xr + yr)
+                                    duljina_cijevi_zaokruzena = Math.Round(duljina_cijevi, 2)
 
-                                    duljina_cijevi_epanet.Add(dkr1)
+                                    duljina_cijevi_epanet.Add(duljina_cijevi_zaokruzena)
 
-                                    Dim dd1 As Double
+                                    Dim promjer As Double
                                     ' For pipes, item 5 of the xdata is the diameter. It is parsed
                                     ' and turned back into text in the current culture, and the
                                     ' separator is normalised when the line is written.
-                                    dd1 = CDbl(id_p_c_n)
-                                    promjer_cijevi.Add(CStr(dd1))
+                                    promjer = CDbl(id_p_c_n)
+                                    promjer_cijevi.Add(CStr(promjer))
 
                                 End If
                             End If
@@ -728,36 +728,36 @@ Public Class For_export1
         End If
 
 
-        Dim wd, nazivd1 As String
+        Dim naziv_bez_nastavka, nazivd1 As String
 
         ' This repeats the base-name stripping above. Both must produce the same names, or the
         ' appends will target files that were never created.
-        wd = SaveFileDialog1.FileName
+        naziv_bez_nastavka = SaveFileDialog1.FileName
 
 
-        If Strings.Right(wd, 4) = ".inp" Then
-            wd = Strings.Left(wd, wd.Length - 4)
+        If Strings.Right(naziv_bez_nastavka, 4) = ".inp" Then
+            naziv_bez_nastavka = Strings.Left(naziv_bez_nastavka, naziv_bez_nastavka.Length - 4)
         End If
-        If Strings.Right(wd, 4) = ".INP" Then
-            wd = Strings.Left(wd, wd.Length - 4)
+        If Strings.Right(naziv_bez_nastavka, 4) = ".INP" Then
+            naziv_bez_nastavka = Strings.Left(naziv_bez_nastavka, naziv_bez_nastavka.Length - 4)
         End If
 
-        nazivd1 = wd
+        nazivd1 = naziv_bez_nastavka
 
         ' The three files are identical except for the title number and the pattern index given to
         ' every junction: file 1 uses pattern 1, file 2 pattern 2, file 3 pattern 3.
         For q = 0 To 2
 
             If q = 0 Then
-                nazivd1 = wd & "_Uzorak_1.inp"
+                nazivd1 = naziv_bez_nastavka & "_Uzorak_1.inp"
             End If
 
             If q = 1 Then
-                nazivd1 = wd & "_Uzorak_2.inp"
+                nazivd1 = naziv_bez_nastavka & "_Uzorak_2.inp"
             End If
 
             If q = 2 Then
-                nazivd1 = wd & "_Uzorak_3.inp"
+                nazivd1 = naziv_bez_nastavka & "_Uzorak_3.inp"
             End If
 
 
@@ -781,11 +781,11 @@ Public Class For_export1
             End If
 
 
-            Dim kj As Integer
-            kj = q + 1
+            Dim redni_broj_uzorka As Integer
+            redni_broj_uzorka = q + 1
 
             dodaj_upis_u_datoteku("[TITLE]", nazivd1)
-            dodaj_upis_u_datoteku("EPANET - UZORAK " + kj.ToString, nazivd1)
+            dodaj_upis_u_datoteku("EPANET - UZORAK " + redni_broj_uzorka.ToString, nazivd1)
             dodaj_upis_u_datoteku("", nazivd1)
             dodaj_upis_u_datoteku("[JUNCTIONS]", nazivd1)
 
