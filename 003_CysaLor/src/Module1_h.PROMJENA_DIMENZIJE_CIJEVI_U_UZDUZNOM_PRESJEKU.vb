@@ -14,7 +14,7 @@ Partial Module Module1_h
     Public Function PROMJENA_DIMENZIJE_CIJEVI_U_UZDUZNOM_PRESJEKU(ByVal OIB_C As String, ByVal LEJER_C As String, ByVal DN_CIJEVI As String, ByVal DN_ID As String, ByVal DEB_ST As String)
         ' These defaults apply only until the first record is read. The variables are shared by
         ' all entities in both passes.
-        Dim PIPICA As String = "0"
+        Dim OIB_IZ_XDATE As String = "0"
         Dim GRANA As String = "0"
         Dim VRIJEDNOST As String = "0"
         Dim FUNKC As String = "0"
@@ -62,7 +62,7 @@ Partial Module Module1_h
                             ' flag, wall thickness and status. A shorter record leaves the missing
                             ' fields holding the previous entity's values.
                             For Each tv As TypedValue In rb
-                                If i = 1 Then PIPICA = tv.Value.ToString()
+                                If i = 1 Then OIB_IZ_XDATE = tv.Value.ToString()
                                 If i = 2 Then GRANA = tv.Value.ToString()
                                 If i = 3 Then VRIJEDNOST = tv.Value.ToString()
                                 If i = 4 Then IDOD = tv.Value.ToString()
@@ -77,11 +77,11 @@ Partial Module Module1_h
                             ' them, e.g. "12.5" becomes "12,5".
                             Dim TEST As Double
                             TEST = 0.6
-                            If Mid(TEST.ToString, 2, 1) = "." Then PIPICA = PIPICA.Replace(",", ".") : GRANA = GRANA.Replace(",", ".") : VRIJEDNOST = VRIJEDNOST.Replace(",", ".") : IDOD = IDOD.Replace(",", ".") : DEB = DEB.Replace(",", ".") : STATUS = STATUS.Replace(",", ".")
-                            If Mid(TEST.ToString, 2, 1) = "," Then PIPICA = PIPICA.Replace(".", ",") : GRANA = GRANA.Replace(".", ",") : VRIJEDNOST = VRIJEDNOST.Replace(".", ",") : IDOD = IDOD.Replace(".", ",") : DEB = DEB.Replace(".", ",") : STATUS = STATUS.Replace(".", ",")
+                            If Mid(TEST.ToString, 2, 1) = "." Then OIB_IZ_XDATE = OIB_IZ_XDATE.Replace(",", ".") : GRANA = GRANA.Replace(",", ".") : VRIJEDNOST = VRIJEDNOST.Replace(",", ".") : IDOD = IDOD.Replace(",", ".") : DEB = DEB.Replace(",", ".") : STATUS = STATUS.Replace(",", ".")
+                            If Mid(TEST.ToString, 2, 1) = "," Then OIB_IZ_XDATE = OIB_IZ_XDATE.Replace(".", ",") : GRANA = GRANA.Replace(".", ",") : VRIJEDNOST = VRIJEDNOST.Replace(".", ",") : IDOD = IDOD.Replace(".", ",") : DEB = DEB.Replace(".", ",") : STATUS = STATUS.Replace(".", ",")
 
                             'GLC
-                            If PIPICA = OIB_C And GRANA = "GLC" Then
+                            If OIB_IZ_XDATE = OIB_C And GRANA = "GLC" Then
                                 ' An unknown or missing flag is treated as ID with zero wall
                                 ' thickness.
                                 If IDOD = "ID" Or IDOD = "OD" Then Else IDOD = "ID" : DEB = "0"
@@ -89,134 +89,134 @@ Partial Module Module1_h
                                 ' converted as the caller passed them. If DN_ID is neither ID nor
                                 ' OD, DN_C keeps the raw size.
                                 Dim DN_C As Double = DN_CIJEVI
-                                Dim TOCKA_C As Double = VRIJEDNOST
+                                Dim STARI_DN_C As Double = VRIJEDNOST
 
-                                If IDOD = "ID" Then TOCKA_C = VRIJEDNOST
+                                If IDOD = "ID" Then STARI_DN_C = VRIJEDNOST
                                 If DN_ID = "ID" Then DN_C = DN_CIJEVI
 
                                 ' The stored size is reduced to an inner diameter. For example, OD
                                 ' 110 with wall 10 gives 90. A new OD 125 with wall 10 gives 105,
-                                ' so PERO = 15, and the line moves up by 0.015.
-                                If IDOD = "OD" Then TOCKA_C = VRIJEDNOST - (DEB * 2)
+                                ' so POMAK_Y = 15, and the line moves up by 0.015.
+                                If IDOD = "OD" Then STARI_DN_C = VRIJEDNOST - (DEB * 2)
                                 If DN_ID = "OD" Then DN_C = DN_CIJEVI - (DEB_ST * 2)
 
-                                Dim PERO As Double = DN_C - TOCKA_C
-                                If PERO <> 0 Then PERO = PERO * 0.001
+                                Dim POMAK_Y As Double = DN_C - STARI_DN_C
+                                If POMAK_Y <> 0 Then POMAK_Y = POMAK_Y * 0.001
                                 ' Z is always reset to 0.
-                                kr.StartPoint = New Autodesk.AutoCAD.Geometry.Point3d(kr.StartPoint.X, kr.StartPoint.Y + PERO, 0)
-                                kr.EndPoint = New Autodesk.AutoCAD.Geometry.Point3d(kr.EndPoint.X, kr.EndPoint.Y + PERO, 0)
+                                kr.StartPoint = New Autodesk.AutoCAD.Geometry.Point3d(kr.StartPoint.X, kr.StartPoint.Y + POMAK_Y, 0)
+                                kr.EndPoint = New Autodesk.AutoCAD.Geometry.Point3d(kr.EndPoint.X, kr.EndPoint.Y + POMAK_Y, 0)
 
                                 'ZAPISIVANJE XDATE
-                                Dim PIPICA_TV(6) As TypedValue
-                                PIPICA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), LEJER_C & "_P"), 0)
-                                PIPICA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), PIPICA), 1)
-                                PIPICA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), GRANA), 2)
-                                PIPICA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), DN_CIJEVI), 3)
-                                PIPICA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), DN_ID), 4)
-                                PIPICA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), DEB_ST), 5)
-                                PIPICA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), STATUS), 6)
-                                Dim PIPICA_RB As New ResultBuffer(PIPICA_TV)
-                                ' PIPICA, GRANA and STATUS are carried over unchanged, while the
+                                Dim XDATA_TV(6) As TypedValue
+                                XDATA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), LEJER_C & "_P"), 0)
+                                XDATA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), OIB_IZ_XDATE), 1)
+                                XDATA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), GRANA), 2)
+                                XDATA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), DN_CIJEVI), 3)
+                                XDATA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), DN_ID), 4)
+                                XDATA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), DEB_ST), 5)
+                                XDATA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), STATUS), 6)
+                                Dim XDATA_RB As New ResultBuffer(XDATA_TV)
+                                ' OIB_IZ_XDATE, GRANA and STATUS are carried over unchanged, while the
                                 ' size, ID/OD flag and thickness take the new values.
-                                ent.XData = PIPICA_RB
+                                ent.XData = XDATA_RB
 
                             End If
 
                             'GLC1
-                            If PIPICA = OIB_C And GRANA = "GLC1" Then
+                            If OIB_IZ_XDATE = OIB_C And GRANA = "GLC1" Then
 
                                 If IDOD = "ID" Or IDOD = "OD" Then Else IDOD = "ID" : DEB = "0"
                                 Dim DN_C As Double = DN_CIJEVI
-                                Dim TOCKA_C As Double = VRIJEDNOST
+                                Dim STARI_DN_C As Double = VRIJEDNOST
 
                                 ' ID + one wall and OD - one wall give the same mid-wall diameter.
                                 ' For example, ID 90 with wall 10 gives 100, and OD 110 with wall
                                 ' 10 also gives 100.
-                                If IDOD = "ID" Then TOCKA_C = CDbl(VRIJEDNOST) + CDbl(DEB)
+                                If IDOD = "ID" Then STARI_DN_C = CDbl(VRIJEDNOST) + CDbl(DEB)
                                 ' CDbl on both operands is needed: String + String would
                                 ' concatenate, so "90" + "10" would give 9010 instead of 100.
                                 If DN_ID = "ID" Then DN_C = CDbl(DN_CIJEVI) + CDbl(DEB_ST)
-                                If IDOD = "OD" Then TOCKA_C = VRIJEDNOST - DEB
+                                If IDOD = "OD" Then STARI_DN_C = VRIJEDNOST - DEB
                                 If DN_ID = "OD" Then DN_C = DN_CIJEVI - DEB_ST
-                                Dim PERO As Double = DN_C - TOCKA_C
+                                Dim POMAK_Y As Double = DN_C - STARI_DN_C
 
-                                If PERO <> 0 Then PERO = PERO * 0.001
-                                kr.StartPoint = New Autodesk.AutoCAD.Geometry.Point3d(kr.StartPoint.X, kr.StartPoint.Y + PERO, 0)
-                                kr.EndPoint = New Autodesk.AutoCAD.Geometry.Point3d(kr.EndPoint.X, kr.EndPoint.Y + PERO, 0)
+                                If POMAK_Y <> 0 Then POMAK_Y = POMAK_Y * 0.001
+                                kr.StartPoint = New Autodesk.AutoCAD.Geometry.Point3d(kr.StartPoint.X, kr.StartPoint.Y + POMAK_Y, 0)
+                                kr.EndPoint = New Autodesk.AutoCAD.Geometry.Point3d(kr.EndPoint.X, kr.EndPoint.Y + POMAK_Y, 0)
 
                                 'ZAPISIVANJE XDATE
-                                Dim PIPICA_TV(6) As TypedValue
-                                PIPICA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), LEJER_C & "_P"), 0)
-                                PIPICA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), PIPICA), 1)
-                                PIPICA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), GRANA), 2)
-                                PIPICA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), DN_CIJEVI), 3)
-                                PIPICA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), DN_ID), 4)
-                                PIPICA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), DEB_ST), 5)
-                                PIPICA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), STATUS), 6)
-                                Dim PIPICA_RB As New ResultBuffer(PIPICA_TV)
-                                ent.XData = PIPICA_RB
+                                Dim XDATA_TV(6) As TypedValue
+                                XDATA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), LEJER_C & "_P"), 0)
+                                XDATA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), OIB_IZ_XDATE), 1)
+                                XDATA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), GRANA), 2)
+                                XDATA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), DN_CIJEVI), 3)
+                                XDATA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), DN_ID), 4)
+                                XDATA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), DEB_ST), 5)
+                                XDATA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), STATUS), 6)
+                                Dim XDATA_RB As New ResultBuffer(XDATA_TV)
+                                ent.XData = XDATA_RB
                             End If
 
 
                             ' Only the stored size, flag and thickness are rewritten; the line is
                             ' not moved.
-                            If PIPICA = OIB_C And GRANA = "DLC" Then
-                                Dim PIPICA_TV(6) As TypedValue
-                                PIPICA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), LEJER_C & "_P"), 0)
-                                PIPICA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), PIPICA), 1)
-                                PIPICA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), GRANA), 2)
-                                PIPICA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), DN_CIJEVI), 3)
-                                PIPICA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), DN_ID), 4)
-                                PIPICA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), DEB_ST), 5)
-                                PIPICA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), STATUS), 6)
-                                Dim PIPICA_RB As New ResultBuffer(PIPICA_TV)
-                                ent.XData = PIPICA_RB
+                            If OIB_IZ_XDATE = OIB_C And GRANA = "DLC" Then
+                                Dim XDATA_TV(6) As TypedValue
+                                XDATA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), LEJER_C & "_P"), 0)
+                                XDATA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), OIB_IZ_XDATE), 1)
+                                XDATA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), GRANA), 2)
+                                XDATA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), DN_CIJEVI), 3)
+                                XDATA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), DN_ID), 4)
+                                XDATA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), DEB_ST), 5)
+                                XDATA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), STATUS), 6)
+                                Dim XDATA_RB As New ResultBuffer(XDATA_TV)
+                                ent.XData = XDATA_RB
                             End If
 
-                            If PIPICA = OIB_C And GRANA = "DLC1" Then
+                            If OIB_IZ_XDATE = OIB_C And GRANA = "DLC1" Then
 
                                 If IDOD = "ID" Or IDOD = "OD" Then Else IDOD = "ID" : DEB = "0"
                                 ' Only the wall-thickness change moves this line, and it moves
                                 ' down. For example, new wall 12 over stored wall 10 gives a 0.002
                                 ' drop.
-                                Dim PERO As Double = DEB_ST - DEB
+                                Dim POMAK_Y As Double = DEB_ST - DEB
 
-                                If PERO <> 0 Then PERO = PERO * 0.001
-                                kr.StartPoint = New Autodesk.AutoCAD.Geometry.Point3d(kr.StartPoint.X, kr.StartPoint.Y - PERO, 0)
-                                kr.EndPoint = New Autodesk.AutoCAD.Geometry.Point3d(kr.EndPoint.X, kr.EndPoint.Y - PERO, 0)
+                                If POMAK_Y <> 0 Then POMAK_Y = POMAK_Y * 0.001
+                                kr.StartPoint = New Autodesk.AutoCAD.Geometry.Point3d(kr.StartPoint.X, kr.StartPoint.Y - POMAK_Y, 0)
+                                kr.EndPoint = New Autodesk.AutoCAD.Geometry.Point3d(kr.EndPoint.X, kr.EndPoint.Y - POMAK_Y, 0)
 
                                 'ZAPISIVANJE XDATE
-                                Dim PIPICA_TV(6) As TypedValue
-                                PIPICA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), LEJER_C & "_P"), 0)
-                                PIPICA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), PIPICA), 1)
-                                PIPICA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), GRANA), 2)
-                                PIPICA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), DN_CIJEVI), 3)
-                                PIPICA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), DN_ID), 4)
-                                PIPICA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), DEB_ST), 5)
-                                PIPICA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), STATUS), 6)
-                                Dim PIPICA_RB As New ResultBuffer(PIPICA_TV)
-                                ent.XData = PIPICA_RB
+                                Dim XDATA_TV(6) As TypedValue
+                                XDATA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), LEJER_C & "_P"), 0)
+                                XDATA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), OIB_IZ_XDATE), 1)
+                                XDATA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), GRANA), 2)
+                                XDATA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), DN_CIJEVI), 3)
+                                XDATA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), DN_ID), 4)
+                                XDATA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), DEB_ST), 5)
+                                XDATA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), STATUS), 6)
+                                Dim XDATA_RB As New ResultBuffer(XDATA_TV)
+                                ent.XData = XDATA_RB
                             End If
 
-                            If PIPICA = OIB_C And GRANA = "DEBS" Then
+                            If OIB_IZ_XDATE = OIB_C And GRANA = "DEBS" Then
                                 If IDOD = "ID" Or IDOD = "OD" Then Else IDOD = "ID" : DEB = "0"
-                                Dim PERO As Double = DEB_ST - DEB
+                                Dim POMAK_Y As Double = DEB_ST - DEB
 
-                                If PERO <> 0 Then PERO = PERO * 0.001
-                                kr.StartPoint = New Autodesk.AutoCAD.Geometry.Point3d(kr.StartPoint.X, kr.StartPoint.Y - PERO, 0)
-                                kr.EndPoint = New Autodesk.AutoCAD.Geometry.Point3d(kr.EndPoint.X, kr.EndPoint.Y - PERO, 0)
+                                If POMAK_Y <> 0 Then POMAK_Y = POMAK_Y * 0.001
+                                kr.StartPoint = New Autodesk.AutoCAD.Geometry.Point3d(kr.StartPoint.X, kr.StartPoint.Y - POMAK_Y, 0)
+                                kr.EndPoint = New Autodesk.AutoCAD.Geometry.Point3d(kr.EndPoint.X, kr.EndPoint.Y - POMAK_Y, 0)
 
                                 'ZAPISIVANJE XDATE
-                                Dim PIPICA_TV(6) As TypedValue
-                                PIPICA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), LEJER_C & "_P"), 0)
-                                PIPICA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), PIPICA), 1)
-                                PIPICA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), GRANA), 2)
-                                PIPICA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), DN_CIJEVI), 3)
-                                PIPICA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), DN_ID), 4)
-                                PIPICA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), DEB_ST), 5)
-                                PIPICA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), STATUS), 6)
-                                Dim PIPICA_RB As New ResultBuffer(PIPICA_TV)
-                                ent.XData = PIPICA_RB
+                                Dim XDATA_TV(6) As TypedValue
+                                XDATA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), LEJER_C & "_P"), 0)
+                                XDATA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), OIB_IZ_XDATE), 1)
+                                XDATA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), GRANA), 2)
+                                XDATA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), DN_CIJEVI), 3)
+                                XDATA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), DN_ID), 4)
+                                XDATA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), DEB_ST), 5)
+                                XDATA_TV.SetValue(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), STATUS), 6)
+                                Dim XDATA_RB As New ResultBuffer(XDATA_TV)
+                                ent.XData = XDATA_RB
 
                                 'DUB POSTAVLJANJE
 
@@ -224,12 +224,12 @@ Partial Module Module1_h
                                 ' The layer name must be at least 10 characters, otherwise Right
                                 ' gets a negative length and throws.
                                 NASTAVCI = Right(LEJER_C, LEJER_C.Length - 10)
-                                Dim STRANA_PLUS As String = oib_cijevi_poslije(PIPICA, NASTAVCI)
+                                Dim STRANA_PLUS As String = oib_cijevi_poslije(OIB_IZ_XDATE, NASTAVCI)
                                 ' This must come after the move so the neighbours receive the new
                                 ' levels: the end Y goes to one neighbour and the start Y to the
                                 ' other.
                                 PROMJENA_DUB_ISKOPA_L(STRANA_PLUS, LEJER_C, kr.EndPoint.Y)
-                                Dim STRANA_MINUS As String = oib_cijevi_prije(PIPICA, NASTAVCI)
+                                Dim STRANA_MINUS As String = oib_cijevi_prije(OIB_IZ_XDATE, NASTAVCI)
                                 PROMJENA_DUB_ISKOPA_D(STRANA_MINUS, LEJER_C, kr.StartPoint.Y)
                             End If
 
@@ -274,7 +274,7 @@ Partial Module Module1_h
                                 Return False
                             End If
                             For Each tv As TypedValue In rb
-                                If i = 1 Then PIPICA = tv.Value.ToString()
+                                If i = 1 Then OIB_IZ_XDATE = tv.Value.ToString()
                                 If i = 2 Then GRANA = tv.Value.ToString()
                                 If i = 3 Then VRIJEDNOST = tv.Value.ToString()
                                 If i = 4 Then IDOD = tv.Value.ToString()
@@ -285,10 +285,10 @@ Partial Module Module1_h
 
                             Dim TEST As Double
                             TEST = 0.6
-                            If Mid(TEST.ToString, 2, 1) = "." Then PIPICA = PIPICA.Replace(",", ".") : GRANA = GRANA.Replace(",", ".") : VRIJEDNOST = VRIJEDNOST.Replace(",", ".") : IDOD = IDOD.Replace(",", ".") : DEB = DEB.Replace(",", ".") : STATUS = STATUS.Replace(",", ".")
-                            If Mid(TEST.ToString, 2, 1) = "," Then PIPICA = PIPICA.Replace(".", ",") : GRANA = GRANA.Replace(".", ",") : VRIJEDNOST = VRIJEDNOST.Replace(".", ",") : IDOD = IDOD.Replace(".", ",") : DEB = DEB.Replace(".", ",") : STATUS = STATUS.Replace(".", ",")
+                            If Mid(TEST.ToString, 2, 1) = "." Then OIB_IZ_XDATE = OIB_IZ_XDATE.Replace(",", ".") : GRANA = GRANA.Replace(",", ".") : VRIJEDNOST = VRIJEDNOST.Replace(",", ".") : IDOD = IDOD.Replace(",", ".") : DEB = DEB.Replace(",", ".") : STATUS = STATUS.Replace(",", ".")
+                            If Mid(TEST.ToString, 2, 1) = "," Then OIB_IZ_XDATE = OIB_IZ_XDATE.Replace(".", ",") : GRANA = GRANA.Replace(".", ",") : VRIJEDNOST = VRIJEDNOST.Replace(".", ",") : IDOD = IDOD.Replace(".", ",") : DEB = DEB.Replace(".", ",") : STATUS = STATUS.Replace(".", ",")
 
-                            If PIPICA = OIB_C And GRANA = "TDN" Then
+                            If OIB_IZ_XDATE = OIB_C And GRANA = "TDN" Then
                                 ' For example, DN_CIJEVI "110" produces the label "DN110". Only
                                 ' texts tagged TDN for this pipe change.
                                 kr.TextString = "DN" & DN_CIJEVI

@@ -67,22 +67,22 @@ Partial Module Module1_h
                             ' was already added to them.
                             acTrans.Dispose() : Exit Sub
                         End If
-                        Dim stringX = ""
+                        Dim zapis_kanala = ""
                         For Each rb As TypedValue In xdK
                             If broj_uno = 1 Then
-                                stringX = rb.Value.ToString 'evo nadi to mu na prvoj kordinati   
+                                zapis_kanala = rb.Value.ToString 'evo nadi to mu na prvoj kordinati   
                             End If
                             broj_uno += 1
                         Next
                         'ovog gore je malo ispravljao jer mi ništo nije bilo ok , i tako me spašava pojene
-                        If InStr(1, stringX, ";") = 0 Then '--znači nije indeksirani kanal ...
-                            stringX = stringX 'evo njegov broj (npr. 1)
+                        If InStr(1, zapis_kanala, ";") = 0 Then '--znači nije indeksirani kanal ...
+                            zapis_kanala = zapis_kanala 'evo njegov broj (npr. 1)
 
                             ' An empty value adds nothing to any list.
-                            If stringX <> "" Then 'mjesovit
+                            If zapis_kanala <> "" Then 'mjesovit
 
                                 'evo i vec napravi...ovara ako postoji kanal
-                                Dim ime_kanala = "Kanal_" & stringX
+                                Dim ime_kanala = "Kanal_" & zapis_kanala
 
                                 ' These are the defaults used when no settings record exists. For
                                 ' channel "3" they are the name "Kanal_3", the type "Mjesoviti"
@@ -99,7 +99,7 @@ Partial Module Module1_h
                                 aTypes22.SetValue(New TypedValue(DxfCode.Start, "Circle,"), 0)
                                 ' Each channel has its own application name. Channel "3" looks for
                                 ' "ESScad_KANAL_POSTAVKE_3".
-                                aTypes22.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad_KANAL_POSTAVKE_" & stringX), 1)
+                                aTypes22.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad_KANAL_POSTAVKE_" & zapis_kanala), 1)
                                 Dim sfilt22 As New Autodesk.AutoCAD.EditorInput.SelectionFilter(aTypes22)
                                 Dim Etan22 As Autodesk.AutoCAD.EditorInput.Editor = Core.Application.DocumentManager.MdiActiveDocument.Editor
                                 Dim rez22 As Autodesk.AutoCAD.EditorInput.PromptSelectionResult = Etan22.SelectAll(sfilt22)
@@ -115,7 +115,7 @@ Partial Module Module1_h
                                         ' name, 1 the channel name, 2 the type, 3 the size. If
                                         ' several settings circles exist for one channel, the last
                                         ' one read sets the values.
-                                        Dim xdK22 As ResultBuffer = objekt22.GetXDataForApplication("ESScad_KANAL_POSTAVKE_" & stringX)
+                                        Dim xdK22 As ResultBuffer = objekt22.GetXDataForApplication("ESScad_KANAL_POSTAVKE_" & zapis_kanala)
                                         If xdK22 Is Nothing Then
                                             acTrans.Dispose() : Exit Sub
                                         End If
@@ -152,10 +152,10 @@ Partial Module Module1_h
                                     ' The application name must be registered before XData under
                                     ' it can be attached to an entity. UpgradeOpen is needed
                                     ' because the table was opened for read.
-                                    If rat2.Has("ESScad_KANAL_POSTAVKE_" & stringX) = False Then
+                                    If rat2.Has("ESScad_KANAL_POSTAVKE_" & zapis_kanala) = False Then
                                         rat2.UpgradeOpen()
                                         Dim ratr2 As New RegAppTableRecord
-                                        ratr2.Name = "ESScad_KANAL_POSTAVKE_" & stringX
+                                        ratr2.Name = "ESScad_KANAL_POSTAVKE_" & zapis_kanala
                                         rat2.Add(ratr2)
                                         acTrans.AddNewlyCreatedDBObject(ratr2, True)
                                     End If
@@ -176,7 +176,7 @@ Partial Module Module1_h
 
                                     'ovo je xdata veža sve ostalo
                                     Dim acXdTypedValueList2(0 To 3) As TypedValue
-                                    acXdTypedValueList2.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad_KANAL_POSTAVKE_" & stringX), 0)
+                                    acXdTypedValueList2.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad_KANAL_POSTAVKE_" & zapis_kanala), 0)
 
                                     acXdTypedValueList2.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ime_kanala), 1)
                                     acXdTypedValueList2.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, vrsta_kanala_string), 2)
@@ -215,7 +215,7 @@ Partial Module Module1_h
                                     aTypesT1.SetValue(New TypedValue(DxfCode.Start, "Circle,"), 0)
                                     ' Checks whether any circle carries XData under "ESScad_U"
                                     ' plus the channel number. If one does, broj is set to 1.
-                                    aTypesT1.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad_U" & stringX), 1)
+                                    aTypesT1.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad_U" & zapis_kanala), 1)
                                     Dim sfiltT1 As New Autodesk.AutoCAD.EditorInput.SelectionFilter(aTypesT1)
                                     Dim EtanT1 As Autodesk.AutoCAD.EditorInput.Editor = Core.Application.DocumentManager.MdiActiveDocument.Editor
                                     Dim rezT1 As Autodesk.AutoCAD.EditorInput.PromptSelectionResult = Etan.SelectAll(sfiltT1)
@@ -227,7 +227,7 @@ Partial Module Module1_h
                                 End Using
                                 'evo provjera gore je trobjekt u tlocrtu....
 
-                                LISTA_BROJEVA.Add(stringX) 'stringX = jedna cifra
+                                LISTA_BROJEVA.Add(zapis_kanala) 'zapis_kanala = jedna cifra
                                 ' These three Add calls must stay together so that the three lists
                                 ' stay index-aligned.
                                 LISTA_IMENA.Add(ime_kanala) 'string ima
@@ -236,13 +236,13 @@ Partial Module Module1_h
                                 ' The result is split on ";". Entries that start with "R" are
                                 ' treated as manholes. An empty result splits into a single empty
                                 ' entry, which adds nothing.
-                                Dim oibovi = oibovi_postojeceg_kanala(stringX)
+                                Dim oibovi = oibovi_postojeceg_kanala(zapis_kanala)
                                 Dim oib_niz = oibovi.Split(";")
                                 For indeks_oib = 0 To UBound(oib_niz)
                                     'evo ga provjeri da li je ro
                                     If Left(oib_niz(indeks_oib), 1) = "R" Then
                                         'evo to je bio ro 
-                                        Dim imero As String = SAZNAJ_IME_RO_A(oib_niz(indeks_oib), stringX)
+                                        Dim imero As String = SAZNAJ_IME_RO_A(oib_niz(indeks_oib), zapis_kanala)
                                         ' The channel name is added once for every manhole on that
                                         ' channel. For a channel with manholes R1 and R2,
                                         ' "Kanal_3" appears twice, next to each manhole's name.
@@ -259,7 +259,7 @@ Partial Module Module1_h
                             ' A marker with several channels is split and each number is handled
                             ' like a single channel. For example, "2;5" gives channels "2" and
                             ' "5", each with its own settings record and list entries.
-                            Dim kanali_niz = stringX.Split(New Char() {";"c}, StringSplitOptions.RemoveEmptyEntries)
+                            Dim kanali_niz = zapis_kanala.Split(New Char() {";"c}, StringSplitOptions.RemoveEmptyEntries)
                             For indeks_kanala = 0 To UBound(kanali_niz)
                                 'evo ga sa OIBOvima iz 
 
@@ -393,7 +393,7 @@ Partial Module Module1_h
 
 
 
-                                LISTA_BROJEVA.Add(kanali_niz(indeks_kanala)) 'stringX = jedna cifra
+                                LISTA_BROJEVA.Add(kanali_niz(indeks_kanala)) 'zapis_kanala = jedna cifra
                                 ' These Add calls must stay together with the LISTA_BROJEVA entry
                                 ' just above so the lists stay index-aligned.
                                 LISTA_IMENA.Add(ime_kanala) 'string ima
