@@ -113,37 +113,37 @@ Public Class Form_ispis_tocaka
         ' With fewer than two rows there is nothing to sort.
         If ListView1.Items.Count > 1 Then
 
-            Dim cvor_arrayCVOR(ListView1.Items.Count - 1) As String
+            Dim spojeni_retci(ListView1.Items.Count - 1) As String
             For index As Integer = 0 To ListView1.Items.Count - 1 Step 1
                 ' Fields are joined with "/" and split again after sorting, so a name containing
                 ' "/" would shift its coordinates into the wrong columns. A row read from a short line
                 ' keeps just the columns it has.
-                cvor_arrayCVOR(index) = String.Join("/", ListView1.Items(index).SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(s) s.Text))
+                spojeni_retci(index) = String.Join("/", ListView1.Items(index).SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(s) s.Text))
             Next
 
 
             ' The whole row is sorted as text, name first, so "10" comes before "2" and equal
             ' names are ordered by x, then y, then z as text.
-            Array.Sort(cvor_arrayCVOR)
+            Array.Sort(spojeni_retci)
 
             ListView1.Items.Clear() 'obrisi sve iz listview1
-            For o As Integer = 0 To UBound(cvor_arrayCVOR) Step 1
-                Dim RETCI() As String = cvor_arrayCVOR(o).Split("/")
+            For o As Integer = 0 To UBound(spojeni_retci) Step 1
+                Dim polja_retka() As String = spojeni_retci(o).Split("/")
                 Dim newItems As New ListViewItem
 
                 ' Only the first four fields are put back; anything beyond index 3 is dropped.
-                For index As Integer = 0 To UBound(RETCI) Step 1
+                For index As Integer = 0 To UBound(polja_retka) Step 1
                     If index = 0 Then 'kada smo u prvom rijecniku temporary
-                        newItems = ListView1.Items.Add(RETCI(index))
+                        newItems = ListView1.Items.Add(polja_retka(index))
                     Else
                         If index = 1 Then 'kada smo u drugom rijecniku temporary
-                            newItems.SubItems.Add(RETCI(index))
+                            newItems.SubItems.Add(polja_retka(index))
                         End If
                         If index = 2 Then 'kada smo u trecem rijecniku temporary
-                            newItems.SubItems.Add(RETCI(index))
+                            newItems.SubItems.Add(polja_retka(index))
                         End If
                         If index = 3 Then 'kada smo u cetvrtom rijecniku temporary
-                            newItems.SubItems.Add(RETCI(index))
+                            newItems.SubItems.Add(polja_retka(index))
                         End If
                     End If
                 Next
@@ -170,7 +170,7 @@ Public Class Form_ispis_tocaka
             'Clear listview
             ListView1.Items.Clear() 'obrisi sav teren
 
-            Dim INPUTLS As String
+            Dim procitani_redak As String
             Dim fileReader As System.IO.StreamReader
 
             ' Each of the selected files is read in turn.
@@ -179,14 +179,14 @@ Public Class Form_ispis_tocaka
 
                 Do While fileReader.Peek() >= 0
 
-                    INPUTLS = fileReader.ReadLine()
+                    procitani_redak = fileReader.ReadLine()
 
-                    INPUTLS = brisi_visak_razmaka(INPUTLS)
+                    procitani_redak = brisi_visak_razmaka(procitani_redak)
 
                     ' Lines without a separator are skipped.
-                    If InStr(1, INPUTLS, " ") = 0 Then Continue Do 'ako je tekst bez tog znaka, idi dalje
+                    If InStr(1, procitani_redak, " ") = 0 Then Continue Do 'ako je tekst bez tog znaka, idi dalje
 
-                    Dim words() As String = INPUTLS.Split(" ")
+                    Dim words() As String = procitani_redak.Split(" ")
 
                     ' RADI!
                     Dim newitems As New ListViewItem
@@ -196,35 +196,35 @@ Public Class Form_ispis_tocaka
 
 
                     'korekcija ako postoje uvjeti u kojima nema nule prije decimalnih znamenki
-                    If Strings.Left(words(1).ToString(), 1) = "." Then
+                    If Strings.Left(words(1), 1) = "." Then
                         ' A leading dot gets a zero, for example ".5" becomes "0.5".
                         words(1) = "0" & words(1)
                         words(1) = words(1).Replace(" ", "")
                     End If
-                    If Strings.Left(words(1).ToString(), 2) = "-." Then
+                    If Strings.Left(words(1), 2) = "-." Then
                         ' After a minus sign the zero goes between sign and dot, for example "-.5"
                         ' becomes "-0.5".
-                        words(1) = Strings.Left(words(1).ToString(), 1) & "0" & Strings.Right(words(1), words(1).Length - 1)
+                        words(1) = Strings.Left(words(1), 1) & "0" & Strings.Right(words(1), words(1).Length - 1)
                         words(1) = words(1).Replace(" ", "")
                     End If
 
 
-                    If Strings.Left(words(2).ToString(), 1) = "." Then
+                    If Strings.Left(words(2), 1) = "." Then
                         words(2) = "0" & words(2)
                         words(2) = words(2).Replace(" ", "")
                     End If
-                    If Strings.Left(words(2).ToString(), 2) = "-." Then
-                        words(2) = Strings.Left(words(2).ToString(), 1) & "0" & Strings.Right(words(2), words(2).Length - 1)
+                    If Strings.Left(words(2), 2) = "-." Then
+                        words(2) = Strings.Left(words(2), 1) & "0" & Strings.Right(words(2), words(2).Length - 1)
                         words(2) = words(2).Replace(" ", "")
                     End If
 
 
-                    If Strings.Left(words(3).ToString(), 1) = "." Then
+                    If Strings.Left(words(3), 1) = "." Then
                         words(3) = "0" & words(3)
                         words(3) = words(3).Replace(" ", "")
                     End If
-                    If Strings.Left(words(3).ToString(), 2) = "-." Then
-                        words(3) = Strings.Left(words(3).ToString(), 1) & "0" & Strings.Right(words(3), words(3).Length - 1)
+                    If Strings.Left(words(3), 2) = "-." Then
+                        words(3) = Strings.Left(words(3), 1) & "0" & Strings.Right(words(3), words(3).Length - 1)
                         words(3) = words(3).Replace(" ", "")
                     End If
 
@@ -252,7 +252,7 @@ Public Class Form_ispis_tocaka
             'Clear listview
             ListView1.Items.Clear() 'obrisi sav teren
 
-            Dim INPUTLS As String
+            Dim procitani_redak As String
             Dim fileReader As System.IO.StreamReader
 
             ' Each of the selected files is read in turn.
@@ -261,14 +261,14 @@ Public Class Form_ispis_tocaka
 
                 Do While fileReader.Peek() >= 0
 
-                    INPUTLS = fileReader.ReadLine()
+                    procitani_redak = fileReader.ReadLine()
 
-                    INPUTLS = brisi_visak_razmaka(INPUTLS)
+                    procitani_redak = brisi_visak_razmaka(procitani_redak)
 
                     ' Lines without a comma are skipped.
-                    If InStr(1, INPUTLS, ",") = 0 Then Continue Do 'ako je tekst bez tog znaka, idi dalje
+                    If InStr(1, procitani_redak, ",") = 0 Then Continue Do 'ako je tekst bez tog znaka, idi dalje
 
-                    Dim words() As String = INPUTLS.Split(",")
+                    Dim words() As String = procitani_redak.Split(",")
 
                     ' RADI!
                     Dim newitems As New ListViewItem
@@ -277,35 +277,35 @@ Public Class Form_ispis_tocaka
                     newitems = ListView1.Items.Add(words(0))
 
                     'korekcija ako postoje uvjeti u kojima nema nule prije decimalnih znamenki
-                    If Strings.Left(words(1).ToString(), 1) = "." Then
+                    If Strings.Left(words(1), 1) = "." Then
                         ' A leading dot gets a zero, for example ".5" becomes "0.5".
                         words(1) = "0" & words(1)
                         words(1) = words(1).Replace(" ", "")
                     End If
-                    If Strings.Left(words(1).ToString(), 2) = "-." Then
+                    If Strings.Left(words(1), 2) = "-." Then
                         ' After a minus sign the zero goes between sign and dot, for example "-.5"
                         ' becomes "-0.5".
-                        words(1) = Strings.Left(words(1).ToString(), 1) & "0" & Strings.Right(words(1), words(1).Length - 1)
+                        words(1) = Strings.Left(words(1), 1) & "0" & Strings.Right(words(1), words(1).Length - 1)
                         words(1) = words(1).Replace(" ", "")
                     End If
 
 
-                    If Strings.Left(words(2).ToString(), 1) = "." Then
+                    If Strings.Left(words(2), 1) = "." Then
                         words(2) = "0" & words(2)
                         words(2) = words(2).Replace(" ", "")
                     End If
-                    If Strings.Left(words(2).ToString(), 2) = "-." Then
-                        words(2) = Strings.Left(words(2).ToString(), 1) & "0" & Strings.Right(words(2), words(2).Length - 1)
+                    If Strings.Left(words(2), 2) = "-." Then
+                        words(2) = Strings.Left(words(2), 1) & "0" & Strings.Right(words(2), words(2).Length - 1)
                         words(2) = words(2).Replace(" ", "")
                     End If
 
 
-                    If Strings.Left(words(3).ToString(), 1) = "." Then
+                    If Strings.Left(words(3), 1) = "." Then
                         words(3) = "0" & words(3)
                         words(3) = words(3).Replace(" ", "")
                     End If
-                    If Strings.Left(words(3).ToString(), 2) = "-." Then
-                        words(3) = Strings.Left(words(3).ToString(), 1) & "0" & Strings.Right(words(3), words(3).Length - 1)
+                    If Strings.Left(words(3), 2) = "-." Then
+                        words(3) = Strings.Left(words(3), 1) & "0" & Strings.Right(words(3), words(3).Length - 1)
                         words(3) = words(3).Replace(" ", "")
                     End If
 
@@ -336,7 +336,7 @@ Public Class Form_ispis_tocaka
         Dim doc As Document = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
         Dim docDb As Database = doc.Database
 
-        For koordins As Integer = 0 To LIST_x.Count - 1 Step 1
+        For indeks_tocke As Integer = 0 To LIST_x.Count - 1 Step 1
 
             ' Each point gets its own lock and transaction, so points committed before a failure
             ' stay in the drawing.
@@ -361,9 +361,9 @@ Public Class Form_ispis_tocaka
                     Dim promjer_kruga As Double = 0.6    'uzeti 0.6 mm za promjer
 
                     'popraviti slovo u decimalnu tocku ako je ovisno o postavljenom "regionalnom modulu". neka preuzima iz windowsa.
-                    Dim txt_x As String = LIST_x(koordins)
-                    Dim txt_y As String = LIST_y(koordins)
-                    Dim txt_z As String = LIST_z(koordins)
+                    Dim txt_x As String = LIST_x(indeks_tocke)
+                    Dim txt_y As String = LIST_y(indeks_tocke)
+                    Dim txt_z As String = LIST_z(indeks_tocke)
 
                     ' The value 0.6 is only used to find the current culture's decimal separator:
                     ' its text is "0,6" or "0.6", so the second character is the separator.
