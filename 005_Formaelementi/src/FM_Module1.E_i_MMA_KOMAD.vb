@@ -161,11 +161,11 @@ Partial Module FM_Module1
                 End If
             Else
                 'Ako postoji Blok table record provjera da li postoji record s točnom dužinom
-                Dim unssta As String = "Vcad" & NAREDBA & IME_LEJERA
+                Dim ime_bloka As String = "Vcad" & NAREDBA & IME_LEJERA
                 ' An existing definition is reused as it stands and is never redrawn. Geometry
                 ' edits in the branch above reach only drawings that do not yet hold a block of
                 ' this name.
-                Dim idb As ObjectId = bt.Item(unssta)
+                Dim idb As ObjectId = bt.Item(ime_bloka)
 
                 Dim blkRef As New BlockReference(starttocka, idb)
                 identifikator = 0
@@ -356,8 +356,8 @@ Partial Module FM_Module1
                     blkRef.Dispose()
                 End If
             Else 'Ako postoji Blok table record provjera da li postoji record s točnom dužinom
-                Dim unssta As String = "Vcad" & NAREDBA & IME_LEJERA
-                Dim idb As ObjectId = bt.Item(unssta)
+                Dim ime_bloka As String = "Vcad" & NAREDBA & IME_LEJERA
+                Dim idb As ObjectId = bt.Item(ime_bloka)
 
                 Dim blkRef As New BlockReference(starttocka, idb)
                 ' MMA_KOMAD follows the same rule. A refused drag leaves no new block definition,

@@ -17,7 +17,7 @@ Partial Module FM_Module1
         Dim dBase As Database = Dwg.Database
         Dim noviUmetak As New Point3d(0, 0, 0)
 
-        Dim obrisi, Gl1_3d As Point3d
+        Dim desni_kraj, lijevi_kraj As Point3d
 
         ' Commit runs only on the placed path. On any other path the Using block disposes the
         ' transaction uncommitted, which aborts every change made in it.
@@ -49,17 +49,17 @@ Partial Module FM_Module1
                 ' The ends lie 0.3 out from the block origin at KUT0 and KUT180, giving a 0.6 body
                 ' centred on the insertion point.
                 zavara = PolarPoint(zero, KUT0, 0.3)
-                obrisi = zavara
+                desni_kraj = zavara
                 Dim zavaraM As Point3d
                 zavaraM = PolarPoint(zero, KUT180, 0.3)
-                Gl1_3d = zavaraM
+                lijevi_kraj = zavaraM
 
                 Dim potz1, potz2 As Point3d
                 ' Ticks of 0.24 each way from the KUT180 end give a 0.48 cross mark at that end.
-                potz1 = PolarPoint(Gl1_3d, KUT90, 0.24)
-                potz2 = PolarPoint(Gl1_3d, KUT270, 0.24)
+                potz1 = PolarPoint(lijevi_kraj, KUT90, 0.24)
+                potz2 = PolarPoint(lijevi_kraj, KUT270, 0.24)
 
-                Dim Gl1_Line As Line = New Line(Gl1_3d, obrisi)
+                Dim Gl1_Line As Line = New Line(lijevi_kraj, desni_kraj)
                 Gl1_Line.SetDatabaseDefaults(dBase)
                 ' The layer named by IME_LEJERA must already exist in the drawing, or setting it
                 ' throws.
@@ -67,13 +67,13 @@ Partial Module FM_Module1
                 Gl1_TblRecblor.AppendEntity(Gl1_Line)
                 Gl1_2d.AddNewlyCreatedDBObject(Gl1_Line, True)
 
-                Gl1_Line = New Line(Gl1_3d, potz1)
+                Gl1_Line = New Line(lijevi_kraj, potz1)
                 Gl1_Line.SetDatabaseDefaults(dBase)
                 Gl1_Line.Layer = IME_LEJERA
                 Gl1_TblRecblor.AppendEntity(Gl1_Line)
                 Gl1_2d.AddNewlyCreatedDBObject(Gl1_Line, True)
 
-                Gl1_Line = New Line(Gl1_3d, potz2)
+                Gl1_Line = New Line(lijevi_kraj, potz2)
                 Gl1_Line.SetDatabaseDefaults(dBase)
                 Gl1_Line.Layer = IME_LEJERA
                 Gl1_TblRecblor.AppendEntity(Gl1_Line)
@@ -215,7 +215,7 @@ Partial Module FM_Module1
         Dim dBase As Database = Dwg.Database
         Dim noviUmetak As New Point3d(0, 0, 0)
 
-        Dim obrisi, zavaraM, Gl1_3d As Point3d
+        Dim desni_kraj, zavaraM, lijevi_kraj As Point3d
 
         Using Gl1_2d As Transaction = dBase.TransactionManager.StartTransaction
             Dim Gl1_Tbl As BlockTable = CType(Gl1_2d.GetObject(dBase.BlockTableId, OpenMode.ForRead), BlockTable)
@@ -236,30 +236,30 @@ Partial Module FM_Module1
                 Dim zavara As Point3d
                 Dim zero As Point3d = noviUmetak
                 zavara = PolarPoint(zero, KUT0, 0.3)
-                obrisi = zavara
+                desni_kraj = zavara
                 zavaraM = PolarPoint(zero, KUT180, 0.3)
-                Gl1_3d = zavaraM
+                lijevi_kraj = zavaraM
 
                 Dim potz1, potz2, potz3, potz4 As Point3d
-                potz1 = PolarPoint(Gl1_3d, KUT90, 0.24)
-                potz2 = PolarPoint(Gl1_3d, KUT270, 0.24)
+                potz1 = PolarPoint(lijevi_kraj, KUT90, 0.24)
+                potz2 = PolarPoint(lijevi_kraj, KUT270, 0.24)
                 ' Mirrors the first tick pair at the KUT0 end, 0.24 each way.
-                potz3 = PolarPoint(obrisi, KUT90, 0.24)
-                potz4 = PolarPoint(obrisi, KUT270, 0.24)
+                potz3 = PolarPoint(desni_kraj, KUT90, 0.24)
+                potz4 = PolarPoint(desni_kraj, KUT270, 0.24)
 
-                Dim Gl1_Line As Line = New Line(Gl1_3d, obrisi)
+                Dim Gl1_Line As Line = New Line(lijevi_kraj, desni_kraj)
                 Gl1_Line.SetDatabaseDefaults(dBase)
                 Gl1_Line.Layer = IME_LEJERA
                 Gl1_TblRecblor.AppendEntity(Gl1_Line)
                 Gl1_2d.AddNewlyCreatedDBObject(Gl1_Line, True)
 
-                Gl1_Line = New Line(Gl1_3d, potz1)
+                Gl1_Line = New Line(lijevi_kraj, potz1)
                 Gl1_Line.SetDatabaseDefaults(dBase)
                 Gl1_Line.Layer = IME_LEJERA
                 Gl1_TblRecblor.AppendEntity(Gl1_Line)
                 Gl1_2d.AddNewlyCreatedDBObject(Gl1_Line, True)
 
-                Gl1_Line = New Line(Gl1_3d, potz2)
+                Gl1_Line = New Line(lijevi_kraj, potz2)
                 Gl1_Line.SetDatabaseDefaults(dBase)
                 Gl1_Line.Layer = IME_LEJERA
                 Gl1_TblRecblor.AppendEntity(Gl1_Line)

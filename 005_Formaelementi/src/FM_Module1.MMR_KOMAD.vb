@@ -114,8 +114,8 @@ Partial Module FM_Module1
                 '---------------------------------------
 
                 'mjesto umetanja bloka
-                Dim adrcs As ObjectId = acBlkTbl(acBlkTblRec.Name)
-                Dim aRef1 As BlockReference = New BlockReference(centar, adrcs)
+                Dim id_bloka As ObjectId = acBlkTbl(acBlkTblRec.Name)
+                Dim aRef1 As BlockReference = New BlockReference(centar, id_bloka)
                 ' Reset before every drag. Only a value of 1 afterwards lets the reference be
                 ' tagged and added. Otherwise the Using block disposes the uncommitted
                 ' transaction, which also discards a definition created above.
@@ -202,8 +202,8 @@ Partial Module FM_Module1
                 ime_bloka = "Vcad" + NAREDBA + IME_LEJERA
 
                 'mjesto umetanja bloka
-                Dim adrcs As ObjectId = acBlkTbl(ime_bloka)
-                Dim aRef1 As BlockReference = New BlockReference(centar, adrcs)
+                Dim id_bloka As ObjectId = acBlkTbl(ime_bloka)
+                Dim aRef1 As BlockReference = New BlockReference(centar, id_bloka)
                 identifikator = 0
                 aRef1.Rotation = ROTACIJA_OBJEKTA
                 Dim myjig As Class_jig = New Class_jig(aRef1)

@@ -20,7 +20,7 @@ Partial Module FM_Module1
             Dim acBlkTbl As Teigha.DatabaseServices.BlockTable
             acBlkTbl = myT.GetObject(acCurDb.BlockTableId, _
                                          Teigha.DatabaseServices.OpenMode.ForRead)
-            Dim lijep_t, lijep_b, kraj, desni_k, desni_g, ponovo_obr As Point3d
+            Dim lijep_t, lijep_b, kraj, desni_k, desni_g, kraj_gore As Point3d
             Dim lijevi_k, lijevi_g, kraj1, kraj2, kraj3, kraj4 As Point3d
             Dim acBlkTblRec As Teigha.DatabaseServices.BlockTableRecord
             ' There is one definition per command and layer name. It is built on the first call
@@ -43,7 +43,7 @@ Partial Module FM_Module1
                 lijep_b = PolarPoint(lijep_t, KUT270, 0.2)
                 kraj = PolarPoint(lijep_t, KUT270, 0.24)
                 desni_g = PolarPoint(lijep_t, KUT90, 0.2)
-                ponovo_obr = PolarPoint(lijep_t, KUT90, 0.24)
+                kraj_gore = PolarPoint(lijep_t, KUT90, 0.24)
                 lijevi_k = PolarPoint(pnt0, KUT180, 0.3)
                 desni_k = PolarPoint(lijevi_k, KUT270, 0.2)
                 kraj1 = PolarPoint(lijevi_k, KUT270, 0.24)
@@ -62,7 +62,7 @@ Partial Module FM_Module1
                 acLine.Layer = IME_LEJERA
                 acBlkTblRec.AppendEntity(acLine)
                 myT.AddNewlyCreatedDBObject(acLine, True)
-                acLine = New Line(kraj, ponovo_obr)
+                acLine = New Line(kraj, kraj_gore)
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.Layer = IME_LEJERA
                 acBlkTblRec.AppendEntity(acLine)

@@ -29,13 +29,13 @@ Partial Module FM_Module1
                 tr.AddNewlyCreatedDBObject(btr, True)
 
 
-                Dim poligono0 As New Circle
-                poligono0.SetDatabaseDefaults(db)
+                Dim krug As New Circle
+                krug.SetDatabaseDefaults(db)
 
-                poligono0.Center = ptOrigen
-                poligono0.Radius = 0.1
-                btr.AppendEntity(poligono0)
-                tr.AddNewlyCreatedDBObject(poligono0, True)
+                krug.Center = ptOrigen
+                krug.Radius = 0.1
+                btr.AppendEntity(krug)
+                tr.AddNewlyCreatedDBObject(krug, True)
                 ' If the KUT values are the four axis directions, p2 and p7 sit 0.3 either side of
                 ' the origin. p3, p5, p8 and p10 lie 0.2 off the axis and p4, p6, p9 and p1 lie
                 ' 0.24 off it. The first two lines then cross at the origin, and the last two are

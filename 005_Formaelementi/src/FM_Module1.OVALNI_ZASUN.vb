@@ -38,11 +38,11 @@ Partial Module FM_Module1
                 Block_table.Add(blockDef)
                 btr.AddNewlyCreatedDBObject(blockDef, True)
 
-                Dim day As Vector3d = ADb.Ucsxdir
-                Dim dax As Vector3d = ADb.Ucsydir
+                Dim ucs_x_smjer As Vector3d = ADb.Ucsxdir
+                Dim ucs_y_smjer As Vector3d = ADb.Ucsydir
                 ' Crossing the UCS X and Y directions gives the UCS Z direction, which becomes the
                 ' ellipse normal.
-                Dim UCSNormal As Vector3d = day.CrossProduct(dax)
+                Dim UCSNormal As Vector3d = ucs_x_smjer.CrossProduct(ucs_y_smjer)
                 Dim NormalVector As Vector3d = UCSNormal.GetNormal
                 ' The major axis is 0.15 along Y and the radius ratio is 0.5, so the minor
                 ' half-axis is 0.075. The angles 0 to 2π give a closed ellipse.

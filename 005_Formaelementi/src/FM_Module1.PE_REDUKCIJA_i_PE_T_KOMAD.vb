@@ -96,11 +96,11 @@ Partial Module FM_Module1
 
                 ' The rotation is preset so the drag starts from the chosen angle.
                 br1.Rotation = ROTACIJA_OBJEKTA
-                Dim rtx0 As Class_jig = New Class_jig(br1)
+                Dim jig_bloka As Class_jig = New Class_jig(br1)
 
                 Dim ed As Editor = doc.Editor
 
-                ed.Drag(rtx0)
+                ed.Drag(jig_bloka)
 
                 ' Any other value leaves the transaction uncommitted. Nothing is kept then, not
                 ' even a block definition made in this call.
@@ -165,9 +165,9 @@ Partial Module FM_Module1
 
                 ' This is the same name as txDefStr, so the existing definition is used unchanged
                 ' and its geometry is not rebuilt.
-                Dim my_drawing__name As String = "Vcad" & NAREDBA & IME_LEJERA
+                Dim ime_bloka As String = "Vcad" & NAREDBA & IME_LEJERA
 
-                Dim btrId As ObjectId = bt.Item(my_drawing__name)
+                Dim btrId As ObjectId = bt.Item(ime_bloka)
                 ' kreiranje ref. bloka
 
                 Dim br1 As BlockReference = New BlockReference(tacka0, btrId)
@@ -176,11 +176,11 @@ Partial Module FM_Module1
 
                 br1.Rotation = ROTACIJA_OBJEKTA
 
-                Dim rtx0 As Class_jig = New Class_jig(br1)
+                Dim jig_bloka As Class_jig = New Class_jig(br1)
 
                 Dim ed As Editor = doc.Editor
 
-                ed.Drag(rtx0)
+                ed.Drag(jig_bloka)
 
                 ' This works like the first branch, but the block definition already exists, so an
                 ' abandoned drag discards only the reference.
@@ -310,11 +310,11 @@ Partial Module FM_Module1
                 identifikator = 0
 
                 br1.Rotation = ROTACIJA_OBJEKTA
-                Dim rtx0 As Class_jig = New Class_jig(br1)
+                Dim jig_bloka As Class_jig = New Class_jig(br1)
 
                 Dim ed As Editor = doc.Editor
 
-                ed.Drag(rtx0)
+                ed.Drag(jig_bloka)
 
                 ' Any other value leaves the transaction uncommitted, and the new definition is
                 ' discarded as well.
@@ -375,9 +375,9 @@ Partial Module FM_Module1
 
             Else
 
-                Dim my_drawing__name As String = "Vcad" & NAREDBA & IME_LEJERA
+                Dim ime_bloka As String = "Vcad" & NAREDBA & IME_LEJERA
 
-                Dim btrId As ObjectId = bt.Item(my_drawing__name)
+                Dim btrId As ObjectId = bt.Item(ime_bloka)
                 ' kreiranje ref. bloka
 
                 Dim br1 As BlockReference = New BlockReference(tacka0, btrId)
@@ -386,11 +386,11 @@ Partial Module FM_Module1
 
                 br1.Rotation = ROTACIJA_OBJEKTA
 
-                Dim rtx0 As Class_jig = New Class_jig(br1)
+                Dim jig_bloka As Class_jig = New Class_jig(br1)
 
                 Dim ed As Editor = doc.Editor
 
-                ed.Drag(rtx0)
+                ed.Drag(jig_bloka)
 
                 ' The existing definition is reused, so an abandoned drag discards only the
                 ' reference.

@@ -20,18 +20,18 @@ Partial Module FM_Module1
         Dim tocka1 As New Point3d(0.0, 0.0, 0.0)
 
         Using vcadtrans As Transaction = VcadBaza.TransactionManager.StartTransaction
-            Dim odgovor As BlockTable
-            odgovor = vcadtrans.GetObject(VcadBaza.BlockTableId, OpenMode.ForRead)
+            Dim tablica_blokova As BlockTable
+            tablica_blokova = vcadtrans.GetObject(VcadBaza.BlockTableId, OpenMode.ForRead)
             ' If the definition already exists, its stored geometry is reused as is. Changing the
             ' circles below has no effect on drawings that already hold this block name.
-            If odgovor.Has("Vcad" & NAREDBA & IME_LEJERA) = False Then
-                odgovor.UpgradeOpen()
+            If tablica_blokova.Has("Vcad" & NAREDBA & IME_LEJERA) = False Then
+                tablica_blokova.UpgradeOpen()
                 Dim zapis As New BlockTableRecord
                 zapis.Name = "Vcad" & NAREDBA & IME_LEJERA
                 ' With Explodable set to False, references to this block cannot be exploded, so
                 ' the attached XData stays on a single entity.
                 zapis.Explodable = False
-                odgovor.Add(zapis)
+                tablica_blokova.Add(zapis)
                 vcadtrans.AddNewlyCreatedDBObject(zapis, True)
 
                 ' Both circles are centred on the block origin, so the insertion point the user
@@ -50,15 +50,15 @@ Partial Module FM_Module1
                 zapis.AppendEntity(krug1)
                 vcadtrans.AddNewlyCreatedDBObject(krug1, True)
 
-                Dim vrijednost As ObjectId = odgovor(zapis.Name)
-                Dim blokcina As New BlockReference(tocka1, vrijednost)
+                Dim id_bloka As ObjectId = tablica_blokova(zapis.Name)
+                Dim blokcina As New BlockReference(tocka1, id_bloka)
                 ' identifikator is reset before every drag. Only a value of 1 after Drag leads to
                 ' insertion, so a stale 1 from an earlier call must not carry over.
                 identifikator = 0
                 blokcina.Rotation = ROTACIJA_OBJEKTA
                 Dim jig As New Class_jig(blokcina)
-                Dim opseg As Editor = AktivniDokument.Editor
-                opseg.Drag(jig)
+                Dim urednik As Editor = AktivniDokument.Editor
+                urednik.Drag(jig)
                 ' If identifikator is not 1, the Using block ends without Commit and the
                 ' transaction is aborted. This also discards the block definition created above,
                 ' so a cancelled placement leaves nothing in the drawing.
@@ -90,8 +90,8 @@ Partial Module FM_Module1
                     podaci.SetValue(New TypedValue(1000, "0"), 8)
                     podaci.SetValue(New TypedValue(1000, "0"), 9)
                     podaci.SetValue(New TypedValue(1000, "0"), 10)
-                    Dim iskaznice As New ResultBuffer(podaci)
-                    blokcina.XData = iskaznice
+                    Dim spremnik_podataka As New ResultBuffer(podaci)
+                    blokcina.XData = spremnik_podataka
                     ' Keeps the dragged X and Y but drops Z, so the fitting always lies on the XY
                     ' plane.
                     blokcina.Position = New Point3d(blokcina.Position.X, blokcina.Position.Y, 0.0)
@@ -101,7 +101,7 @@ Partial Module FM_Module1
                     blokcina.SetDatabaseDefaults(VcadBaza)
                     blokcina.Layer = IME_LEJERA
                     Dim blokzapis As BlockTableRecord
-                    blokzapis = vcadtrans.GetObject(odgovor(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
+                    blokzapis = vcadtrans.GetObject(tablica_blokova(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
                     blokzapis.Origin = tocka1
                     blokzapis.AppendEntity(blokcina)
                     vcadtrans.AddNewlyCreatedDBObject(blokcina, True)
@@ -116,13 +116,13 @@ Partial Module FM_Module1
                 'bloček postoji pa se koristi
                 Dim nazivbloka As String
                 nazivbloka = "Vcad" & NAREDBA & IME_LEJERA
-                Dim vrijednost As ObjectId = odgovor(nazivbloka)
-                Dim blokcina As New BlockReference(tocka1, vrijednost)
+                Dim id_bloka As ObjectId = tablica_blokova(nazivbloka)
+                Dim blokcina As New BlockReference(tocka1, id_bloka)
                 identifikator = 0
                 blokcina.Rotation = ROTACIJA_OBJEKTA
                 Dim jig As New Class_jig(blokcina)
-                Dim opseg As Editor = AktivniDokument.Editor
-                opseg.Drag(jig)
+                Dim urednik As Editor = AktivniDokument.Editor
+                urednik.Drag(jig)
                 ' Same placement and tagging as the first branch. The only difference is that no
                 ' new definition is created here, so a cancelled drag adds nothing.
                 If identifikator = 1 Then
@@ -148,13 +148,13 @@ Partial Module FM_Module1
                     podaci.SetValue(New TypedValue(1000, "0"), 8)
                     podaci.SetValue(New TypedValue(1000, "0"), 9)
                     podaci.SetValue(New TypedValue(1000, "0"), 10)
-                    Dim iskaznice As New ResultBuffer(podaci)
-                    blokcina.XData = iskaznice
+                    Dim spremnik_podataka As New ResultBuffer(podaci)
+                    blokcina.XData = spremnik_podataka
                     blokcina.Position = New Point3d(blokcina.Position.X, blokcina.Position.Y, 0.0)
                     blokcina.SetDatabaseDefaults(VcadBaza)
                     blokcina.Layer = IME_LEJERA
                     Dim blokzapis As BlockTableRecord
-                    blokzapis = vcadtrans.GetObject(odgovor(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
+                    blokzapis = vcadtrans.GetObject(tablica_blokova(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
                     blokzapis.AppendEntity(blokcina)
                     vcadtrans.AddNewlyCreatedDBObject(blokcina, True)
                     vcadtrans.Commit()
@@ -188,14 +188,14 @@ Partial Module FM_Module1
         Dim tocka9 As Point3d
         Dim tocka12 As Point3d
         Using vcadtrans As Transaction = VcadBaza.TransactionManager.StartTransaction
-            Dim odgovor As BlockTable
-            odgovor = vcadtrans.GetObject(VcadBaza.BlockTableId, OpenMode.ForRead)
-            If odgovor.Has("Vcad" & NAREDBA & IME_LEJERA) = False Then
-                odgovor.UpgradeOpen()
+            Dim tablica_blokova As BlockTable
+            tablica_blokova = vcadtrans.GetObject(VcadBaza.BlockTableId, OpenMode.ForRead)
+            If tablica_blokova.Has("Vcad" & NAREDBA & IME_LEJERA) = False Then
+                tablica_blokova.UpgradeOpen()
                 Dim zapis As New BlockTableRecord
                 zapis.Name = "Vcad" & NAREDBA & IME_LEJERA
                 zapis.Explodable = False
-                odgovor.Add(zapis)
+                tablica_blokova.Add(zapis)
                 vcadtrans.AddNewlyCreatedDBObject(zapis, True)
 
                 ' PolarPoint returns Object. Each result is checked for Nothing before it is
@@ -237,15 +237,15 @@ Partial Module FM_Module1
                 zapis.AppendEntity(pravac1)
                 vcadtrans.AddNewlyCreatedDBObject(pravac1, True)
 
-                Dim vrijednost As ObjectId = odgovor(zapis.Name)
-                Dim blokcina As New BlockReference(tocka1, vrijednost)
+                Dim id_bloka As ObjectId = tablica_blokova(zapis.Name)
+                Dim blokcina As New BlockReference(tocka1, id_bloka)
                 identifikator = 0
                 ' BlockReference.Rotation is in radians, so ROTACIJA_OBJEKTA must be given in
                 ' radians.
                 blokcina.Rotation = ROTACIJA_OBJEKTA
                 Dim jig As New Class_jig(blokcina)
-                Dim opseg As Editor = AktivniDokument.Editor
-                opseg.Drag(jig)
+                Dim urednik As Editor = AktivniDokument.Editor
+                urednik.Drag(jig)
                 ' As with the hydrant, a drag that does not leave identifikator at 1 aborts the
                 ' transaction, along with the definition just built.
                 If identifikator = 1 Then
@@ -271,13 +271,13 @@ Partial Module FM_Module1
                     podaci.SetValue(New TypedValue(1000, "0"), 8)
                     podaci.SetValue(New TypedValue(1000, "0"), 9)
                     podaci.SetValue(New TypedValue(1000, "0"), 10)
-                    Dim iskaznice As New ResultBuffer(podaci)
-                    blokcina.XData = iskaznice
+                    Dim spremnik_podataka As New ResultBuffer(podaci)
+                    blokcina.XData = spremnik_podataka
                     blokcina.Position = New Point3d(blokcina.Position.X, blokcina.Position.Y, 0.0)
                     blokcina.SetDatabaseDefaults(VcadBaza)
                     blokcina.Layer = IME_LEJERA
                     Dim blokzapis As BlockTableRecord
-                    blokzapis = vcadtrans.GetObject(odgovor(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
+                    blokzapis = vcadtrans.GetObject(tablica_blokova(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
                     blokzapis.Origin = tocka1
                     blokzapis.AppendEntity(blokcina)
                     vcadtrans.AddNewlyCreatedDBObject(blokcina, True)
@@ -292,13 +292,13 @@ Partial Module FM_Module1
                 'bloček postoji pa se koristi
                 Dim nazivbloka As String
                 nazivbloka = "Vcad" & NAREDBA & IME_LEJERA
-                Dim vrijednost As ObjectId = odgovor(nazivbloka)
-                Dim blokcina As New BlockReference(tocka1, vrijednost)
+                Dim id_bloka As ObjectId = tablica_blokova(nazivbloka)
+                Dim blokcina As New BlockReference(tocka1, id_bloka)
                 identifikator = 0
                 blokcina.Rotation = ROTACIJA_OBJEKTA
                 Dim jig As New Class_jig(blokcina)
-                Dim opseg As Editor = AktivniDokument.Editor
-                opseg.Drag(jig)
+                Dim urednik As Editor = AktivniDokument.Editor
+                urednik.Drag(jig)
                 ' This is the reuse branch. The geometry comes from the existing definition, so
                 ' the KUT values and distances above are not used here.
                 If identifikator = 1 Then
@@ -324,13 +324,13 @@ Partial Module FM_Module1
                     podaci.SetValue(New TypedValue(1000, "0"), 8)
                     podaci.SetValue(New TypedValue(1000, "0"), 9)
                     podaci.SetValue(New TypedValue(1000, "0"), 10)
-                    Dim iskaznice As New ResultBuffer(podaci)
-                    blokcina.XData = iskaznice
+                    Dim spremnik_podataka As New ResultBuffer(podaci)
+                    blokcina.XData = spremnik_podataka
                     blokcina.Position = New Point3d(blokcina.Position.X, blokcina.Position.Y, 0.0)
                     blokcina.SetDatabaseDefaults(VcadBaza)
                     blokcina.Layer = IME_LEJERA
                     Dim blokzapis As BlockTableRecord
-                    blokzapis = vcadtrans.GetObject(odgovor(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
+                    blokzapis = vcadtrans.GetObject(tablica_blokova(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
                     blokzapis.AppendEntity(blokcina)
                     vcadtrans.AddNewlyCreatedDBObject(blokcina, True)
                     vcadtrans.Commit()

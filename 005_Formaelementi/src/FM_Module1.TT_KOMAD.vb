@@ -92,8 +92,8 @@ Partial Module FM_Module1
                 l1.Layer = IME_LEJERA
                 btr.AppendEntity(l1)
                 trans.AddNewlyCreatedDBObject(l1, True)
-                Dim lejerID As ObjectId = bt(btr.Name)
-                Dim ikona = New BlockReference(initPoint, lejerID)
+                Dim id_bloka As ObjectId = bt(btr.Name)
+                Dim ikona = New BlockReference(initPoint, id_bloka)
                 ' Reset before the drag so a value left by an earlier placement cannot make this
                 ' drag count as accepted.
                 identifikator = 0
@@ -149,8 +149,8 @@ Partial Module FM_Module1
                 End If
             Else
                 Dim imebl = "Vcad" & NAREDBA & IME_LEJERA
-                Dim lejerID As ObjectId = bt(imebl)
-                Dim ikona = New BlockReference(initPoint, lejerID)
+                Dim id_bloka As ObjectId = bt(imebl)
+                Dim ikona = New BlockReference(initPoint, id_bloka)
                 identifikator = 0
                 ikona.Rotation = ROTACIJA_OBJEKTA
                 Dim ikona_jig = New Class_jig(ikona)

@@ -22,7 +22,7 @@ Partial Module FM_Module1
             Dim id As ObjectId
             Dim linija As Line
             Dim desno, lijevo, vrh, desnoGore, lijevoGore, vrhGore, desnoDole, lijevoDole, vrhDole As Point3d
-            Dim dokred As BlockTableRecord
+            Dim prostor_modela As BlockTableRecord
             bt = t.GetObject(db.BlockTableId, OpenMode.ForRead)
             ' The block name joins the command and layer names, so each such pair gets its own
             ' definition. An existing definition is reused as it is and is not redrawn.
@@ -121,9 +121,9 @@ Partial Module FM_Module1
                     bref.Position = New Point3d(bref.Position.X, bref.Position.Y, 0)
                     bref.SetDatabaseDefaults(db)
                     bref.Layer = IME_LEJERA
-                    dokred = t.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
-                    dokred.Origin = teziste
-                    dokred.AppendEntity(bref)
+                    prostor_modela = t.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
+                    prostor_modela.Origin = teziste
+                    prostor_modela.AppendEntity(bref)
                     t.AddNewlyCreatedDBObject(bref, True)
                     t.Commit()
                     rat.Dispose()
@@ -173,8 +173,8 @@ Partial Module FM_Module1
                     bref.Position = New Point3d(bref.Position.X, bref.Position.Y, 0)
                     bref.SetDatabaseDefaults(db)
                     bref.Layer = IME_LEJERA
-                    dokred = t.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
-                    dokred.AppendEntity(bref)
+                    prostor_modela = t.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
+                    prostor_modela.AppendEntity(bref)
                     t.AddNewlyCreatedDBObject(bref, True)
                     t.Commit()
                     rat.Dispose()

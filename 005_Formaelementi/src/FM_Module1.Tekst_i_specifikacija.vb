@@ -82,15 +82,15 @@ Partial Module FM_Module1
                         End If
 
                         Dim brow As Integer = 0
-                        Dim rb_______ As ResultBuffer
-                        rb_______ = br.GetXDataForApplication("VcadShema")
+                        Dim xdata_sheme As ResultBuffer
+                        xdata_sheme = br.GetXDataForApplication("VcadShema")
                         Dim tv As DB.TypedValue
                         ' In an XData buffer the first value is the application name, and
                         ' positions 1 to 10 hold the fields in a fixed order. Fields past position
                         ' 10 are ignored. Fields that are absent keep their empty defaults. The
                         ' label's name, profile and pressure are positions 1 to 3, where the
                         ' element routines write them.
-                        For Each tv In rb_______
+                        For Each tv In xdata_sheme
                             If (brow = 0) Then
                                 kontola1 = tv.Value.ToString
                             End If
@@ -383,12 +383,12 @@ Partial Module FM_Module1
                         tr.AddNewlyCreatedDBObject(ratr, True)
                     End If
                     Dim brow As Integer = 0
-                    Dim rb_______ As ResultBuffer
-                    rb_______ = br.GetXDataForApplication("VcadShema")
+                    Dim xdata_sheme As ResultBuffer
+                    xdata_sheme = br.GetXDataForApplication("VcadShema")
                     Dim tv As DB.TypedValue
                     ' Same position layout as in ispis_teksta2. Position 0, the application name,
                     ' is not read here.
-                    For Each tv In rb_______
+                    For Each tv In xdata_sheme
                         If (brow = 1) Then
                             oznaka_priklj = tv.Value.ToString
                         End If
@@ -424,8 +424,8 @@ Partial Module FM_Module1
                     ' Formatting 0.6 with the current culture shows its decimal separator as the
                     ' second character ("0.6" or "0,6"). Every stored value is rewritten to use
                     ' that separator, so the grid keys and the later matching see one form.
-                    Dim test As Double = 0.6
-                    If (Mid(test.ToString, 2, 1) = ".") Then
+                    Dim probni_broj As Double = 0.6
+                    If (Mid(probni_broj.ToString, 2, 1) = ".") Then
                         oznaka_priklj = oznaka_priklj.Replace(",", ".")
                         prom_cijevi = prom_cijevi.Replace(",", ".")
                         kosina = kosina.Replace(",", ".")
@@ -437,7 +437,7 @@ Partial Module FM_Module1
                         materijal = materijal.Replace(",", ".")
                         prom_cijevi_ZB = prom_cijevi_ZB.Replace(",", ".")
                     End If
-                    If (Mid(test.ToString, 2, 1) = ",") Then
+                    If (Mid(probni_broj.ToString, 2, 1) = ",") Then
                         oznaka_priklj = oznaka_priklj.Replace(".", ",")
                         prom_cijevi = prom_cijevi.Replace(".", ",")
                         kosina = kosina.Replace(".", ",")

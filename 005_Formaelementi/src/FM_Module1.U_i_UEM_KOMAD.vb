@@ -239,23 +239,23 @@ Partial Module FM_Module1
                 bt.Add(btr)
                 tr.AddNewlyCreatedDBObject(btr, True)
 
-                ' test = (0.075, 0). The arc centres are at (0.075, -0.15) and (0.075, 0.15) with
-                ' radius 0.15, so both circles pass through test.
-                Dim test As Point3d = PolarPoint(startPt, KUT0, (75 / 1000))
-                Dim test2 As Point3d = PolarPoint(test, KUT270, (150 / 1000))
+                ' dodirna_tocka = (0.075, 0). The arc centres are at (0.075, -0.15) and (0.075, 0.15) with
+                ' radius 0.15, so both circles pass through dodirna_tocka.
+                Dim dodirna_tocka As Point3d = PolarPoint(startPt, KUT0, (75 / 1000))
+                Dim centar_donjeg_luka As Point3d = PolarPoint(dodirna_tocka, KUT270, (150 / 1000))
 
-                Dim ar1 As New Arc(test2, (150 / 1000), KUT90, KUT180)
+                Dim ar1 As New Arc(centar_donjeg_luka, (150 / 1000), KUT90, KUT180)
                 ar1.SetDatabaseDefaults(db)
                 btr.AppendEntity(ar1)
                 tr.AddNewlyCreatedDBObject(ar1, True)
 
-                Dim ar2 As New Arc((PolarPoint(test, KUT90, (150 / 1000))), (150 / 1000), KUT180, KUT270)
+                Dim ar2 As New Arc((PolarPoint(dodirna_tocka, KUT90, (150 / 1000))), (150 / 1000), KUT180, KUT270)
                 ar2.SetDatabaseDefaults(db)
                 btr.AppendEntity(ar2)
                 tr.AddNewlyCreatedDBObject(ar2, True)
 
-                Dim lnUVV1 As Point3d = PolarPoint(test, KUT90, (240 / 1000))
-                Dim lnUVV2 As Point3d = PolarPoint(test, KUT270, (240 / 1000))
+                Dim lnUVV1 As Point3d = PolarPoint(dodirna_tocka, KUT90, (240 / 1000))
+                Dim lnUVV2 As Point3d = PolarPoint(dodirna_tocka, KUT270, (240 / 1000))
 
                 Dim ln5 As New Line(lnUVV1, lnUVV2)
                 ln5.SetDatabaseDefaults(db)

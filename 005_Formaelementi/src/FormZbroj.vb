@@ -30,7 +30,7 @@ Public Class FormZbroj
         Dim acDoc As Document = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
         Dim docDB As Database = acDoc.Database
 
-        Dim minx As Point3d
+        Dim gornja_lijeva_tocka As Point3d
         ' Every length and text height is multiplied by this, so changing it scales the whole
         ' table: 4 units per column, 2 for the header and 1 per data row.
         Dim scalefactor As Integer = 1
@@ -53,9 +53,9 @@ Public Class FormZbroj
             Dim ppo As New PromptPointOptions("")
             ppo.Message = vbLf & "Oznacite gornju lijevu tocku tablice (ili pritisnite ESC za izlaz): "
             Dim ppr As PromptPointResult = acDoc.Editor.GetPoint(ppo)
-            minx = ppr.Value
+            gornja_lijeva_tocka = ppr.Value
 
-            Dim p1 As New Point3d(minx.X, minx.Y, 0)
+            Dim p1 As New Point3d(gornja_lijeva_tocka.X, gornja_lijeva_tocka.Y, 0)
 
             ' Without a point the transaction is discarded before anything is appended, so the
             ' drawing stays unchanged.
