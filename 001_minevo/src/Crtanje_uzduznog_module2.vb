@@ -123,7 +123,7 @@ Partial Module crtanje_uzduznog_module
                 ObjIdCol_KAN = New ObjectIdCollection(set_ev.GetObjectIds)
                 For Each psuID In ObjIdCol_KAN
                     Dim psu As Entity = tr.GetObject(psuID, OpenMode.ForRead)
-                    Dim xxx As Integer = 0
+                    Dim pozicija_xdata As Integer = 0
                     ' PronaÄ‘i XData filter
                     Dim psu_rb As ResultBuffer = psu.GetXDataForApplication("ESScad_KANAL" & br_kanala & "")
                     ' A channel circle without its own XData ends the run with False, before any
@@ -138,25 +138,25 @@ Partial Module crtanje_uzduznog_module
                     ' circle read.
                     Dim c As Integer = 0
                     Dim a As Integer = 0
-                    ' Index 0 of an XData buffer is the application name itself, so xxx = 1 is the
+                    ' Index 0 of an XData buffer is the application name itself, so pozicija_xdata = 1 is the
                     ' first stored value: the semicolon list of element names.
                     For Each tv In psu_rb
                         ' Ispisi XData Way
-                        If xxx = 1 Then
+                        If pozicija_xdata = 1 Then
                             Dim psu_val As String
                             psu_val = tv.Value.ToString
                             ' Element names come in channel order, and that order decides the slot
                             ' a each manhole or pipe takes in the lists.
-                            Dim akan() As String = psu_val.Split(";")
-                            Dim i_akan As Integer
-                            For i_akan = 0 To UBound(akan)
+                            Dim elementi_kanala() As String = psu_val.Split(";")
+                            Dim i_elementa As Integer
+                            For i_elementa = 0 To UBound(elementi_kanala)
                                 Dim ObjIdCol1 As New ObjectIdCollection
                                 Dim sfTv1(1) As TypedValue
                                 sfTv1.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESScad"), 0)
                                 ' Both application names sit in the filter, so only entities
                                 ' carrying ElneVo XData and XData named after this list element
                                 ' are selected.
-                                sfTv1.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, akan(i_akan)), 1)
+                                sfTv1.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, elementi_kanala(i_elementa)), 1)
                                 Dim sf1 As SelectionFilter = New SelectionFilter(sfTv1)
                                 Dim ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
                                 Dim prSr1 As PromptSelectionResult = ed.SelectAll(sf1)
@@ -279,7 +279,7 @@ Partial Module crtanje_uzduznog_module
                                         ' Every value is rewritten to that separator so CDbl
                                         ' parses it whichever separator the XData was saved with.
                                         ' dValue0 is not converted; it is compared verbatim with
-                                        ' akan(i_akan) below.
+                                        ' elementi_kanala(i_elementa) below.
                                         If Mid(q1.ToString, 2, 1) = "." Then
                                             dValue1 = dValue1.Replace(",", ".")
                                             Id_string = Id_string.Replace(",", ".")
@@ -343,7 +343,7 @@ Partial Module crtanje_uzduznog_module
                                             tip_cijevi = tip_cijevi.Replace(".", ",")
                                         End If
                                         ' Rješavanje PVC kanala;
-                                        If dValue0 = akan(i_akan) Then
+                                        If dValue0 = elementi_kanala(i_elementa) Then
                                             ' Only the entity whose first value equals the listed
                                             ' name is used. Manholes fill the depth and pit lists;
                                             ' pipes, in the CIJEV branch below, fill the DN lists.
@@ -424,7 +424,7 @@ Partial Module crtanje_uzduznog_module
                                                 list2_revizijsko_okno(a) = dValue0
                                                 ' The first listed element gets position 0, so
                                                 ' section lengths measure from it.
-                                                If i_akan = 0 Then
+                                                If i_elementa = 0 Then
                                                     list2_DN_cijev(a) = ("0")
                                                 Else
                                                     list2_DN_cijev(a) = (Aksijalni_razmak)
@@ -474,7 +474,7 @@ Partial Module crtanje_uzduznog_module
                                 End If
                             Next
                         End If
-                        xxx = xxx + 1
+                        pozicija_xdata = pozicija_xdata + 1
                     Next
                 Next
                 Dim bt As BlockTable = CType(tr.GetObject(db.BlockTableId, _
@@ -505,8 +505,8 @@ Partial Module crtanje_uzduznog_module
 
                         Form_iskop2.DataGridView1.Rows.Add()
                         If i <> 1 Then
-                            Dim eff As Integer = (i Mod 2)
-                            If eff = 0 Then Form_iskop2.DataGridView1.Rows(i).DefaultCellStyle.BackColor = Color.Aqua
+                            Dim parnost_reda As Integer = (i Mod 2)
+                            If parnost_reda = 0 Then Form_iskop2.DataGridView1.Rows(i).DefaultCellStyle.BackColor = Color.Aqua
                         End If
 
                         Dim eff1 As Integer = 0
@@ -930,75 +930,75 @@ Partial Module crtanje_uzduznog_module
                 For j = 0 To (trenutna_y)
                     ' ZBROJ 1;
                     If Form_iskop2.DataGridView1.Rows(j).Cells(4).Value = ("") Or Form_iskop2.DataGridView1.Rows(j).Cells(4).Value = VariantType.Empty Then GoTo meta_meta
-                    Dim udx5 As String = Form_iskop2.DataGridView1.Rows(j).Cells(4).Value
+                    Dim tekst_celije As String = Form_iskop2.DataGridView1.Rows(j).Cells(4).Value
                     Dim q1 As Double = (0.6)
-                    If Mid(q1.ToString, 2, 1) = "." Then udx5 = udx5.Replace(",", ".")
-                    If Mid(q1.ToString, 2, 1) = "," Then udx5 = udx5.Replace(".", ",")
-                    ZB = ZB + CDbl(udx5)
+                    If Mid(q1.ToString, 2, 1) = "." Then tekst_celije = tekst_celije.Replace(",", ".")
+                    If Mid(q1.ToString, 2, 1) = "," Then tekst_celije = tekst_celije.Replace(".", ",")
+                    ZB = ZB + CDbl(tekst_celije)
 meta_meta:
                     ' ZBROJ 2;
                     If Form_iskop2.DataGridView1.Rows(j).Cells(7).Value = ("") Or Form_iskop2.DataGridView1.Rows(j).Cells(7).Value = VariantType.Empty Then GoTo meta_meta1
-                    Dim udx5_1 As String = Form_iskop2.DataGridView1.Rows(j).Cells(7).Value
+                    Dim tekst_celije_1 As String = Form_iskop2.DataGridView1.Rows(j).Cells(7).Value
                     Dim q1_1 As Double = (0.6)
-                    If Mid(q1_1.ToString, 2, 1) = "." Then udx5_1 = udx5_1.Replace(",", ".")
-                    If Mid(q1_1.ToString, 2, 1) = "," Then udx5_1 = udx5_1.Replace(".", ",")
-                    ZB1 = ZB1 + CDbl(udx5_1)
+                    If Mid(q1_1.ToString, 2, 1) = "." Then tekst_celije_1 = tekst_celije_1.Replace(",", ".")
+                    If Mid(q1_1.ToString, 2, 1) = "," Then tekst_celije_1 = tekst_celije_1.Replace(".", ",")
+                    ZB1 = ZB1 + CDbl(tekst_celije_1)
 meta_meta1:
                     'ZBROJ 3; 
                     If Form_iskop2.DataGridView1.Rows(j).Cells(8).Value = ("") Or Form_iskop2.DataGridView1.Rows(j).Cells(8).Value = VariantType.Empty Then GoTo meta_meta2
-                    Dim udx5_2 As String = Form_iskop2.DataGridView1.Rows(j).Cells(8).Value
+                    Dim tekst_celije_2 As String = Form_iskop2.DataGridView1.Rows(j).Cells(8).Value
                     Dim q1_2 As Double = (0.6)
-                    If Mid(q1_2.ToString, 2, 1) = "." Then udx5_2 = udx5_2.Replace(",", ".")
-                    If Mid(q1_2.ToString, 2, 1) = "," Then udx5_2 = udx5_2.Replace(".", ",")
-                    ZB2 = ZB2 + CDbl(udx5_2)
+                    If Mid(q1_2.ToString, 2, 1) = "." Then tekst_celije_2 = tekst_celije_2.Replace(",", ".")
+                    If Mid(q1_2.ToString, 2, 1) = "," Then tekst_celije_2 = tekst_celije_2.Replace(".", ",")
+                    ZB2 = ZB2 + CDbl(tekst_celije_2)
 meta_meta2:
                     'ZBROJ 4;
                     If Form_iskop2.DataGridView1.Rows(j).Cells(9).Value = ("") Or Form_iskop2.DataGridView1.Rows(j).Cells(9).Value = VariantType.Empty Then GoTo meta_meta3
-                    Dim udx5_3 As String = Form_iskop2.DataGridView1.Rows(j).Cells(9).Value
+                    Dim tekst_celije_3 As String = Form_iskop2.DataGridView1.Rows(j).Cells(9).Value
                     Dim q1_3 As Double = (0.6)
-                    If Mid(q1_3.ToString, 2, 1) = "." Then udx5_3 = udx5_3.Replace(",", ".")
-                    If Mid(q1_3.ToString, 2, 1) = "," Then udx5_3 = udx5_3.Replace(".", ",")
-                    ZB3 = ZB3 + CDbl(udx5_3)
+                    If Mid(q1_3.ToString, 2, 1) = "." Then tekst_celije_3 = tekst_celije_3.Replace(",", ".")
+                    If Mid(q1_3.ToString, 2, 1) = "," Then tekst_celije_3 = tekst_celije_3.Replace(".", ",")
+                    ZB3 = ZB3 + CDbl(tekst_celije_3)
 meta_meta3:
                     'ZBROJ 5;
                     If Form_iskop2.DataGridView1.Rows(j).Cells(12).Value = ("") Or Form_iskop2.DataGridView1.Rows(j).Cells(12).Value = VariantType.Empty Then GoTo meta_meta4
-                    Dim udx5_4 As String = Form_iskop2.DataGridView1.Rows(j).Cells(12).Value
+                    Dim tekst_celije_4 As String = Form_iskop2.DataGridView1.Rows(j).Cells(12).Value
                     Dim q1_4 As Double = (0.6)
-                    If Mid(q1_4.ToString, 2, 1) = "." Then udx5_4 = udx5_4.Replace(",", ".")
-                    If Mid(q1_4.ToString, 2, 1) = "," Then udx5_4 = udx5_4.Replace(".", ",")
-                    ZB4 = ZB4 + CDbl(udx5_4)
+                    If Mid(q1_4.ToString, 2, 1) = "." Then tekst_celije_4 = tekst_celije_4.Replace(",", ".")
+                    If Mid(q1_4.ToString, 2, 1) = "," Then tekst_celije_4 = tekst_celije_4.Replace(".", ",")
+                    ZB4 = ZB4 + CDbl(tekst_celije_4)
 meta_meta4:
                     'ZBROJ 6;
                     If Form_iskop2.DataGridView1.Rows(j).Cells(13).Value = ("") Or Form_iskop2.DataGridView1.Rows(j).Cells(13).Value = VariantType.Empty Then GoTo meta_meta5
-                    Dim udx5_5 As String = Form_iskop2.DataGridView1.Rows(j).Cells(13).Value
+                    Dim tekst_celije_5 As String = Form_iskop2.DataGridView1.Rows(j).Cells(13).Value
                     Dim q1_5 As Double = (0.6)
-                    If Mid(q1_5.ToString, 2, 1) = "." Then udx5_5 = udx5_5.Replace(",", ".")
-                    If Mid(q1_5.ToString, 2, 1) = "," Then udx5_5 = udx5_5.Replace(".", ",")
-                    ZB5 = ZB5 + CDbl(udx5_5)
+                    If Mid(q1_5.ToString, 2, 1) = "." Then tekst_celije_5 = tekst_celije_5.Replace(",", ".")
+                    If Mid(q1_5.ToString, 2, 1) = "," Then tekst_celije_5 = tekst_celije_5.Replace(".", ",")
+                    ZB5 = ZB5 + CDbl(tekst_celije_5)
 meta_meta5:
                     'ZBROJ 7;
                     If Form_iskop2.DataGridView1.Rows(j).Cells(14).Value = ("") Or Form_iskop2.DataGridView1.Rows(j).Cells(14).Value = VariantType.Empty Then GoTo meta_meta6
-                    Dim udx5_6 As String = Form_iskop2.DataGridView1.Rows(j).Cells(14).Value
+                    Dim tekst_celije_6 As String = Form_iskop2.DataGridView1.Rows(j).Cells(14).Value
                     Dim q1_6 As Double = (0.6)
-                    If Mid(q1_6.ToString, 2, 1) = "." Then udx5_6 = udx5_6.Replace(",", ".")
-                    If Mid(q1_6.ToString, 2, 1) = "," Then udx5_6 = udx5_6.Replace(".", ",")
-                    ZB6 = ZB6 + CDbl(udx5_6)
+                    If Mid(q1_6.ToString, 2, 1) = "." Then tekst_celije_6 = tekst_celije_6.Replace(",", ".")
+                    If Mid(q1_6.ToString, 2, 1) = "," Then tekst_celije_6 = tekst_celije_6.Replace(".", ",")
+                    ZB6 = ZB6 + CDbl(tekst_celije_6)
 meta_meta6:
                     'ZBROJ 8;
                     If Form_iskop2.DataGridView1.Rows(j).Cells(15).Value = ("") Or Form_iskop2.DataGridView1.Rows(j).Cells(15).Value = VariantType.Empty Then GoTo meta_meta7
-                    Dim udx5_7 As String = Form_iskop2.DataGridView1.Rows(j).Cells(15).Value
+                    Dim tekst_celije_7 As String = Form_iskop2.DataGridView1.Rows(j).Cells(15).Value
                     Dim q1_7 As Double = (0.6)
-                    If Mid(q1_7.ToString, 2, 1) = "." Then udx5_7 = udx5_7.Replace(",", ".")
-                    If Mid(q1_7.ToString, 2, 1) = "," Then udx5_7 = udx5_7.Replace(".", ",")
-                    ZB7 = ZB7 + CDbl(udx5_7)
+                    If Mid(q1_7.ToString, 2, 1) = "." Then tekst_celije_7 = tekst_celije_7.Replace(",", ".")
+                    If Mid(q1_7.ToString, 2, 1) = "," Then tekst_celije_7 = tekst_celije_7.Replace(".", ",")
+                    ZB7 = ZB7 + CDbl(tekst_celije_7)
 meta_meta7:
                     'ZBROJ 9;
                     If Form_iskop2.DataGridView1.Rows(j).Cells(16).Value = ("") Or Form_iskop2.DataGridView1.Rows(j).Cells(16).Value = VariantType.Empty Then GoTo meta_meta8
-                    Dim udx5_8 As String = Form_iskop2.DataGridView1.Rows(j).Cells(16).Value
+                    Dim tekst_celije_8 As String = Form_iskop2.DataGridView1.Rows(j).Cells(16).Value
                     Dim q1_8 As Double = (0.6)
-                    If Mid(q1_8.ToString, 2, 1) = "." Then udx5_8 = udx5_8.Replace(",", ".")
-                    If Mid(q1_8.ToString, 2, 1) = "," Then udx5_8 = udx5_8.Replace(".", ",")
-                    ZB8 = ZB8 + CDbl(udx5_8)
+                    If Mid(q1_8.ToString, 2, 1) = "." Then tekst_celije_8 = tekst_celije_8.Replace(",", ".")
+                    If Mid(q1_8.ToString, 2, 1) = "," Then tekst_celije_8 = tekst_celije_8.Replace(".", ",")
+                    ZB8 = ZB8 + CDbl(tekst_celije_8)
 meta_meta8:
                 Next
 

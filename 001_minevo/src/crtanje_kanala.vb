@@ -26,7 +26,7 @@ Public Class crtanje_kanala
         Dim dx As Double
         Dim dy As Double
         Dim dxy As Double
-        Dim poefic As Integer
+        Dim faktor_jedinice As Integer
         ' Every pass of the loop returns, so this is a single status check. Only a status other
         ' than OK reaches the reset of identifikator_kanal and x_kanala below.
         While myPR.Status = Bricscad.EditorInput.PromptStatus.OK
@@ -39,21 +39,21 @@ Public Class crtanje_kanala
             Dim dy_quadrat As Double = (v_tocka_kanala.Y - stara_v_tr.Y) ^ 2
             Dim distance As Double = Math.Sqrt(dx_quadrat + dy_quadrat)
             ' Sdistanca keeps the unscaled distance in drawing units, rounded to 2 decimals, and
-            ' ignores poefic.
+            ' ignores faktor_jedinice.
             Sdistanca = Math.Round(distance, 2)
             If ESS_SIT = "m" Then
-                poefic = 1
+                faktor_jedinice = 1
             Else
-                poefic = 100
+                faktor_jedinice = 100
 
             End If
             dx = ((v_tocka_kanala.X - stara_v_tr.X) ^ 2)
             dy = ((v_tocka_kanala.Y - stara_v_tr.Y) ^ 2)
             dxy = Math.Sqrt(dx + dy)
             distance = Math.Round(dxy, 2)
-            ' With poefic 100, a raw distance of 123.456 rounds to 123.46, then divides to 1.2346
+            ' With faktor_jedinice 100, a raw distance of 123.456 rounds to 123.46, then divides to 1.2346
             ' and rounds to 1.23 before it is added to dulj.
-            distance = Math.Round(distance * 1 / poefic, 2)
+            distance = Math.Round(distance * 1 / faktor_jedinice, 2)
 
             ' The reset below comes after this add, so the first accepted point's distance is
             ' thrown away and dulj counts only from the second point on.
@@ -275,12 +275,12 @@ Public Class crtanje_kanala
     End Function
 
     Protected Overrides Function WorldDraw(draw As Teigha.GraphicsInterface.WorldDraw) As Boolean
-        Dim poefic As Integer
+        Dim faktor_jedinice As Integer
 
         If ESS_SIT = "m" Then
-            poefic = 1
+            faktor_jedinice = 1
         Else
-            poefic = 100
+            faktor_jedinice = 100
 
         End If
 
@@ -319,25 +319,25 @@ Public Class crtanje_kanala
             ' Manholes are drawn only when podatak2_kanal equals this text exactly.
             If podatak2_kanal = "REVIZIJSKO OKNO" Then
                 If podatak17_kanal = "OKRUGLO" Then
-                    ' The size is divided by 100 and then scaled by poefic. A size of 80 gives
-                    ' radius 0.4 with poefic 1 and 40 with poefic 100. The outer ring sits 0.06 *
-                    ' poefic further out.
-                    draw.Geometry.Circle(BasePt, (CDec(podatak11_kanal) / 100 * poefic) / 2, Vector3d.ZAxis)
-                    draw.Geometry.Circle(BasePt, (CDec(podatak11_kanal) / 100 * poefic) / 2 + 0.06 * poefic, Vector3d.ZAxis)
+                    ' The size is divided by 100 and then scaled by faktor_jedinice. A size of 80 gives
+                    ' radius 0.4 with faktor_jedinice 1 and 40 with faktor_jedinice 100. The outer ring sits 0.06 *
+                    ' faktor_jedinice further out.
+                    draw.Geometry.Circle(BasePt, (CDec(podatak11_kanal) / 100 * faktor_jedinice) / 2, Vector3d.ZAxis)
+                    draw.Geometry.Circle(BasePt, (CDec(podatak11_kanal) / 100 * faktor_jedinice) / 2 + 0.06 * faktor_jedinice, Vector3d.ZAxis)
                 Else
                     ' The rectangle is found by walking from the centre: up half the height, left
                     ' half the width to the top-left corner, then right, down and left around it.
-                    ' For 100 by 60 with poefic 1, the corners are (±0.5, ±0.3) about the centre.
+                    ' For 100 by 60 with faktor_jedinice 1, the corners are (±0.5, ±0.3) about the centre.
                     ' point1 is only a waypoint and is not drawn.
-                    pointProjekcija = PolarPoint(BasePt, 1.57079633, CDec(podatak12_kanal) / 100 * poefic / 2)
+                    pointProjekcija = PolarPoint(BasePt, 1.57079633, CDec(podatak12_kanal) / 100 * faktor_jedinice / 2)
                     point1 = pointProjekcija
-                    pointProjekcija2 = PolarPoint(point1, 3.14159265, CDec(podatak11_kanal) / 100 * poefic / 2)
+                    pointProjekcija2 = PolarPoint(point1, 3.14159265, CDec(podatak11_kanal) / 100 * faktor_jedinice / 2)
                     point2 = pointProjekcija2
-                    pointProjekcija3 = PolarPoint(point2, 0, CDec(podatak11_kanal) / 100 * poefic)
+                    pointProjekcija3 = PolarPoint(point2, 0, CDec(podatak11_kanal) / 100 * faktor_jedinice)
                     point3 = pointProjekcija3
-                    pointProjekcija4 = PolarPoint(point3, 4.71238898, CDec(podatak12_kanal) / 100 * poefic)
+                    pointProjekcija4 = PolarPoint(point3, 4.71238898, CDec(podatak12_kanal) / 100 * faktor_jedinice)
                     point4 = pointProjekcija4
-                    pointProjekcija5 = PolarPoint(point4, 3.14159265, CDec(podatak11_kanal) / 100 * poefic)
+                    pointProjekcija5 = PolarPoint(point4, 3.14159265, CDec(podatak11_kanal) / 100 * faktor_jedinice)
                     point5 = pointProjekcija5
 
                     draw.Geometry.WorldLine(point2, point3)
@@ -345,17 +345,17 @@ Public Class crtanje_kanala
                     draw.Geometry.WorldLine(point4, point5)
                     draw.Geometry.WorldLine(point5, point2)
 
-                    ' The outer rectangle is 0.1 * poefic larger on every side, so its width and
-                    ' height grow by 0.2 * poefic.
-                    pointProjekcija7 = PolarPoint(BasePt, 1.57079633, CDec(podatak12_kanal) / 100 * poefic / 2 + 0.1 * poefic)
+                    ' The outer rectangle is 0.1 * faktor_jedinice larger on every side, so its width and
+                    ' height grow by 0.2 * faktor_jedinice.
+                    pointProjekcija7 = PolarPoint(BasePt, 1.57079633, CDec(podatak12_kanal) / 100 * faktor_jedinice / 2 + 0.1 * faktor_jedinice)
                     point7 = pointProjekcija7
-                    pointProjekcija2 = PolarPoint(point7, 3.14159265, CDec(podatak11_kanal) / 100 * poefic / 2 + 0.1 * poefic)
+                    pointProjekcija2 = PolarPoint(point7, 3.14159265, CDec(podatak11_kanal) / 100 * faktor_jedinice / 2 + 0.1 * faktor_jedinice)
                     point8 = pointProjekcija2
-                    pointProjekcija3 = PolarPoint(point8, 0, CDec(podatak11_kanal) / 100 * poefic + 0.2 * poefic)
+                    pointProjekcija3 = PolarPoint(point8, 0, CDec(podatak11_kanal) / 100 * faktor_jedinice + 0.2 * faktor_jedinice)
                     point9 = pointProjekcija3
-                    pointProjekcija4 = PolarPoint(point9, 4.71238898, CDec(podatak12_kanal) / 100 * poefic + 0.2 * poefic)
+                    pointProjekcija4 = PolarPoint(point9, 4.71238898, CDec(podatak12_kanal) / 100 * faktor_jedinice + 0.2 * faktor_jedinice)
                     _kut_izmedju_dva_ugla = pointProjekcija4
-                    pointProjekcija5 = PolarPoint(_kut_izmedju_dva_ugla, 3.14159265, CDec(podatak11_kanal) / 100 * poefic + 0.2 * poefic)
+                    pointProjekcija5 = PolarPoint(_kut_izmedju_dva_ugla, 3.14159265, CDec(podatak11_kanal) / 100 * faktor_jedinice + 0.2 * faktor_jedinice)
                     pointProjekcija13 = pointProjekcija5
 
 
@@ -531,18 +531,18 @@ Public Class crtanje_kanala
             ' The end manhole is centred on v_tocka_kanala and stays aligned with the axes.
             If podatak2_kanal = "REVIZIJSKO OKNO" Then
                 If podatak17_kanal = "OKRUGLO" Then
-                    draw.Geometry.Circle(v_tocka_kanala, (CDec(podatak11_kanal) / 100 * poefic) / 2, Vector3d.ZAxis)
-                    draw.Geometry.Circle(v_tocka_kanala, (CDec(podatak11_kanal) / 100 * poefic) / 2 + 0.06 * poefic, Vector3d.ZAxis)
+                    draw.Geometry.Circle(v_tocka_kanala, (CDec(podatak11_kanal) / 100 * faktor_jedinice) / 2, Vector3d.ZAxis)
+                    draw.Geometry.Circle(v_tocka_kanala, (CDec(podatak11_kanal) / 100 * faktor_jedinice) / 2 + 0.06 * faktor_jedinice, Vector3d.ZAxis)
                 Else
-                    pointProjekcija8 = PolarPoint(v_tocka_kanala, 1.57079633, CDec(podatak12_kanal) / 100 * poefic / 2)
+                    pointProjekcija8 = PolarPoint(v_tocka_kanala, 1.57079633, CDec(podatak12_kanal) / 100 * faktor_jedinice / 2)
                     point6 = pointProjekcija8
-                    pointProjekcija9 = PolarPoint(point6, 3.14159265, CDec(podatak11_kanal) / 100 * poefic / 2)
+                    pointProjekcija9 = PolarPoint(point6, 3.14159265, CDec(podatak11_kanal) / 100 * faktor_jedinice / 2)
                     point7 = pointProjekcija9
-                    pointProjekcija10 = PolarPoint(point7, 0, CDec(podatak11_kanal) / 100 * poefic)
+                    pointProjekcija10 = PolarPoint(point7, 0, CDec(podatak11_kanal) / 100 * faktor_jedinice)
                     point8 = pointProjekcija10
-                    pointProjekcija11 = PolarPoint(point8, 4.71238898, CDec(podatak12_kanal) / 100 * poefic)
+                    pointProjekcija11 = PolarPoint(point8, 4.71238898, CDec(podatak12_kanal) / 100 * faktor_jedinice)
                     point9 = pointProjekcija11
-                    pointProjekcija12 = PolarPoint(point9, 3.14159265, CDec(podatak11_kanal) / 100 * poefic)
+                    pointProjekcija12 = PolarPoint(point9, 3.14159265, CDec(podatak11_kanal) / 100 * faktor_jedinice)
                     pointProjekcija14 = pointProjekcija12
 
                     draw.Geometry.WorldLine(point7, point8)
@@ -550,15 +550,15 @@ Public Class crtanje_kanala
                     draw.Geometry.WorldLine(point9, pointProjekcija14)
                     draw.Geometry.WorldLine(pointProjekcija14, point7)
 
-                    pointProjekcija15 = PolarPoint(v_tocka_kanala, 1.57079633, CDec(podatak12_kanal) / 100 * poefic / 2 + 0.1 * poefic)
+                    pointProjekcija15 = PolarPoint(v_tocka_kanala, 1.57079633, CDec(podatak12_kanal) / 100 * faktor_jedinice / 2 + 0.1 * faktor_jedinice)
                     point9 = pointProjekcija15
-                    pointProjekcija11 = PolarPoint(point9, 3.14159265, CDec(podatak11_kanal) / 100 * poefic / 2 + 0.1 * poefic)
+                    pointProjekcija11 = PolarPoint(point9, 3.14159265, CDec(podatak11_kanal) / 100 * faktor_jedinice / 2 + 0.1 * faktor_jedinice)
                     pointProjekcija16 = pointProjekcija11
-                    pointProjekcija17 = PolarPoint(pointProjekcija16, 0, CDec(podatak11_kanal) / 100 * poefic + 0.2 * poefic)
+                    pointProjekcija17 = PolarPoint(pointProjekcija16, 0, CDec(podatak11_kanal) / 100 * faktor_jedinice + 0.2 * faktor_jedinice)
                     pointProjekcija18 = pointProjekcija17
-                    pointProjekcija19 = PolarPoint(pointProjekcija18, 4.71238898, CDec(podatak12_kanal) / 100 * poefic + 0.2 * poefic)
+                    pointProjekcija19 = PolarPoint(pointProjekcija18, 4.71238898, CDec(podatak12_kanal) / 100 * faktor_jedinice + 0.2 * faktor_jedinice)
                     point10 = pointProjekcija19
-                    pointProjekcija14 = PolarPoint(point10, 3.14159265, CDec(podatak11_kanal) / 100 * poefic + 0.2 * poefic)
+                    pointProjekcija14 = PolarPoint(point10, 3.14159265, CDec(podatak11_kanal) / 100 * faktor_jedinice + 0.2 * faktor_jedinice)
                     point11 = pointProjekcija14
 
 
@@ -575,20 +575,20 @@ Public Class crtanje_kanala
             ' visible during the drag.
             If podatak2_kanal = "REVIZIJSKO OKNO" Then
                 If podatak17_kanal = "OKRUGLO" Then
-                    draw.Geometry.Circle(stara_v_tocka_kanala, (CDec(podatak11_kanal) / 100 * poefic) / 2, Vector3d.ZAxis)
-                    draw.Geometry.Circle(stara_v_tocka_kanala, (CDec(podatak11_kanal) / 100 * poefic) / 2 + 0.06 * poefic, Vector3d.ZAxis)
+                    draw.Geometry.Circle(stara_v_tocka_kanala, (CDec(podatak11_kanal) / 100 * faktor_jedinice) / 2, Vector3d.ZAxis)
+                    draw.Geometry.Circle(stara_v_tocka_kanala, (CDec(podatak11_kanal) / 100 * faktor_jedinice) / 2 + 0.06 * faktor_jedinice, Vector3d.ZAxis)
                 Else
                     ' Adding kut_kanal to each step turns the rectangle with the segment. At
                     ' kut_kanal = pi/2 its width runs along Y.
-                    pointProjekcija20 = PolarPoint(stara_v_tocka_kanala, 1.57079633 + kut_kanal, CDec(podatak12_kanal) / 100 * poefic / 2)
+                    pointProjekcija20 = PolarPoint(stara_v_tocka_kanala, 1.57079633 + kut_kanal, CDec(podatak12_kanal) / 100 * faktor_jedinice / 2)
                     point12 = pointProjekcija20
-                    pointProjekcija21 = PolarPoint(point12, 3.14159265 + kut_kanal, CDec(podatak11_kanal) / 100 * poefic / 2)
+                    pointProjekcija21 = PolarPoint(point12, 3.14159265 + kut_kanal, CDec(podatak11_kanal) / 100 * faktor_jedinice / 2)
                     point13 = pointProjekcija21
-                    pointProjekcija22 = PolarPoint(point13, 0 + kut_kanal, CDec(podatak11_kanal) / 100 * poefic)
+                    pointProjekcija22 = PolarPoint(point13, 0 + kut_kanal, CDec(podatak11_kanal) / 100 * faktor_jedinice)
                     point14 = pointProjekcija22
-                    pointProjekcija23 = PolarPoint(point14, 4.71238898 + kut_kanal, CDec(podatak12_kanal) / 100 * poefic)
+                    pointProjekcija23 = PolarPoint(point14, 4.71238898 + kut_kanal, CDec(podatak12_kanal) / 100 * faktor_jedinice)
                     point15 = pointProjekcija23
-                    pointProjekcija24 = PolarPoint(point15, 3.14159265 + kut_kanal, CDec(podatak11_kanal) / 100 * poefic)
+                    pointProjekcija24 = PolarPoint(point15, 3.14159265 + kut_kanal, CDec(podatak11_kanal) / 100 * faktor_jedinice)
                     pointProjekcija26 = pointProjekcija24
 
                     draw.Geometry.WorldLine(point13, point14)
@@ -596,15 +596,15 @@ Public Class crtanje_kanala
                     draw.Geometry.WorldLine(point15, pointProjekcija26)
                     draw.Geometry.WorldLine(pointProjekcija26, point13)
 
-                    pointProjekcija27 = PolarPoint(stara_v_tocka_kanala, 1.57079633 + kut_kanal, CDec(podatak12_kanal) / 100 * poefic / 2 + 0.1 * poefic)
+                    pointProjekcija27 = PolarPoint(stara_v_tocka_kanala, 1.57079633 + kut_kanal, CDec(podatak12_kanal) / 100 * faktor_jedinice / 2 + 0.1 * faktor_jedinice)
                     point16 = pointProjekcija27
-                    pointProjekcija23 = PolarPoint(point16, 3.14159265 + kut_kanal, CDec(podatak11_kanal) / 100 * poefic / 2 + 0.1 * poefic)
+                    pointProjekcija23 = PolarPoint(point16, 3.14159265 + kut_kanal, CDec(podatak11_kanal) / 100 * faktor_jedinice / 2 + 0.1 * faktor_jedinice)
                     pointProjekcija28 = pointProjekcija23
-                    pointProjekcija29 = PolarPoint(pointProjekcija28, 0 + kut_kanal, CDec(podatak11_kanal) / 100 * poefic + 0.2 * poefic)
+                    pointProjekcija29 = PolarPoint(pointProjekcija28, 0 + kut_kanal, CDec(podatak11_kanal) / 100 * faktor_jedinice + 0.2 * faktor_jedinice)
                     pointProjekcija30 = pointProjekcija29
-                    pointProjekcija31 = PolarPoint(pointProjekcija30, 4.71238898 + kut_kanal, CDec(podatak12_kanal) / 100 * poefic + 0.2 * poefic)
+                    pointProjekcija31 = PolarPoint(pointProjekcija30, 4.71238898 + kut_kanal, CDec(podatak12_kanal) / 100 * faktor_jedinice + 0.2 * faktor_jedinice)
                     point17 = pointProjekcija31
-                    pointProjekcija32 = PolarPoint(point17, 3.14159265 + kut_kanal, CDec(podatak11_kanal) / 100 * poefic + 0.2 * poefic)
+                    pointProjekcija32 = PolarPoint(point17, 3.14159265 + kut_kanal, CDec(podatak11_kanal) / 100 * faktor_jedinice + 0.2 * faktor_jedinice)
                     point18 = pointProjekcija32
 
 

@@ -54,7 +54,7 @@ Partial Module crtanje_uzduznog_module
                 Dim SelectionSet As SelectionSet
                 SelectionSet = Results_KANAL.Value
                 mjesto_kanala = New ObjectIdCollection(SelectionSet.GetObjectIds())
-                Dim equal As String = ""
+                Dim popis_kanala As String = ""
                 ' No loop exits on a match, so when several circles hold the oib, the last one
                 ' read decides the result.
                 For Each objId In mjesto_kanala
@@ -79,7 +79,7 @@ Partial Module crtanje_uzduznog_module
                         ' are ignored.
                         If (i = 1) Then
 
-                            equal = resBufferElem.Value.ToString()
+                            popis_kanala = resBufferElem.Value.ToString()
 
 
                         End If
@@ -88,16 +88,16 @@ Partial Module crtanje_uzduznog_module
                         i = i + 1
                     Next
 
-                    Dim daw() As String
-                    daw = equal.Split(";")
+                    Dim stavke_kanala() As String
+                    stavke_kanala = popis_kanala.Split(";")
                     ' return odmah oib-a sit ID-a kanala
                     'prva stavka je orjentacija ->    -1 je za lijevo uz kanal, 1 za desno
                     Dim o As Integer
 
-                    For o = 0 To UBound(daw)
+                    For o = 0 To UBound(stavke_kanala)
                         ' Index 0 is the orientation and never counts as a match, so a found
                         ' position is at least 1. B in "1;A;p1;B" returns "3".
-                        If (Not o = 0) And (daw(o) = oib_m) Then
+                        If (Not o = 0) And (stavke_kanala(o) = oib_m) Then
 
                             mjesto_oiba_u_kanalu = o
 
@@ -150,7 +150,7 @@ Partial Module crtanje_uzduznog_module
                 Dim SelectionSet As SelectionSet
                 SelectionSet = Results_KANAL.Value
                 mjesto_kanala = New ObjectIdCollection(SelectionSet.GetObjectIds())
-                Dim equal As String = ""
+                Dim popis_kanala As String = ""
                 For Each objId In mjesto_kanala
                     Dim linija_krug As Entity = acTrans.GetObject(objId, OpenMode.ForRead)
                     Dim i As Integer
@@ -167,7 +167,7 @@ Partial Module crtanje_uzduznog_module
                     For Each resBufferElem As TypedValue In resBuffer
                         If (i = 1) Then
 
-                            equal = resBufferElem.Value.ToString()
+                            popis_kanala = resBufferElem.Value.ToString()
 
 
                         End If
@@ -176,18 +176,18 @@ Partial Module crtanje_uzduznog_module
                         i = i + 1
                     Next
 
-                    Dim daw() As String
-                    daw = equal.Split(";")
+                    Dim stavke_kanala() As String
+                    stavke_kanala = popis_kanala.Split(";")
                     ' return odmah oib-a sit ID-a kanala
                     'prva stavka je orjentacija ->    -1 je za lijevo uz kanal, 1 za desno
                     Dim o As Integer
 
-                    For o = 0 To UBound(daw)
-                        If Not (o = UBound(daw)) And (daw(o) = oib_m_poslje) Then
+                    For o = 0 To UBound(stavke_kanala)
+                        If Not (o = UBound(stavke_kanala)) And (stavke_kanala(o) = oib_m_poslje) Then
 
                             ' Index o+1 holds the pipe after the object, so o+2 is the next
                             ' object. With "1;A;p1;B", A yields B.
-                            oib_objekta_poslije = daw(o + 2)
+                            oib_objekta_poslije = stavke_kanala(o + 2)
 
                         End If
 
@@ -238,7 +238,7 @@ Partial Module crtanje_uzduznog_module
                 Dim SelectionSet As SelectionSet
                 SelectionSet = Results_KANAL.Value
                 mjesto_kanala = New ObjectIdCollection(SelectionSet.GetObjectIds())
-                Dim equal As String = ""
+                Dim popis_kanala As String = ""
                 For Each objId In mjesto_kanala
                     Dim linija_krug As Entity = acTrans.GetObject(objId, OpenMode.ForRead)
                     Dim i As Integer
@@ -255,7 +255,7 @@ Partial Module crtanje_uzduznog_module
                     For Each resBufferElem As TypedValue In resBuffer
                         If (i = 1) Then
 
-                            equal = resBufferElem.Value.ToString()
+                            popis_kanala = resBufferElem.Value.ToString()
 
 
                         End If
@@ -264,17 +264,17 @@ Partial Module crtanje_uzduznog_module
                         i = i + 1
                     Next
 
-                    Dim daw() As String
-                    daw = equal.Split(";")
+                    Dim stavke_kanala() As String
+                    stavke_kanala = popis_kanala.Split(";")
                     ' return odmah oib-a sit ID-a kanala
                     'prva stavka je orjentacija ->    -1 je za lijevo uz kanal, 1 za desno
                     Dim o As Integer
 
-                    For o = 0 To UBound(daw)
-                        If Not (o = UBound(daw)) And (daw(o) = oib_m_poslje) Then
+                    For o = 0 To UBound(stavke_kanala)
+                        If Not (o = UBound(stavke_kanala)) And (stavke_kanala(o) = oib_m_poslje) Then
 
                             ' The pipe directly follows its object. With "1;A;p1;B", A yields p1.
-                            oib_cijevi_poslije = daw(o + 1)
+                            oib_cijevi_poslije = stavke_kanala(o + 1)
 
                         End If
 
@@ -323,7 +323,7 @@ Partial Module crtanje_uzduznog_module
                 Dim SelectionSet As SelectionSet
                 SelectionSet = Results_KANAL.Value
                 mjesto_kanala = New ObjectIdCollection(SelectionSet.GetObjectIds())
-                Dim equal As String = ""
+                Dim popis_kanala As String = ""
                 For Each objId In mjesto_kanala
                     Dim linija_krug As Entity = acTrans.GetObject(objId, OpenMode.ForRead)
                     Dim i As Integer
@@ -340,7 +340,7 @@ Partial Module crtanje_uzduznog_module
                     For Each resBufferElem As TypedValue In resBuffer
                         If (i = 1) Then
 
-                            equal = resBufferElem.Value.ToString()
+                            popis_kanala = resBufferElem.Value.ToString()
 
 
                         End If
@@ -349,23 +349,23 @@ Partial Module crtanje_uzduznog_module
                         i = i + 1
                     Next
 
-                    Dim daw() As String
+                    Dim stavke_kanala() As String
                     ' The lookups in these functions read the field as an orientation, then
                     ' alternating object and pipe oibs ending with an object, so objects sit at
                     ' odd indexes.
-                    daw = equal.Split(";")
+                    stavke_kanala = popis_kanala.Split(";")
                     ' return odmah oib-a sit ID-a kanala
                     'prva stavka je orjentacija ->    -1 je za lijevo uz kanal, 1 za desno
                     Dim o As Integer
 
-                    For o = 0 To UBound(daw)
-                        If (daw(o) = oib_m_prije) Then
+                    For o = 0 To UBound(stavke_kanala)
+                        If (stavke_kanala(o) = oib_m_prije) Then
 
                             ' Counts the objects after index o. With "1;A;p1;B;p2;C" UBound is 5,
                             ' so A at index 1 gives (5-1)/2 = 2, B at 3 gives 1 and C at 5 gives
                             ' 0. The division yields a Double and CInt rounds .5 to the nearest
                             ' even number, so 3/2 becomes 2.
-                            broj_okna_u_kanalu_poslje_ovog_okna = CInt((UBound(daw) - o) / 2)
+                            broj_okna_u_kanalu_poslje_ovog_okna = CInt((UBound(stavke_kanala) - o) / 2)
 
                         End If
 
@@ -413,7 +413,7 @@ Partial Module crtanje_uzduznog_module
                 Dim SelectionSet As SelectionSet
                 SelectionSet = Results_KANAL.Value
                 mjesto_kanala = New ObjectIdCollection(SelectionSet.GetObjectIds())
-                Dim equal As String = ""
+                Dim popis_kanala As String = ""
                 For Each objId In mjesto_kanala
                     Dim linija_krug As Entity = acTrans.GetObject(objId, OpenMode.ForRead)
                     Dim i As Integer
@@ -430,7 +430,7 @@ Partial Module crtanje_uzduznog_module
                     For Each resBufferElem As TypedValue In resBuffer
                         If (i = 1) Then
 
-                            equal = resBufferElem.Value.ToString()
+                            popis_kanala = resBufferElem.Value.ToString()
 
 
                         End If
@@ -439,16 +439,16 @@ Partial Module crtanje_uzduznog_module
                         i = i + 1
                     Next
 
-                    Dim daw() As String
-                    daw = equal.Split(";")
+                    Dim stavke_kanala() As String
+                    stavke_kanala = popis_kanala.Split(";")
                     ' return odmah oib-a sit ID-a kanala
                     'prva stavka je orjentacija ->    -1 je za lijevo uz kanal, 1 za desno
                     Dim o As Integer
 
-                    For o = 0 To UBound(daw)
+                    For o = 0 To UBound(stavke_kanala)
                         ' Only a match on the very first field sets 0. A match anywhere else, no
                         ' match, or no marker circle at all leaves the default of 1.
-                        If (daw(o) = oib_m_poslije) And (o = 0) Then
+                        If (stavke_kanala(o) = oib_m_poslije) And (o = 0) Then
 
                             broj_okna_u_kanalu_prije_ovog_okna = 0
 

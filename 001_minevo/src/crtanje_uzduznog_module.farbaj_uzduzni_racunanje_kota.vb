@@ -631,9 +631,9 @@ Partial Module crtanje_uzduznog_module
                 tocka0 = New Point3d(vrati_tocku_uzduzni.X, vrati_tocku_uzduzni.Y, 0)
                 tocka2 = New Point3d(vrati_tocku_uzduzni.X - 11, vrati_tocku_uzduzni.Y, 0)
 
-                Dim ixx As Double
+                Dim pomak_linije_y As Double
                 Dim ij As Integer
-                ixx = 0
+                pomak_linije_y = 0
                 ij = 1
 
                 ' Right end of the table: a margin of 2 on each side of the last manhole's
@@ -667,18 +667,18 @@ Partial Module crtanje_uzduznog_module
                 Dim ln4A As Line
                 Dim rb4 As ResultBuffer
 
-                ixx = 0
-                ' Draws ten pairs of horizontal table lines, 0.2 apart. ixx grows by 1.3 for
+                pomak_linije_y = 0
+                ' Draws ten pairs of horizontal table lines, 0.2 apart. pomak_linije_y grows by 1.3 for
                 ' the first eight steps, then by 1.5. The pairs therefore start at 0, -1.3,
                 ' -2.6, -3.9, -5.2, -6.5, -7.8, -9.1, -10.4 and -11.9 below tocka0, and the
                 ' last lower line sits at -12.1.
                 For prf As Integer = 0 To 9
 
-                    tocka3 = New Point3d(tocka0.X + 2 + (ESS_KM1(brojac - 1) * 1 / skala) + 2, tocka0.Y - ixx, tocka0.Z)
-                    tocka4 = New Point3d(tocka0.X, tocka0.Y - ixx, tocka0.Z)
+                    tocka3 = New Point3d(tocka0.X + 2 + (ESS_KM1(brojac - 1) * 1 / skala) + 2, tocka0.Y - pomak_linije_y, tocka0.Z)
+                    tocka4 = New Point3d(tocka0.X, tocka0.Y - pomak_linije_y, tocka0.Z)
 
-                    tocka5 = New Point3d(tocka0.X + 2 + (ESS_KM1(brojac - 1) * 1 / skala) + 2, tocka0.Y - 0.2 - ixx, tocka0.Z)
-                    tocka6 = New Point3d(tocka0.X, tocka0.Y - 0.2 - ixx, tocka0.Z)
+                    tocka5 = New Point3d(tocka0.X + 2 + (ESS_KM1(brojac - 1) * 1 / skala) + 2, tocka0.Y - 0.2 - pomak_linije_y, tocka0.Z)
+                    tocka6 = New Point3d(tocka0.X, tocka0.Y - 0.2 - pomak_linije_y, tocka0.Z)
 
 
                     ' crtanje vodoravnih linija profila
@@ -724,9 +724,9 @@ Partial Module crtanje_uzduznog_module
                     ln4A.XData = rb4
                     ''''''''''''''''''''''''''''''''''''''''''''''''''''''
                     If prf < 8 Then
-                        ixx = ixx + 1.3
+                        pomak_linije_y = pomak_linije_y + 1.3
                     Else
-                        ixx = ixx + 1.5
+                        pomak_linije_y = pomak_linije_y + 1.5
                     End If
 
 

@@ -42,10 +42,10 @@ Partial Module crtanje_uzduznog_module
                             True)
         ' Held as Object, so Status and ObjectId below are resolved by late binding at run time.
         ' This needs Option Strict Off.
-        Dim wave As Object = edt.GetEntity(peo)
+        Dim rezultat_odabira As Object = edt.GetEntity(peo)
 
 
-        Dim st_koje As Object = wave.status
+        Dim st_koje As Object = rezultat_odabira.status
 
 
         If st_koje = Bricscad.EditorInput.PromptStatus.OK Then
@@ -80,7 +80,7 @@ Partial Module crtanje_uzduznog_module
             Using myTrans As Transaction = DWG.TransactionManager.StartTransaction()
                 ' Opened ForWrite because the marker's Position is changed at the end of the
                 ' command.
-                Dim dobri_pointer As Entity = wave.objectid.getobject(OpenMode.ForWrite)
+                Dim dobri_pointer As Entity = rezultat_odabira.objectid.getobject(OpenMode.ForWrite)
                 If TypeOf dobri_pointer Is BlockReference Then
                     Dim br As BlockReference = dobri_pointer
 
@@ -1090,8 +1090,8 @@ Partial Module crtanje_uzduznog_module
                         AddHandler Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Editor.PointMonitor,
             AddressOf micanje_kota_monitor.OnPointMonitor
 
-                        Dim etrd As micanje_kota_draw_jig = New micanje_kota_draw_jig()
-                        etrd.StartJig()
+                        Dim jig_micanja As micanje_kota_draw_jig = New micanje_kota_draw_jig()
+                        jig_micanja.StartJig()
 
                         RemoveHandler Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Editor.PointMonitor,
             AddressOf micanje_kota_monitor.OnPointMonitor

@@ -251,15 +251,15 @@ Partial Module crtanje_uzduznog_module
             ' second entry, and the call ends without touching any profile.
             If InStr(1, naziv_ob_tekst, ";", CompareMethod.Binary) = 0 Then
             Else
-                Dim spa() As String
+                Dim nazivi_kanala() As String
 
-                spa = naziv_ob_tekst.Split(";")
+                nazivi_kanala = naziv_ob_tekst.Split(";")
 
                 ' Each entry names a channel whose layer is ESS_KANAL_ followed by that name. The
                 ' entry equal to the source profile is skipped, so only the other profiles are
                 ' rewritten.
-                For n As Integer = 0 To UBound(spa)
-                    If nazivoib_tekst = spa(n) Then
+                For n As Integer = 0 To UBound(nazivi_kanala)
+                    If nazivoib_tekst = nazivi_kanala(n) Then
                     Else
                         Dim acDoc1 As Document = Application.DocumentManager.MdiActiveDocument
                         Dim acCurDb1 As Database = acDoc1.Database
@@ -274,8 +274,8 @@ Partial Module crtanje_uzduznog_module
                             ' _N xdata, is the origin. Its Y and xdata turn a level into drawing Y
                             ' for this profile.
                             atb.SetValue(New TypedValue(DxfCode.BlockName, "ESSO_POINTER"), 0)
-                            atb.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & spa(n) & "_N"), 1)
-                            atb.SetValue(New TypedValue(DxfCode.LayerName, "ESS_KANAL_" & spa(n)), 2)
+                            atb.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & nazivi_kanala(n) & "_N"), 1)
+                            atb.SetValue(New TypedValue(DxfCode.LayerName, "ESS_KANAL_" & nazivi_kanala(n)), 2)
                             Dim sfa As New SelectionFilter(atb)
                             Dim edb As Editor = Application.DocumentManager.MdiActiveDocument.Editor
                             Dim pmsp As PromptSelectionResult = edb.SelectAll(sfa)
@@ -293,7 +293,7 @@ Partial Module crtanje_uzduznog_module
                                     Dim k2 As Integer = 0
 
 
-                                    Dim rb0 As ResultBuffer = br_obj.GetXDataForApplication("ESS_KANAL_" & spa(n) & "_N")
+                                    Dim rb0 As ResultBuffer = br_obj.GetXDataForApplication("ESS_KANAL_" & nazivi_kanala(n) & "_N")
                                     ' A pointer without _N data ends the whole call with False.
                                     ' This profile's transaction is discarded, but profiles
                                     ' already committed keep their changes.
@@ -356,8 +356,8 @@ Partial Module crtanje_uzduznog_module
                                     Dim ico_poz As New ObjectIdCollection
                                     Dim atb_poz(3) As TypedValue
                                     atb_poz.SetValue(New TypedValue(DxfCode.BlockName, naziv_oib_poz), 0)
-                                    atb_poz.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & spa(n) & "_P"), 1)
-                                    atb_poz.SetValue(New TypedValue(DxfCode.LayerName, "ESS_KANAL_" & spa(n)), 2)
+                                    atb_poz.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & nazivi_kanala(n) & "_P"), 1)
+                                    atb_poz.SetValue(New TypedValue(DxfCode.LayerName, "ESS_KANAL_" & nazivi_kanala(n)), 2)
                                     ' Requiring the oib_ob regapp limits the set to markers tied
                                     ' to this manhole on this profile's layer.
                                     atb_poz.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, oib_ob), 3)

@@ -77,7 +77,7 @@ Partial Module crtanje_uzduznog_module
 
         Dim pom As Double
         Dim visina_novog_unosa As Double = 0.1
-        Dim babushka As Double = 0
+        Dim dimenzija_cijevi_m As Double = 0
         Dim podaci_mjerila_cijevi As Double = 1
 
         Dim lej_ As String = ""
@@ -851,24 +851,24 @@ Partial Module crtanje_uzduznog_module
                                                         ' DEBS lines end on the shaft's axis, below the
                                                         ' marker.
                                                         If naziv_objekta_OM_Y_POS = "DEBS" Then
-                                                            Dim VODA1 As String = "ID"
-                                                            Dim VODA2 As String = "0"
+                                                            Dim visinska_zona_cijevi As String = "ID"
+                                                            Dim dimenzija_cijevi_mm As String = "0"
                                                             ' Only zones ID and OD take the pipe dimension into
-                                                            ' account. Any other zone sets VODA2 to 0, so the
+                                                            ' account. Any other zone sets dimenzija_cijevi_mm to 0, so the
                                                             ' line is matched and moved as if it had no
                                                             ' thickness. With zone ID or OD, item 5 must be
                                                             ' numeric, because the multiplication below converts
                                                             ' it implicitly and throws InvalidCastException
                                                             ' otherwise.
                                                             If visinska_zona = "ID" Or visinska_zona = "OD" Then 'visinska zona
-                                                                VODA1 = visinska_zona
-                                                                VODA2 = dimenzija_cijevi_D
+                                                                visinska_zona_cijevi = visinska_zona
+                                                                dimenzija_cijevi_mm = dimenzija_cijevi_D
                                                             Else
-                                                                VODA1 = "ID"
-                                                                VODA2 = "0"
+                                                                visinska_zona_cijevi = "ID"
+                                                                dimenzija_cijevi_mm = "0"
                                                             End If
                                                             ' The pipe dimension is scaled by 0.001: 300 becomes
-                                                            ' 0.30. babushka takes that value only from a line
+                                                            ' 0.30. dimenzija_cijevi_m takes that value only from a line
                                                             ' whose end lies on the marker, and it later feeds
                                                             ' the depth and level labels.
 
@@ -884,13 +884,13 @@ Partial Module crtanje_uzduznog_module
                                                             ' the pipe dimension × 0.001 below the marker.
                                                             ' Example: marker 1005.40, visina_novog_unosa 0.10
                                                             ' and D 300 give 1005.00.
-                                                            If Math.Round(acBlkRef12w_LINE_KN.EndPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y - visina_novog_unosa - VODA2 * 0.001, 2) And Math.Round(acBlkRef12w_LINE_KN.EndPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
-                                                                babushka = VODA2 * 0.001 'IZRACUN
+                                                            If Math.Round(acBlkRef12w_LINE_KN.EndPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y - visina_novog_unosa - dimenzija_cijevi_mm * 0.001, 2) And Math.Round(acBlkRef12w_LINE_KN.EndPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
+                                                                dimenzija_cijevi_m = dimenzija_cijevi_mm * 0.001 'IZRACUN
                                                                 ' Only Y really changes. X is written back as the
                                                                 ' marker's X, which the test has already required,
                                                                 ' and Z is forced to 0. After the move the end again
                                                                 ' sits the same distance below novo.
-                                                                acBlkRef12w_LINE_KN.EndPoint = New Point3d(acBlkRef12w.Position.X, novo - visina_novog_unosa - VODA2 * 0.001, 0)
+                                                                acBlkRef12w_LINE_KN.EndPoint = New Point3d(acBlkRef12w.Position.X, novo - visina_novog_unosa - dimenzija_cijevi_mm * 0.001, 0)
                                                             End If
 
                                                         End If
@@ -898,19 +898,19 @@ Partial Module crtanje_uzduznog_module
                                                         ' the only tag that triggers a slope recalculation
                                                         ' in this case.
                                                         If naziv_objekta_OM_Y_POS = "DLC" Then
-                                                            Dim VODA1 As String = "ID"
-                                                            Dim VODA2 As String = "0"
+                                                            Dim visinska_zona_cijevi As String = "ID"
+                                                            Dim dimenzija_cijevi_mm As String = "0"
                                                             If visinska_zona = "ID" Or visinska_zona = "OD" Then 'visinska zona
-                                                                VODA1 = visinska_zona
-                                                                VODA2 = dimenzija_cijevi_D
+                                                                visinska_zona_cijevi = visinska_zona
+                                                                dimenzija_cijevi_mm = dimenzija_cijevi_D
                                                             Else
-                                                                VODA1 = "ID"
-                                                                VODA2 = "0"
+                                                                visinska_zona_cijevi = "ID"
+                                                                dimenzija_cijevi_mm = "0"
                                                             End If
                                                             ' A DLC line matches when its rounded end equals the
                                                             ' marker's rounded position in both X and Y.
                                                             If Math.Round(acBlkRef12w_LINE_KN.EndPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y, 2) And Math.Round(acBlkRef12w_LINE_KN.EndPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
-                                                                babushka = VODA2 * 0.001 'IZRACUN
+                                                                dimenzija_cijevi_m = dimenzija_cijevi_mm * 0.001 'IZRACUN
                                                                 acBlkRef12w_LINE_KN.EndPoint = New Point3d(acBlkRef12w.Position.X, novo, 0)
 
                                                                 ' PadCijevi is the horizontal run of the pipe: the X
@@ -950,36 +950,36 @@ Partial Module crtanje_uzduznog_module
                                                         ' DLC1 lines end one pipe dimension below the
                                                         ' marker.
                                                         If naziv_objekta_OM_Y_POS = "DLC1" Then
-                                                            Dim VODA1 As String = "ID"
-                                                            Dim VODA2 As String = "0"
+                                                            Dim visinska_zona_cijevi As String = "ID"
+                                                            Dim dimenzija_cijevi_mm As String = "0"
                                                             If visinska_zona = "ID" Or visinska_zona = "OD" Then 'visinska zona
-                                                                VODA1 = visinska_zona
-                                                                VODA2 = dimenzija_cijevi_D
+                                                                visinska_zona_cijevi = visinska_zona
+                                                                dimenzija_cijevi_mm = dimenzija_cijevi_D
                                                             Else
-                                                                VODA1 = "ID"
-                                                                VODA2 = "0"
+                                                                visinska_zona_cijevi = "ID"
+                                                                dimenzija_cijevi_mm = "0"
                                                             End If
 
                                                             ' Example: marker 1005.40 and D 300 give an expected
                                                             ' end at 1005.10. After the move the end sits at
                                                             ' novo − 0.30.
-                                                            If Math.Round(acBlkRef12w_LINE_KN.EndPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y - VODA2 * 0.001, 2) And Math.Round(acBlkRef12w_LINE_KN.EndPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
-                                                                babushka = VODA2 * 0.001 'IZRACUN
-                                                                acBlkRef12w_LINE_KN.EndPoint = New Point3d(acBlkRef12w.Position.X, novo - VODA2 * 0.001, 0)
+                                                            If Math.Round(acBlkRef12w_LINE_KN.EndPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y - dimenzija_cijevi_mm * 0.001, 2) And Math.Round(acBlkRef12w_LINE_KN.EndPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
+                                                                dimenzija_cijevi_m = dimenzija_cijevi_mm * 0.001 'IZRACUN
+                                                                acBlkRef12w_LINE_KN.EndPoint = New Point3d(acBlkRef12w.Position.X, novo - dimenzija_cijevi_mm * 0.001, 0)
                                                             End If
 
                                                         End If
                                                         ' GLC lines end above or below the marker by item 3
                                                         ' × 0.001, with a further shift when the zone is OD.
                                                         If naziv_objekta_OM_Y_POS = "GLC" Then
-                                                            Dim VODA1 As String = "ID"
-                                                            Dim VODA2 As String = "0"
+                                                            Dim visinska_zona_cijevi As String = "ID"
+                                                            Dim dimenzija_cijevi_mm As String = "0"
                                                             If visinska_zona = "ID" Or visinska_zona = "OD" Then 'visinska zona
-                                                                VODA1 = visinska_zona
-                                                                VODA2 = dimenzija_cijevi_D
+                                                                visinska_zona_cijevi = visinska_zona
+                                                                dimenzija_cijevi_mm = dimenzija_cijevi_D
                                                             Else
-                                                                VODA1 = "ID"
-                                                                VODA2 = "0"
+                                                                visinska_zona_cijevi = "ID"
+                                                                dimenzija_cijevi_mm = "0"
                                                             End If
                                                             ' The test below has two alternatives, each of which
                                                             ' also requires the end's X to equal the marker's X.
@@ -991,21 +991,21 @@ Partial Module crtanje_uzduznog_module
                                                             ' conversion.
 
                                                             'ispitati ili na desnoj ili na lijevoj strani:
-                                                            If Math.Round(acBlkRef12w_LINE_KN.EndPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y + sifra_elementa_OM_Y_POS * 0.001, 2) And Math.Round(acBlkRef12w_LINE_KN.EndPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Or Math.Round(acBlkRef12w_LINE_KN.EndPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y + (sifra_elementa_OM_Y_POS * 0.001 - VODA2 * 0.001 * 2), 2) And Math.Round(acBlkRef12w_LINE_KN.EndPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
-                                                                babushka = VODA2 * 0.001 'IZRACUN
+                                                            If Math.Round(acBlkRef12w_LINE_KN.EndPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y + sifra_elementa_OM_Y_POS * 0.001, 2) And Math.Round(acBlkRef12w_LINE_KN.EndPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Or Math.Round(acBlkRef12w_LINE_KN.EndPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y + (sifra_elementa_OM_Y_POS * 0.001 - dimenzija_cijevi_mm * 0.001 * 2), 2) And Math.Round(acBlkRef12w_LINE_KN.EndPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
+                                                                dimenzija_cijevi_m = dimenzija_cijevi_mm * 0.001 'IZRACUN
 
                                                                 ' The new height follows the zone, not the
                                                                 ' alternative that matched, so an end found at the
                                                                 ' first height on an OD line is moved to the second.
                                                                 ' Example: item 3 = 150, D 300 and novo 1005.40 give
                                                                 ' 1005.55 for ID and 1004.95 for OD.
-                                                                If VODA1 = "ID" Then
+                                                                If visinska_zona_cijevi = "ID" Then
                                                                     acBlkRef12w_LINE_KN.EndPoint = New Point3d(acBlkRef12w.Position.X, novo + sifra_elementa_OM_Y_POS * 0.001, 0)
                                                                 End If
                                                                 ' For OD the end stays item 3 × 0.001 minus two pipe
                                                                 ' dimensions away from the new level.
-                                                                If VODA1 = "OD" Then
-                                                                    acBlkRef12w_LINE_KN.EndPoint = New Point3d(acBlkRef12w.Position.X, novo + (sifra_elementa_OM_Y_POS * 0.001 - VODA2 * 0.001 * 2), 0)
+                                                                If visinska_zona_cijevi = "OD" Then
+                                                                    acBlkRef12w_LINE_KN.EndPoint = New Point3d(acBlkRef12w.Position.X, novo + (sifra_elementa_OM_Y_POS * 0.001 - dimenzija_cijevi_mm * 0.001 * 2), 0)
                                                                 End If
 
                                                             End If
@@ -1015,14 +1015,14 @@ Partial Module crtanje_uzduznog_module
                                                         ' GLC1 lines follow the GLC pattern, offset by one
                                                         ' pipe dimension instead of two.
                                                         If naziv_objekta_OM_Y_POS = "GLC1" Then
-                                                            Dim VODA1 As String = "ID"
-                                                            Dim VODA2 As String = "0"
+                                                            Dim visinska_zona_cijevi As String = "ID"
+                                                            Dim dimenzija_cijevi_mm As String = "0"
                                                             If visinska_zona = "ID" Or visinska_zona = "OD" Then 'visinska zona
-                                                                VODA1 = visinska_zona
-                                                                VODA2 = dimenzija_cijevi_D
+                                                                visinska_zona_cijevi = visinska_zona
+                                                                dimenzija_cijevi_mm = dimenzija_cijevi_D
                                                             Else
-                                                                VODA1 = "ID"
-                                                                VODA2 = "0"
+                                                                visinska_zona_cijevi = "ID"
+                                                                dimenzija_cijevi_mm = "0"
                                                             End If
                                                             ' ID ends sit at marker + item 3 × 0.001 + D ×
                                                             ' 0.001, and OD ends at marker + item 3 × 0.001 − D
@@ -1032,15 +1032,15 @@ Partial Module crtanje_uzduznog_module
                                                             ' OD.
 
                                                             'ispitati ili na desnoj ili na lijevoj strani:
-                                                            If Math.Round(acBlkRef12w_LINE_KN.EndPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y + sifra_elementa_OM_Y_POS * 0.001 + VODA2 * 0.001, 2) And Math.Round(acBlkRef12w_LINE_KN.EndPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Or Math.Round(acBlkRef12w_LINE_KN.EndPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y + (sifra_elementa_OM_Y_POS * 0.001 - VODA2 * 0.001), 2) And Math.Round(acBlkRef12w_LINE_KN.EndPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
-                                                                babushka = VODA2 * 0.001 'IZRACUN
+                                                            If Math.Round(acBlkRef12w_LINE_KN.EndPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y + sifra_elementa_OM_Y_POS * 0.001 + dimenzija_cijevi_mm * 0.001, 2) And Math.Round(acBlkRef12w_LINE_KN.EndPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Or Math.Round(acBlkRef12w_LINE_KN.EndPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y + (sifra_elementa_OM_Y_POS * 0.001 - dimenzija_cijevi_mm * 0.001), 2) And Math.Round(acBlkRef12w_LINE_KN.EndPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
+                                                                dimenzija_cijevi_m = dimenzija_cijevi_mm * 0.001 'IZRACUN
                                                                 ' As with GLC, the zone alone decides which of the
                                                                 ' two heights the end takes after the move.
-                                                                If VODA1 = "ID" Then
-                                                                    acBlkRef12w_LINE_KN.EndPoint = New Point3d(acBlkRef12w.Position.X, novo + sifra_elementa_OM_Y_POS * 0.001 + VODA2 * 0.001, 0)
+                                                                If visinska_zona_cijevi = "ID" Then
+                                                                    acBlkRef12w_LINE_KN.EndPoint = New Point3d(acBlkRef12w.Position.X, novo + sifra_elementa_OM_Y_POS * 0.001 + dimenzija_cijevi_mm * 0.001, 0)
                                                                 End If
-                                                                If VODA1 = "OD" Then
-                                                                    acBlkRef12w_LINE_KN.EndPoint = New Point3d(acBlkRef12w.Position.X, novo + (sifra_elementa_OM_Y_POS * 0.001 - VODA2 * 0.001), 0)
+                                                                If visinska_zona_cijevi = "OD" Then
+                                                                    acBlkRef12w_LINE_KN.EndPoint = New Point3d(acBlkRef12w.Position.X, novo + (sifra_elementa_OM_Y_POS * 0.001 - dimenzija_cijevi_mm * 0.001), 0)
                                                                 End If
                                                             End If
 
@@ -1143,16 +1143,16 @@ Partial Module crtanje_uzduznog_module
                                                         If naziv_objekta_OM_Y_POS = "TDIL" And naziv_objekta = oib_objekta_OM_Y_POS Then
                                                             ' This is the depth label. The visinska_razlika and
                                                             ' pozicija_bloka.Y terms cancel, leaving KT.Y − novo
-                                                            ' + visina_novog_unosa + babushka. Example: KT
+                                                            ' + visina_novog_unosa + dimenzija_cijevi_m. Example: KT
                                                             ' marker at 1008.20, novo 1005.40,
-                                                            ' visina_novog_unosa 0.10 and babushka 0.30 give
+                                                            ' visina_novog_unosa 0.10 and dimenzija_cijevi_m 0.30 give
                                                             ' 3.20. pocetna_tocka_tekst is the KT marker
                                                             ' recorded above; when none carried this id it is
                                                             ' still the origin, and the label then starts from Y
-                                                            ' 0. babushka holds the scaled dimension of the last
+                                                            ' 0. dimenzija_cijevi_m holds the scaled dimension of the last
                                                             ' DEBS, DLC, DLC1, GLC or GLC1 line whose end lay on
                                                             ' the marker.
-                                                            acBlkRef12w_TEXT_KN.TextString = pocetna_tocka_tekst.Y - pozicija_bloka.Y + visinska_razlika - (novo - pozicija_bloka.Y + visinska_razlika) + visina_novog_unosa + babushka
+                                                            acBlkRef12w_TEXT_KN.TextString = pocetna_tocka_tekst.Y - pozicija_bloka.Y + visinska_razlika - (novo - pozicija_bloka.Y + visinska_razlika) + visina_novog_unosa + dimenzija_cijevi_m
                                                             acBlkRef12w_TEXT_KN.TextString = Format(CDbl(acBlkRef12w_TEXT_KN.TextString), "0.00")
                                                         End If
 
@@ -1161,9 +1161,9 @@ Partial Module crtanje_uzduznog_module
                                                         If naziv_objekta_OM_Y_POS = "KTDIL" And naziv_objekta = oib_objekta_OM_Y_POS Then
                                                             ' odredjivanje razlike u slucaj promjene pozicije po var ReivzijskiOkvir:
 
-                                                            acBlkRef12w_TEXT_KN.TextString = pozicija - visina_novog_unosa - babushka
+                                                            acBlkRef12w_TEXT_KN.TextString = pozicija - visina_novog_unosa - dimenzija_cijevi_m
                                                             ' The value is pozicija minus visina_novog_unosa
-                                                            ' minus the scaled pipe dimension in babushka.
+                                                            ' minus the scaled pipe dimension in dimenzija_cijevi_m.
                                                             ' Example: 105.40 − 0.10 − 0.30 = 105.00.
                                                             acBlkRef12w_TEXT_KN.TextString = Format(CDbl(acBlkRef12w_TEXT_KN.TextString), "0.00")
                                                         End If
@@ -1176,8 +1176,8 @@ Partial Module crtanje_uzduznog_module
                                                             acBlkRef12w_TEXT_KN.TextString = Format(CDbl(acBlkRef12w_TEXT_KN.TextString), "0.00")
                                                         End If
                                                     Next
-                                                    Dim maza As String = (novo - pozicija_bloka.Y + visinska_razlika)
-                                                    maza = Format(CDbl(maza), "0.00")
+                                                    Dim nova_kota_tekst As String = (novo - pozicija_bloka.Y + visinska_razlika)
+                                                    nova_kota_tekst = Format(CDbl(nova_kota_tekst), "0.00")
 
                                                 End If
 
@@ -1365,8 +1365,8 @@ Partial Module crtanje_uzduznog_module
                                                         End If
 
                                                     Next
-                                                    Dim maza As String = (novo - pozicija_bloka.Y + visinska_razlika)
-                                                    maza = Format(CDbl(maza), "0.00")
+                                                    Dim nova_kota_tekst As String = (novo - pozicija_bloka.Y + visinska_razlika)
+                                                    nova_kota_tekst = Format(CDbl(nova_kota_tekst), "0.00")
 
                                                 End If
 
@@ -1449,22 +1449,22 @@ Partial Module crtanje_uzduznog_module
                                                             ' The DEBS start is expected visina_novog_unosa plus
                                                             ' the scaled dimension below the marker, as in the
                                                             ' KN case.
-                                                            Dim VODA1 As String = "ID"
-                                                            Dim VODA2 As String = "0"
+                                                            Dim visinska_zona_cijevi As String = "ID"
+                                                            Dim dimenzija_cijevi_mm As String = "0"
                                                             If visinska_zona = "ID" Or visinska_zona = "OD" Then
-                                                                VODA1 = visinska_zona
-                                                                VODA2 = dimenzija_cijevi_D
+                                                                visinska_zona_cijevi = visinska_zona
+                                                                dimenzija_cijevi_mm = dimenzija_cijevi_D
                                                             Else
-                                                                VODA1 = "ID"
-                                                                VODA2 = "0"
+                                                                visinska_zona_cijevi = "ID"
+                                                                dimenzija_cijevi_mm = "0"
                                                             End If
 
                                                             ' Example: marker 1005.40, visina_novog_unosa 0.10
                                                             ' and D 300 give an expected start at 1005.00. After
                                                             ' the move it sits at novo − 0.40.
-                                                            If Math.Round(acBlkRef12w_LINE_KU.StartPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y - visina_novog_unosa - VODA2 * 0.001, 2) And Math.Round(acBlkRef12w_LINE_KU.StartPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
-                                                                babushka = VODA2 * 0.001
-                                                                acBlkRef12w_LINE_KU.StartPoint = New Point3d(acBlkRef12w.Position.X, novo - visina_novog_unosa - VODA2 * 0.001, 0)
+                                                            If Math.Round(acBlkRef12w_LINE_KU.StartPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y - visina_novog_unosa - dimenzija_cijevi_mm * 0.001, 2) And Math.Round(acBlkRef12w_LINE_KU.StartPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
+                                                                dimenzija_cijevi_m = dimenzija_cijevi_mm * 0.001
+                                                                acBlkRef12w_LINE_KU.StartPoint = New Point3d(acBlkRef12w.Position.X, novo - visina_novog_unosa - dimenzija_cijevi_mm * 0.001, 0)
                                                             End If
                                                         End If
 
@@ -1472,20 +1472,20 @@ Partial Module crtanje_uzduznog_module
                                                         If naziv_objekta_OM_Y_POS = "DLC" Then
                                                             ' A DLC start on the marker is the only match that
                                                             ' recalculates the slope in this case.
-                                                            Dim VODA1 As String = "ID"
-                                                            Dim VODA2 As String = "0"
+                                                            Dim visinska_zona_cijevi As String = "ID"
+                                                            Dim dimenzija_cijevi_mm As String = "0"
                                                             If visinska_zona = "ID" Or visinska_zona = "OD" Then
-                                                                VODA1 = visinska_zona
-                                                                VODA2 = dimenzija_cijevi_D
+                                                                visinska_zona_cijevi = visinska_zona
+                                                                dimenzija_cijevi_mm = dimenzija_cijevi_D
                                                             Else
-                                                                VODA1 = "ID"
-                                                                VODA2 = "0"
+                                                                visinska_zona_cijevi = "ID"
+                                                                dimenzija_cijevi_mm = "0"
                                                             End If
 
                                                             ' DLC starts match only when both rounded X and
                                                             ' rounded Y equal the marker's.
                                                             If Math.Round(acBlkRef12w_LINE_KU.StartPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y, 2) And Math.Round(acBlkRef12w_LINE_KU.StartPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
-                                                                babushka = VODA2 * 0.001
+                                                                dimenzija_cijevi_m = dimenzija_cijevi_mm * 0.001
 
                                                                 acBlkRef12w_LINE_KU.StartPoint = New Point3d(acBlkRef12w.Position.X, novo, 0)
                                                                 ' In the KU case the shaft sits at the line's start,
@@ -1512,19 +1512,19 @@ Partial Module crtanje_uzduznog_module
                                                         ' DLC1 starts sit one pipe dimension below the
                                                         ' marker, as DLC1 ends do in the KN case.
                                                         If naziv_objekta_OM_Y_POS = "DLC1" Then
-                                                            Dim VODA1 As String = "ID"
-                                                            Dim VODA2 As String = "0"
+                                                            Dim visinska_zona_cijevi As String = "ID"
+                                                            Dim dimenzija_cijevi_mm As String = "0"
                                                             If visinska_zona = "ID" Or visinska_zona = "OD" Then
-                                                                VODA1 = visinska_zona
-                                                                VODA2 = dimenzija_cijevi_D
+                                                                visinska_zona_cijevi = visinska_zona
+                                                                dimenzija_cijevi_mm = dimenzija_cijevi_D
                                                             Else
-                                                                VODA1 = "ID"
-                                                                VODA2 = "0"
+                                                                visinska_zona_cijevi = "ID"
+                                                                dimenzija_cijevi_mm = "0"
                                                             End If
 
-                                                            If Math.Round(acBlkRef12w_LINE_KU.StartPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y - VODA2 * 0.001, 2) And Math.Round(acBlkRef12w_LINE_KU.StartPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
-                                                                babushka = VODA2 * 0.001
-                                                                acBlkRef12w_LINE_KU.StartPoint = New Point3d(acBlkRef12w.Position.X, novo - VODA2 * 0.001, 0)
+                                                            If Math.Round(acBlkRef12w_LINE_KU.StartPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y - dimenzija_cijevi_mm * 0.001, 2) And Math.Round(acBlkRef12w_LINE_KU.StartPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
+                                                                dimenzija_cijevi_m = dimenzija_cijevi_mm * 0.001
+                                                                acBlkRef12w_LINE_KU.StartPoint = New Point3d(acBlkRef12w.Position.X, novo - dimenzija_cijevi_mm * 0.001, 0)
                                                             End If
                                                         End If
 
@@ -1533,31 +1533,31 @@ Partial Module crtanje_uzduznog_module
                                                             ' GLC starts use the same two heights as the KN
                                                             ' case, tested in the opposite order; the zone again
                                                             ' decides the new height.
-                                                            Dim VODA1 As String = "ID"
-                                                            Dim VODA2 As String = "0"
+                                                            Dim visinska_zona_cijevi As String = "ID"
+                                                            Dim dimenzija_cijevi_mm As String = "0"
 
                                                             If visinska_zona = "ID" Or visinska_zona = "OD" Then
-                                                                VODA1 = visinska_zona
-                                                                VODA2 = dimenzija_cijevi_D
+                                                                visinska_zona_cijevi = visinska_zona
+                                                                dimenzija_cijevi_mm = dimenzija_cijevi_D
                                                             Else
-                                                                VODA1 = "ID"
-                                                                VODA2 = "0"
+                                                                visinska_zona_cijevi = "ID"
+                                                                dimenzija_cijevi_mm = "0"
                                                             End If
 
-                                                            ' babushka is set here only when the start matches,
+                                                            ' dimenzija_cijevi_m is set here only when the start matches,
                                                             ' so the TDID and KTDID labels below use the
                                                             ' dimension of a line that starts at the marker.
                                                             'ispitati ili na desnoj ili na lijevoj strani:
-                                                            If Math.Round(acBlkRef12w_LINE_KU.StartPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y + sifra_elementa_OM_Y_POS * 0.001 - VODA2 * 0.001 * 2, 2) And Math.Round(acBlkRef12w_LINE_KU.StartPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Or Math.Round(acBlkRef12w_LINE_KU.StartPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y + sifra_elementa_OM_Y_POS * 0.001, 2) And Math.Round(acBlkRef12w_LINE_KU.StartPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
-                                                                babushka = VODA2 * 0.001
+                                                            If Math.Round(acBlkRef12w_LINE_KU.StartPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y + sifra_elementa_OM_Y_POS * 0.001 - dimenzija_cijevi_mm * 0.001 * 2, 2) And Math.Round(acBlkRef12w_LINE_KU.StartPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Or Math.Round(acBlkRef12w_LINE_KU.StartPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y + sifra_elementa_OM_Y_POS * 0.001, 2) And Math.Round(acBlkRef12w_LINE_KU.StartPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
+                                                                dimenzija_cijevi_m = dimenzija_cijevi_mm * 0.001
                                                                 ' For ID the start goes to novo + item 3 × 0.001;
                                                                 ' for OD it also drops by two pipe dimensions, even
                                                                 ' if it was found at the ID height.
-                                                                If VODA1 = "ID" Then
+                                                                If visinska_zona_cijevi = "ID" Then
                                                                     acBlkRef12w_LINE_KU.StartPoint = New Point3d(acBlkRef12w.Position.X, novo + sifra_elementa_OM_Y_POS * 0.001, 0)
                                                                 End If
-                                                                If VODA1 = "OD" Then
-                                                                    acBlkRef12w_LINE_KU.StartPoint = New Point3d(acBlkRef12w.Position.X, novo + sifra_elementa_OM_Y_POS * 0.001 - VODA2 * 0.001 * 2, 0)
+                                                                If visinska_zona_cijevi = "OD" Then
+                                                                    acBlkRef12w_LINE_KU.StartPoint = New Point3d(acBlkRef12w.Position.X, novo + sifra_elementa_OM_Y_POS * 0.001 - dimenzija_cijevi_mm * 0.001 * 2, 0)
                                                                 End If
                                                             End If
                                                         End If
@@ -1565,27 +1565,27 @@ Partial Module crtanje_uzduznog_module
                                                         ' GLC1 starts use the one-dimension offset in both
                                                         ' directions, as in the KN case.
                                                         If naziv_objekta_OM_Y_POS = "GLC1" Then
-                                                            Dim VODA1 As String = "ID"
-                                                            Dim VODA2 As String = "0"
+                                                            Dim visinska_zona_cijevi As String = "ID"
+                                                            Dim dimenzija_cijevi_mm As String = "0"
                                                             If visinska_zona = "ID" Or visinska_zona = "OD" Then
-                                                                VODA1 = visinska_zona
-                                                                VODA2 = dimenzija_cijevi_D
+                                                                visinska_zona_cijevi = visinska_zona
+                                                                dimenzija_cijevi_mm = dimenzija_cijevi_D
                                                             Else
-                                                                VODA1 = "ID"
-                                                                VODA2 = "0"
+                                                                visinska_zona_cijevi = "ID"
+                                                                dimenzija_cijevi_mm = "0"
                                                             End If
                                                             ' Example: item 3 = 150, D 300 and novo 1005.40 move
                                                             ' an ID start to 1005.85 and an OD start to 1005.25.
                                                             'ispitati ili na desnoj ili na lijevoj strani:
-                                                            If Math.Round(acBlkRef12w_LINE_KU.StartPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y + (sifra_elementa_OM_Y_POS * 0.001 - VODA2 * 0.001), 2) And Math.Round(acBlkRef12w_LINE_KU.StartPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Or Math.Round(acBlkRef12w_LINE_KU.StartPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y + sifra_elementa_OM_Y_POS * 0.001 + VODA2 * 0.001, 2) And Math.Round(acBlkRef12w_LINE_KU.StartPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
-                                                                babushka = VODA2 * 0.001
+                                                            If Math.Round(acBlkRef12w_LINE_KU.StartPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y + (sifra_elementa_OM_Y_POS * 0.001 - dimenzija_cijevi_mm * 0.001), 2) And Math.Round(acBlkRef12w_LINE_KU.StartPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Or Math.Round(acBlkRef12w_LINE_KU.StartPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y + sifra_elementa_OM_Y_POS * 0.001 + dimenzija_cijevi_mm * 0.001, 2) And Math.Round(acBlkRef12w_LINE_KU.StartPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
+                                                                dimenzija_cijevi_m = dimenzija_cijevi_mm * 0.001
                                                                 ' The zone, not the matched alternative, picks the
                                                                 ' new height.
-                                                                If VODA1 = "ID" Then
-                                                                    acBlkRef12w_LINE_KU.StartPoint = New Point3d(acBlkRef12w.Position.X, novo + (sifra_elementa_OM_Y_POS * 0.001 + VODA2 * 0.001), 0)
+                                                                If visinska_zona_cijevi = "ID" Then
+                                                                    acBlkRef12w_LINE_KU.StartPoint = New Point3d(acBlkRef12w.Position.X, novo + (sifra_elementa_OM_Y_POS * 0.001 + dimenzija_cijevi_mm * 0.001), 0)
                                                                 End If
-                                                                If VODA1 = "OD" Then
-                                                                    acBlkRef12w_LINE_KU.StartPoint = New Point3d(acBlkRef12w.Position.X, novo + (sifra_elementa_OM_Y_POS * 0.001 - VODA2 * 0.001), 0)
+                                                                If visinska_zona_cijevi = "OD" Then
+                                                                    acBlkRef12w_LINE_KU.StartPoint = New Point3d(acBlkRef12w.Position.X, novo + (sifra_elementa_OM_Y_POS * 0.001 - dimenzija_cijevi_mm * 0.001), 0)
                                                                 End If
                                                             End If
                                                         End If
@@ -1668,18 +1668,18 @@ Partial Module crtanje_uzduznog_module
                                                         End If
 
                                                         ' TDID in this case is computed like TDIL in the KN
-                                                        ' case: KT.Y − novo + visina_novog_unosa + babushka.
+                                                        ' case: KT.Y − novo + visina_novog_unosa + dimenzija_cijevi_m.
                                                         If naziv_objekta_OM_Y_POS = "TDID" And naziv_objekta = oib_objekta_OM_Y_POS Then
                                                             ' Example: KT at 1008.20, novo 1005.40,
-                                                            ' visina_novog_unosa 0.10 and babushka 0.30 give
+                                                            ' visina_novog_unosa 0.10 and dimenzija_cijevi_m 0.30 give
                                                             ' 3.20.
-                                                            acBlkRef12w_TEXT_KN.TextString = pocetna_tocka_tekst.Y - pozicija_bloka.Y + visinska_razlika - (novo - pozicija_bloka.Y + visinska_razlika) + visina_novog_unosa + babushka
+                                                            acBlkRef12w_TEXT_KN.TextString = pocetna_tocka_tekst.Y - pozicija_bloka.Y + visinska_razlika - (novo - pozicija_bloka.Y + visinska_razlika) + visina_novog_unosa + dimenzija_cijevi_m
                                                             acBlkRef12w_TEXT_KN.TextString = Format(CDbl(acBlkRef12w_TEXT_KN.TextString), "0.00")
                                                         End If
                                                         ' KTDID labels get pozicija − visina_novog_unosa −
-                                                        ' babushka, e.g. 105.40 − 0.10 − 0.30 = 105.00.
+                                                        ' dimenzija_cijevi_m, e.g. 105.40 − 0.10 − 0.30 = 105.00.
                                                         If naziv_objekta_OM_Y_POS = "KTDID" And naziv_objekta = oib_objekta_OM_Y_POS Then
-                                                            acBlkRef12w_TEXT_KN.TextString = pozicija - visina_novog_unosa - babushka
+                                                            acBlkRef12w_TEXT_KN.TextString = pozicija - visina_novog_unosa - dimenzija_cijevi_m
                                                             acBlkRef12w_TEXT_KN.TextString = Format(CDbl(acBlkRef12w_TEXT_KN.TextString), "0.00")
                                                         End If
 
@@ -1693,8 +1693,8 @@ Partial Module crtanje_uzduznog_module
                                                         End If
 
                                                     Next
-                                                    Dim maza As String = (novo - pozicija_bloka.Y + visinska_razlika)
-                                                    maza = Format(CDbl(maza), "0.00")
+                                                    Dim nova_kota_tekst As String = (novo - pozicija_bloka.Y + visinska_razlika)
+                                                    nova_kota_tekst = Format(CDbl(nova_kota_tekst), "0.00")
 
                                                 End If
                                                 'kraj - za text:
@@ -1964,8 +1964,8 @@ Partial Module crtanje_uzduznog_module
                                                         End If
 
                                                     Next
-                                                    Dim maza As String = (novo - pozicija_bloka.Y + visinska_razlika)
-                                                    maza = Format(CDbl(maza), "0.00")
+                                                    Dim nova_kota_tekst As String = (novo - pozicija_bloka.Y + visinska_razlika)
+                                                    nova_kota_tekst = Format(CDbl(nova_kota_tekst), "0.00")
 
                                                 End If
                                                 'kraj - za text
@@ -2441,45 +2441,45 @@ Partial Module crtanje_uzduznog_module
                                                             ' DEBS ends sit visina_novog_unosa plus the scaled
                                                             ' pipe dimension below the marker.
                                                             If naziv_objekta_OM_Y_POS = "DEBS" Then
-                                                                Dim VODA1 As String = "ID"
-                                                                Dim VODA2 As String = "0"
+                                                                Dim visinska_zona_cijevi As String = "ID"
+                                                                Dim dimenzija_cijevi_mm As String = "0"
                                                                 ' Only zones ID and OD apply the pipe dimension; any
                                                                 ' other zone counts it as 0.
                                                                 If visinska_zona = "ID" Or visinska_zona = "OD" Then 'visinska zona
-                                                                    VODA1 = visinska_zona
-                                                                    VODA2 = dimenzija_cijevi_D
+                                                                    visinska_zona_cijevi = visinska_zona
+                                                                    dimenzija_cijevi_mm = dimenzija_cijevi_D
                                                                 Else
-                                                                    VODA1 = "ID"
-                                                                    VODA2 = "0"
+                                                                    visinska_zona_cijevi = "ID"
+                                                                    dimenzija_cijevi_mm = "0"
                                                                 End If
-                                                                ' babushka takes the scaled dimension of a line
+                                                                ' dimenzija_cijevi_m takes the scaled dimension of a line
                                                                 ' whose end matches, for the labels below.
 
                                                                 ' Matching compares values rounded to two decimals,
                                                                 ' not values within a tolerance; two ends 0.002
                                                                 ' apart can still round to different hundredths.
-                                                                If Math.Round(acBlkRef12w_LINE_KN.EndPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y - visina_novog_unosa - VODA2 * 0.001, 2) And Math.Round(acBlkRef12w_LINE_KN.EndPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
-                                                                    babushka = VODA2 * 0.001 'IZRACUN
-                                                                    acBlkRef12w_LINE_KN.EndPoint = New Point3d(acBlkRef12w.Position.X, novo - visina_novog_unosa - VODA2 * 0.001, 0)
+                                                                If Math.Round(acBlkRef12w_LINE_KN.EndPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y - visina_novog_unosa - dimenzija_cijevi_mm * 0.001, 2) And Math.Round(acBlkRef12w_LINE_KN.EndPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
+                                                                    dimenzija_cijevi_m = dimenzija_cijevi_mm * 0.001 'IZRACUN
+                                                                    acBlkRef12w_LINE_KN.EndPoint = New Point3d(acBlkRef12w.Position.X, novo - visina_novog_unosa - dimenzija_cijevi_mm * 0.001, 0)
                                                                 End If
 
                                                             End If
                                                             ' DLC ends on the marker recalculate the slope of
                                                             ' their pipe.
                                                             If naziv_objekta_OM_Y_POS = "DLC" Then
-                                                                Dim VODA1 As String = "ID"
-                                                                Dim VODA2 As String = "0"
+                                                                Dim visinska_zona_cijevi As String = "ID"
+                                                                Dim dimenzija_cijevi_mm As String = "0"
                                                                 If visinska_zona = "ID" Or visinska_zona = "OD" Then 'visinska zona
-                                                                    VODA1 = visinska_zona
-                                                                    VODA2 = dimenzija_cijevi_D
+                                                                    visinska_zona_cijevi = visinska_zona
+                                                                    dimenzija_cijevi_mm = dimenzija_cijevi_D
                                                                 Else
-                                                                    VODA1 = "ID"
-                                                                    VODA2 = "0"
+                                                                    visinska_zona_cijevi = "ID"
+                                                                    dimenzija_cijevi_mm = "0"
                                                                 End If
                                                                 ' Both rounded X and rounded Y of the end must equal
                                                                 ' the marker's.
                                                                 If Math.Round(acBlkRef12w_LINE_KN.EndPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y, 2) And Math.Round(acBlkRef12w_LINE_KN.EndPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
-                                                                    babushka = VODA2 * 0.001 'IZRACUN
+                                                                    dimenzija_cijevi_m = dimenzija_cijevi_mm * 0.001 'IZRACUN
                                                                     acBlkRef12w_LINE_KN.EndPoint = New Point3d(acBlkRef12w.Position.X, novo, 0)
 
                                                                     ' Example: start X 950, marker X 1000 and scale 1
@@ -2507,49 +2507,49 @@ Partial Module crtanje_uzduznog_module
                                                             ' DLC1 ends sit one pipe dimension below the marker
                                                             ' and keep that offset under novo.
                                                             If naziv_objekta_OM_Y_POS = "DLC1" Then
-                                                                Dim VODA1 As String = "ID"
-                                                                Dim VODA2 As String = "0"
+                                                                Dim visinska_zona_cijevi As String = "ID"
+                                                                Dim dimenzija_cijevi_mm As String = "0"
                                                                 If visinska_zona = "ID" Or visinska_zona = "OD" Then 'visinska zona
-                                                                    VODA1 = visinska_zona
-                                                                    VODA2 = dimenzija_cijevi_D
+                                                                    visinska_zona_cijevi = visinska_zona
+                                                                    dimenzija_cijevi_mm = dimenzija_cijevi_D
                                                                 Else
-                                                                    VODA1 = "ID"
-                                                                    VODA2 = "0"
+                                                                    visinska_zona_cijevi = "ID"
+                                                                    dimenzija_cijevi_mm = "0"
                                                                 End If
-                                                                If Math.Round(acBlkRef12w_LINE_KN.EndPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y - VODA2 * 0.001, 2) And Math.Round(acBlkRef12w_LINE_KN.EndPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
-                                                                    babushka = VODA2 * 0.001 'IZRACUN
-                                                                    acBlkRef12w_LINE_KN.EndPoint = New Point3d(acBlkRef12w.Position.X, novo - VODA2 * 0.001, 0)
+                                                                If Math.Round(acBlkRef12w_LINE_KN.EndPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y - dimenzija_cijevi_mm * 0.001, 2) And Math.Round(acBlkRef12w_LINE_KN.EndPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
+                                                                    dimenzija_cijevi_m = dimenzija_cijevi_mm * 0.001 'IZRACUN
+                                                                    acBlkRef12w_LINE_KN.EndPoint = New Point3d(acBlkRef12w.Position.X, novo - dimenzija_cijevi_mm * 0.001, 0)
                                                                 End If
 
                                                             End If
                                                             ' GLC ends sit at marker + item 3 × 0.001, or lower
                                                             ' by two pipe dimensions when the zone is OD.
                                                             If naziv_objekta_OM_Y_POS = "GLC" Then
-                                                                Dim VODA1 As String = "ID"
-                                                                Dim VODA2 As String = "0"
+                                                                Dim visinska_zona_cijevi As String = "ID"
+                                                                Dim dimenzija_cijevi_mm As String = "0"
                                                                 If visinska_zona = "ID" Or visinska_zona = "OD" Then 'visinska zona
-                                                                    VODA1 = visinska_zona
-                                                                    VODA2 = dimenzija_cijevi_D
+                                                                    visinska_zona_cijevi = visinska_zona
+                                                                    dimenzija_cijevi_mm = dimenzija_cijevi_D
                                                                 Else
-                                                                    VODA1 = "ID"
-                                                                    VODA2 = "0"
+                                                                    visinska_zona_cijevi = "ID"
+                                                                    dimenzija_cijevi_mm = "0"
                                                                 End If
                                                                 ' In the test below And binds tighter than Or and
                                                                 ' nothing short-circuits, so both heights are
                                                                 ' computed each time.
 
                                                                 'ispitati ili na desnoj ili na lijevoj strani:
-                                                                If Math.Round(acBlkRef12w_LINE_KN.EndPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y + sifra_elementa_OM_Y_POS * 0.001, 2) And Math.Round(acBlkRef12w_LINE_KN.EndPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Or Math.Round(acBlkRef12w_LINE_KN.EndPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y + (sifra_elementa_OM_Y_POS * 0.001 - VODA2 * 0.001 * 2), 2) And Math.Round(acBlkRef12w_LINE_KN.EndPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
-                                                                    babushka = VODA2 * 0.001 'IZRACUN
+                                                                If Math.Round(acBlkRef12w_LINE_KN.EndPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y + sifra_elementa_OM_Y_POS * 0.001, 2) And Math.Round(acBlkRef12w_LINE_KN.EndPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Or Math.Round(acBlkRef12w_LINE_KN.EndPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y + (sifra_elementa_OM_Y_POS * 0.001 - dimenzija_cijevi_mm * 0.001 * 2), 2) And Math.Round(acBlkRef12w_LINE_KN.EndPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
+                                                                    dimenzija_cijevi_m = dimenzija_cijevi_mm * 0.001 'IZRACUN
 
                                                                     ' The zone picks the new height. Example: item 3 =
                                                                     ' 150, D 300 and novo 1005.40 give 1005.55 for ID
                                                                     ' and 1004.95 for OD.
-                                                                    If VODA1 = "ID" Then
+                                                                    If visinska_zona_cijevi = "ID" Then
                                                                         acBlkRef12w_LINE_KN.EndPoint = New Point3d(acBlkRef12w.Position.X, novo + sifra_elementa_OM_Y_POS * 0.001, 0)
                                                                     End If
-                                                                    If VODA1 = "OD" Then
-                                                                        acBlkRef12w_LINE_KN.EndPoint = New Point3d(acBlkRef12w.Position.X, novo + (sifra_elementa_OM_Y_POS * 0.001 - VODA2 * 0.001 * 2), 0)
+                                                                    If visinska_zona_cijevi = "OD" Then
+                                                                        acBlkRef12w_LINE_KN.EndPoint = New Point3d(acBlkRef12w.Position.X, novo + (sifra_elementa_OM_Y_POS * 0.001 - dimenzija_cijevi_mm * 0.001 * 2), 0)
                                                                     End If
 
                                                                 End If
@@ -2559,25 +2559,25 @@ Partial Module crtanje_uzduznog_module
                                                             ' GLC1 ends sit one pipe dimension above (ID) or
                                                             ' below (OD) marker + item 3 × 0.001.
                                                             If naziv_objekta_OM_Y_POS = "GLC1" Then
-                                                                Dim VODA1 As String = "ID"
-                                                                Dim VODA2 As String = "0"
+                                                                Dim visinska_zona_cijevi As String = "ID"
+                                                                Dim dimenzija_cijevi_mm As String = "0"
                                                                 If visinska_zona = "ID" Or visinska_zona = "OD" Then 'visinska zona
-                                                                    VODA1 = visinska_zona
-                                                                    VODA2 = dimenzija_cijevi_D
+                                                                    visinska_zona_cijevi = visinska_zona
+                                                                    dimenzija_cijevi_mm = dimenzija_cijevi_D
                                                                 Else
-                                                                    VODA1 = "ID"
-                                                                    VODA2 = "0"
+                                                                    visinska_zona_cijevi = "ID"
+                                                                    dimenzija_cijevi_mm = "0"
                                                                 End If
                                                                 'ispitati ili na desnoj ili na lijevoj strani:
-                                                                If Math.Round(acBlkRef12w_LINE_KN.EndPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y + sifra_elementa_OM_Y_POS * 0.001 + VODA2 * 0.001, 2) And Math.Round(acBlkRef12w_LINE_KN.EndPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Or Math.Round(acBlkRef12w_LINE_KN.EndPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y + (sifra_elementa_OM_Y_POS * 0.001 - VODA2 * 0.001), 2) And Math.Round(acBlkRef12w_LINE_KN.EndPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
-                                                                    babushka = VODA2 * 0.001 'IZRACUN
+                                                                If Math.Round(acBlkRef12w_LINE_KN.EndPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y + sifra_elementa_OM_Y_POS * 0.001 + dimenzija_cijevi_mm * 0.001, 2) And Math.Round(acBlkRef12w_LINE_KN.EndPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Or Math.Round(acBlkRef12w_LINE_KN.EndPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y + (sifra_elementa_OM_Y_POS * 0.001 - dimenzija_cijevi_mm * 0.001), 2) And Math.Round(acBlkRef12w_LINE_KN.EndPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
+                                                                    dimenzija_cijevi_m = dimenzija_cijevi_mm * 0.001 'IZRACUN
                                                                     ' Example: item 3 = 150, D 300 and novo 1005.40 give
                                                                     ' 1005.85 for ID and 1005.25 for OD.
-                                                                    If VODA1 = "ID" Then
-                                                                        acBlkRef12w_LINE_KN.EndPoint = New Point3d(acBlkRef12w.Position.X, novo + sifra_elementa_OM_Y_POS * 0.001 + VODA2 * 0.001, 0)
+                                                                    If visinska_zona_cijevi = "ID" Then
+                                                                        acBlkRef12w_LINE_KN.EndPoint = New Point3d(acBlkRef12w.Position.X, novo + sifra_elementa_OM_Y_POS * 0.001 + dimenzija_cijevi_mm * 0.001, 0)
                                                                     End If
-                                                                    If VODA1 = "OD" Then
-                                                                        acBlkRef12w_LINE_KN.EndPoint = New Point3d(acBlkRef12w.Position.X, novo + (sifra_elementa_OM_Y_POS * 0.001 - VODA2 * 0.001), 0)
+                                                                    If visinska_zona_cijevi = "OD" Then
+                                                                        acBlkRef12w_LINE_KN.EndPoint = New Point3d(acBlkRef12w.Position.X, novo + (sifra_elementa_OM_Y_POS * 0.001 - dimenzija_cijevi_mm * 0.001), 0)
                                                                     End If
                                                                 End If
 
@@ -2667,22 +2667,22 @@ Partial Module crtanje_uzduznog_module
                                                                 acBlkRef12w_TEXT_KN.TextString = Format(CDbl(acBlkRef12w_TEXT_KN.TextString), "0.00")
                                                             End If
                                                             ' TDIL labels get KT.Y − novo + visina_novog_unosa +
-                                                            ' babushka.
+                                                            ' dimenzija_cijevi_m.
                                                             If naziv_objekta_OM_Y_POS = "TDIL" And naziv_objekta = oib_objekta_OM_Y_POS Then
                                                                 ' Example: KT 1008.20, novo 1005.40, 0.10 and 0.30
                                                                 ' give 3.20. A missing KT marker leaves
                                                                 ' pocetna_tocka_tekst at an earlier value or at the
                                                                 ' origin.
-                                                                acBlkRef12w_TEXT_KN.TextString = pocetna_tocka_tekst.Y - pozicija_bloka.Y + visinska_razlika - (novo - pozicija_bloka.Y + visinska_razlika) + visina_novog_unosa + babushka
+                                                                acBlkRef12w_TEXT_KN.TextString = pocetna_tocka_tekst.Y - pozicija_bloka.Y + visinska_razlika - (novo - pozicija_bloka.Y + visinska_razlika) + visina_novog_unosa + dimenzija_cijevi_m
                                                                 acBlkRef12w_TEXT_KN.TextString = Format(CDbl(acBlkRef12w_TEXT_KN.TextString), "0.00")
                                                             End If
 
                                                             ' KTDIL labels get pozicija − visina_novog_unosa −
-                                                            ' babushka.
+                                                            ' dimenzija_cijevi_m.
                                                             If naziv_objekta_OM_Y_POS = "KTDIL" And naziv_objekta = oib_objekta_OM_Y_POS Then
                                                                 ' odredjivanje razlike u slucaj promjene pozicije po var ReivzijskiOkvir:
 
-                                                                acBlkRef12w_TEXT_KN.TextString = pozicija - visina_novog_unosa - babushka
+                                                                acBlkRef12w_TEXT_KN.TextString = pozicija - visina_novog_unosa - dimenzija_cijevi_m
                                                                 ' Example: 105.40 − 0.10 − 0.30 = 105.00, formatted
                                                                 ' to two decimals.
                                                                 acBlkRef12w_TEXT_KN.TextString = Format(CDbl(acBlkRef12w_TEXT_KN.TextString), "0.00")
@@ -2695,8 +2695,8 @@ Partial Module crtanje_uzduznog_module
                                                                 acBlkRef12w_TEXT_KN.TextString = Format(CDbl(acBlkRef12w_TEXT_KN.TextString), "0.00")
                                                             End If
                                                         Next
-                                                        Dim maza As String = (novo - pozicija_bloka.Y + visinska_razlika)
-                                                        maza = Format(CDbl(maza), "0.00")
+                                                        Dim nova_kota_tekst As String = (novo - pozicija_bloka.Y + visinska_razlika)
+                                                        nova_kota_tekst = Format(CDbl(nova_kota_tekst), "0.00")
 
                                                     End If
 
@@ -2875,8 +2875,8 @@ Partial Module crtanje_uzduznog_module
                                                             End If
 
                                                         Next
-                                                        Dim maza As String = (novo - pozicija_bloka.Y + visinska_razlika)
-                                                        maza = Format(CDbl(maza), "0.00")
+                                                        Dim nova_kota_tekst As String = (novo - pozicija_bloka.Y + visinska_razlika)
+                                                        nova_kota_tekst = Format(CDbl(nova_kota_tekst), "0.00")
 
                                                     End If
 
@@ -2958,21 +2958,21 @@ Partial Module crtanje_uzduznog_module
                                                             If naziv_objekta_OM_Y_POS = "DEBS" Then
                                                                 ' DEBS starts are expected visina_novog_unosa plus
                                                                 ' the scaled dimension below the marker.
-                                                                Dim VODA1 As String = "ID"
-                                                                Dim VODA2 As String = "0"
+                                                                Dim visinska_zona_cijevi As String = "ID"
+                                                                Dim dimenzija_cijevi_mm As String = "0"
                                                                 If visinska_zona = "ID" Or visinska_zona = "OD" Then
-                                                                    VODA1 = visinska_zona
-                                                                    VODA2 = dimenzija_cijevi_D
+                                                                    visinska_zona_cijevi = visinska_zona
+                                                                    dimenzija_cijevi_mm = dimenzija_cijevi_D
                                                                 Else
-                                                                    VODA1 = "ID"
-                                                                    VODA2 = "0"
+                                                                    visinska_zona_cijevi = "ID"
+                                                                    dimenzija_cijevi_mm = "0"
                                                                 End If
-                                                                ' babushka is set only by a tagged line whose start
+                                                                ' dimenzija_cijevi_m is set only by a tagged line whose start
                                                                 ' matches, and the labels use that value.
 
-                                                                If Math.Round(acBlkRef12w_LINE_KU.StartPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y - visina_novog_unosa - VODA2 * 0.001, 2) And Math.Round(acBlkRef12w_LINE_KU.StartPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
-                                                                    babushka = VODA2 * 0.001
-                                                                    acBlkRef12w_LINE_KU.StartPoint = New Point3d(acBlkRef12w.Position.X, novo - visina_novog_unosa - VODA2 * 0.001, 0)
+                                                                If Math.Round(acBlkRef12w_LINE_KU.StartPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y - visina_novog_unosa - dimenzija_cijevi_mm * 0.001, 2) And Math.Round(acBlkRef12w_LINE_KU.StartPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
+                                                                    dimenzija_cijevi_m = dimenzija_cijevi_mm * 0.001
+                                                                    acBlkRef12w_LINE_KU.StartPoint = New Point3d(acBlkRef12w.Position.X, novo - visina_novog_unosa - dimenzija_cijevi_mm * 0.001, 0)
                                                                 End If
                                                             End If
 
@@ -2980,18 +2980,18 @@ Partial Module crtanje_uzduznog_module
                                                             If naziv_objekta_OM_Y_POS = "DLC" Then
                                                                 ' Only a DLC start on the marker recalculates the
                                                                 ' slope in this case.
-                                                                Dim VODA1 As String = "ID"
-                                                                Dim VODA2 As String = "0"
+                                                                Dim visinska_zona_cijevi As String = "ID"
+                                                                Dim dimenzija_cijevi_mm As String = "0"
                                                                 If visinska_zona = "ID" Or visinska_zona = "OD" Then
-                                                                    VODA1 = visinska_zona
-                                                                    VODA2 = dimenzija_cijevi_D
+                                                                    visinska_zona_cijevi = visinska_zona
+                                                                    dimenzija_cijevi_mm = dimenzija_cijevi_D
                                                                 Else
-                                                                    VODA1 = "ID"
-                                                                    VODA2 = "0"
+                                                                    visinska_zona_cijevi = "ID"
+                                                                    dimenzija_cijevi_mm = "0"
                                                                 End If
 
                                                                 If Math.Round(acBlkRef12w_LINE_KU.StartPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y, 2) And Math.Round(acBlkRef12w_LINE_KU.StartPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
-                                                                    babushka = VODA2 * 0.001
+                                                                    dimenzija_cijevi_m = dimenzija_cijevi_mm * 0.001
 
                                                                     acBlkRef12w_LINE_KU.StartPoint = New Point3d(acBlkRef12w.Position.X, novo, 0)
                                                                     ' The run is measured from the marker to the line's
@@ -3015,19 +3015,19 @@ Partial Module crtanje_uzduznog_module
                                                             ' DLC1 starts sit one pipe dimension below the
                                                             ' marker.
                                                             If naziv_objekta_OM_Y_POS = "DLC1" Then
-                                                                Dim VODA1 As String = "ID"
-                                                                Dim VODA2 As String = "0"
+                                                                Dim visinska_zona_cijevi As String = "ID"
+                                                                Dim dimenzija_cijevi_mm As String = "0"
                                                                 If visinska_zona = "ID" Or visinska_zona = "OD" Then
-                                                                    VODA1 = visinska_zona
-                                                                    VODA2 = dimenzija_cijevi_D
+                                                                    visinska_zona_cijevi = visinska_zona
+                                                                    dimenzija_cijevi_mm = dimenzija_cijevi_D
                                                                 Else
-                                                                    VODA1 = "ID"
-                                                                    VODA2 = "0"
+                                                                    visinska_zona_cijevi = "ID"
+                                                                    dimenzija_cijevi_mm = "0"
                                                                 End If
 
-                                                                If Math.Round(acBlkRef12w_LINE_KU.StartPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y - VODA2 * 0.001, 2) And Math.Round(acBlkRef12w_LINE_KU.StartPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
-                                                                    babushka = VODA2 * 0.001
-                                                                    acBlkRef12w_LINE_KU.StartPoint = New Point3d(acBlkRef12w.Position.X, novo - VODA2 * 0.001, 0)
+                                                                If Math.Round(acBlkRef12w_LINE_KU.StartPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y - dimenzija_cijevi_mm * 0.001, 2) And Math.Round(acBlkRef12w_LINE_KU.StartPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
+                                                                    dimenzija_cijevi_m = dimenzija_cijevi_mm * 0.001
+                                                                    acBlkRef12w_LINE_KU.StartPoint = New Point3d(acBlkRef12w.Position.X, novo - dimenzija_cijevi_mm * 0.001, 0)
                                                                 End If
                                                             End If
 
@@ -3035,30 +3035,30 @@ Partial Module crtanje_uzduznog_module
                                                             If naziv_objekta_OM_Y_POS = "GLC" Then
                                                                 ' GLC starts use the same two heights as in the KN
                                                                 ' case; the zone decides which one the start takes.
-                                                                Dim VODA1 As String = "ID"
-                                                                Dim VODA2 As String = "0"
+                                                                Dim visinska_zona_cijevi As String = "ID"
+                                                                Dim dimenzija_cijevi_mm As String = "0"
 
                                                                 If visinska_zona = "ID" Or visinska_zona = "OD" Then
-                                                                    VODA1 = visinska_zona
-                                                                    VODA2 = dimenzija_cijevi_D
+                                                                    visinska_zona_cijevi = visinska_zona
+                                                                    dimenzija_cijevi_mm = dimenzija_cijevi_D
                                                                 Else
-                                                                    VODA1 = "ID"
-                                                                    VODA2 = "0"
+                                                                    visinska_zona_cijevi = "ID"
+                                                                    dimenzija_cijevi_mm = "0"
                                                                 End If
 
                                                                 ' Item 3 must be numeric here, since it is
                                                                 ' multiplied by 0.001 through an implicit
                                                                 ' conversion.
                                                                 'ispitati ili na desnoj ili na lijevoj strani:
-                                                                If Math.Round(acBlkRef12w_LINE_KU.StartPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y + sifra_elementa_OM_Y_POS * 0.001 - VODA2 * 0.001 * 2, 2) And Math.Round(acBlkRef12w_LINE_KU.StartPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Or Math.Round(acBlkRef12w_LINE_KU.StartPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y + sifra_elementa_OM_Y_POS * 0.001, 2) And Math.Round(acBlkRef12w_LINE_KU.StartPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
-                                                                    babushka = VODA2 * 0.001
+                                                                If Math.Round(acBlkRef12w_LINE_KU.StartPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y + sifra_elementa_OM_Y_POS * 0.001 - dimenzija_cijevi_mm * 0.001 * 2, 2) And Math.Round(acBlkRef12w_LINE_KU.StartPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Or Math.Round(acBlkRef12w_LINE_KU.StartPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y + sifra_elementa_OM_Y_POS * 0.001, 2) And Math.Round(acBlkRef12w_LINE_KU.StartPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
+                                                                    dimenzija_cijevi_m = dimenzija_cijevi_mm * 0.001
                                                                     ' Example: item 3 = 150, D 300 and novo 1005.40 move
                                                                     ' an ID start to 1005.55 and an OD start to 1004.95.
-                                                                    If VODA1 = "ID" Then
+                                                                    If visinska_zona_cijevi = "ID" Then
                                                                         acBlkRef12w_LINE_KU.StartPoint = New Point3d(acBlkRef12w.Position.X, novo + sifra_elementa_OM_Y_POS * 0.001, 0)
                                                                     End If
-                                                                    If VODA1 = "OD" Then
-                                                                        acBlkRef12w_LINE_KU.StartPoint = New Point3d(acBlkRef12w.Position.X, novo + sifra_elementa_OM_Y_POS * 0.001 - VODA2 * 0.001 * 2, 0)
+                                                                    If visinska_zona_cijevi = "OD" Then
+                                                                        acBlkRef12w_LINE_KU.StartPoint = New Point3d(acBlkRef12w.Position.X, novo + sifra_elementa_OM_Y_POS * 0.001 - dimenzija_cijevi_mm * 0.001 * 2, 0)
                                                                     End If
                                                                 End If
                                                             End If
@@ -3066,25 +3066,25 @@ Partial Module crtanje_uzduznog_module
                                                             ' GLC1 starts are offset by one pipe dimension above
                                                             ' or below marker + item 3 × 0.001.
                                                             If naziv_objekta_OM_Y_POS = "GLC1" Then
-                                                                Dim VODA1 As String = "ID"
-                                                                Dim VODA2 As String = "0"
+                                                                Dim visinska_zona_cijevi As String = "ID"
+                                                                Dim dimenzija_cijevi_mm As String = "0"
                                                                 If visinska_zona = "ID" Or visinska_zona = "OD" Then
-                                                                    VODA1 = visinska_zona
-                                                                    VODA2 = dimenzija_cijevi_D
+                                                                    visinska_zona_cijevi = visinska_zona
+                                                                    dimenzija_cijevi_mm = dimenzija_cijevi_D
                                                                 Else
-                                                                    VODA1 = "ID"
-                                                                    VODA2 = "0"
+                                                                    visinska_zona_cijevi = "ID"
+                                                                    dimenzija_cijevi_mm = "0"
                                                                 End If
                                                                 'ispitati ili na desnoj ili na lijevoj strani:
-                                                                If Math.Round(acBlkRef12w_LINE_KU.StartPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y + (sifra_elementa_OM_Y_POS * 0.001 - VODA2 * 0.001), 2) And Math.Round(acBlkRef12w_LINE_KU.StartPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Or Math.Round(acBlkRef12w_LINE_KU.StartPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y + sifra_elementa_OM_Y_POS * 0.001 + VODA2 * 0.001, 2) And Math.Round(acBlkRef12w_LINE_KU.StartPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
-                                                                    babushka = VODA2 * 0.001
+                                                                If Math.Round(acBlkRef12w_LINE_KU.StartPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y + (sifra_elementa_OM_Y_POS * 0.001 - dimenzija_cijevi_mm * 0.001), 2) And Math.Round(acBlkRef12w_LINE_KU.StartPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Or Math.Round(acBlkRef12w_LINE_KU.StartPoint.Y, 2) = Math.Round(acBlkRef12w.Position.Y + sifra_elementa_OM_Y_POS * 0.001 + dimenzija_cijevi_mm * 0.001, 2) And Math.Round(acBlkRef12w_LINE_KU.StartPoint.X, 2) = Math.Round(acBlkRef12w.Position.X, 2) Then
+                                                                    dimenzija_cijevi_m = dimenzija_cijevi_mm * 0.001
                                                                     ' Example: item 3 = 150, D 300 and novo 1005.40 give
                                                                     ' 1005.85 for ID and 1005.25 for OD.
-                                                                    If VODA1 = "ID" Then
-                                                                        acBlkRef12w_LINE_KU.StartPoint = New Point3d(acBlkRef12w.Position.X, novo + (sifra_elementa_OM_Y_POS * 0.001 + VODA2 * 0.001), 0)
+                                                                    If visinska_zona_cijevi = "ID" Then
+                                                                        acBlkRef12w_LINE_KU.StartPoint = New Point3d(acBlkRef12w.Position.X, novo + (sifra_elementa_OM_Y_POS * 0.001 + dimenzija_cijevi_mm * 0.001), 0)
                                                                     End If
-                                                                    If VODA1 = "OD" Then
-                                                                        acBlkRef12w_LINE_KU.StartPoint = New Point3d(acBlkRef12w.Position.X, novo + (sifra_elementa_OM_Y_POS * 0.001 - VODA2 * 0.001), 0)
+                                                                    If visinska_zona_cijevi = "OD" Then
+                                                                        acBlkRef12w_LINE_KU.StartPoint = New Point3d(acBlkRef12w.Position.X, novo + (sifra_elementa_OM_Y_POS * 0.001 - dimenzija_cijevi_mm * 0.001), 0)
                                                                     End If
                                                                 End If
                                                             End If
@@ -3166,14 +3166,14 @@ Partial Module crtanje_uzduznog_module
                                                             End If
 
                                                             ' TDID is computed like TDIL: KT.Y − novo +
-                                                            ' visina_novog_unosa + babushka.
+                                                            ' visina_novog_unosa + dimenzija_cijevi_m.
                                                             If naziv_objekta_OM_Y_POS = "TDID" And naziv_objekta = oib_objekta_OM_Y_POS Then
-                                                                acBlkRef12w_TEXT_KN.TextString = pocetna_tocka_tekst.Y - pozicija_bloka.Y + visinska_razlika - (novo - pozicija_bloka.Y + visinska_razlika) + visina_novog_unosa + babushka
+                                                                acBlkRef12w_TEXT_KN.TextString = pocetna_tocka_tekst.Y - pozicija_bloka.Y + visinska_razlika - (novo - pozicija_bloka.Y + visinska_razlika) + visina_novog_unosa + dimenzija_cijevi_m
                                                                 acBlkRef12w_TEXT_KN.TextString = Format(CDbl(acBlkRef12w_TEXT_KN.TextString), "0.00")
                                                             End If
-                                                            ' KTDID is pozicija − visina_novog_unosa − babushka.
+                                                            ' KTDID is pozicija − visina_novog_unosa − dimenzija_cijevi_m.
                                                             If naziv_objekta_OM_Y_POS = "KTDID" And naziv_objekta = oib_objekta_OM_Y_POS Then
-                                                                acBlkRef12w_TEXT_KN.TextString = pozicija - visina_novog_unosa - babushka
+                                                                acBlkRef12w_TEXT_KN.TextString = pozicija - visina_novog_unosa - dimenzija_cijevi_m
                                                                 acBlkRef12w_TEXT_KN.TextString = Format(CDbl(acBlkRef12w_TEXT_KN.TextString), "0.00")
                                                             End If
 
@@ -3185,8 +3185,8 @@ Partial Module crtanje_uzduznog_module
                                                             End If
 
                                                         Next
-                                                        Dim maza As String = (novo - pozicija_bloka.Y + visinska_razlika)
-                                                        maza = Format(CDbl(maza), "0.00")
+                                                        Dim nova_kota_tekst As String = (novo - pozicija_bloka.Y + visinska_razlika)
+                                                        nova_kota_tekst = Format(CDbl(nova_kota_tekst), "0.00")
 
                                                     End If
                                                     'kraj - za text:
@@ -3427,8 +3427,8 @@ Partial Module crtanje_uzduznog_module
                                                             End If
 
                                                         Next
-                                                        Dim maza As String = (novo - pozicija_bloka.Y + visinska_razlika)
-                                                        maza = Format(CDbl(maza), "0.00")
+                                                        Dim nova_kota_tekst As String = (novo - pozicija_bloka.Y + visinska_razlika)
+                                                        nova_kota_tekst = Format(CDbl(nova_kota_tekst), "0.00")
 
                                                     End If
                                                     'kraj - za text

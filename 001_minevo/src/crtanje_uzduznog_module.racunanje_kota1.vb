@@ -149,14 +149,14 @@ Partial Module crtanje_uzduznog_module
 
                         Next
 
-                        Dim tarareko As Double
-                        tarareko = 0.6
+                        Dim test_za_decimalu As Double
+                        test_za_decimalu = 0.6
 
                         ' 0.6 is formatted with the current culture, so its second character is
                         ' that culture's decimal separator. The stored fields are rewritten to use
                         ' it because CDbl also parses with the current culture. For example, under
                         ' a comma culture "12.5" becomes "12,5".
-                        If Mid(tarareko.ToString, 2, 1) = "." Then
+                        If Mid(test_za_decimalu.ToString, 2, 1) = "." Then
                             bd_tacka_SMER_M = bd_tacka_SMER_M.Replace(",", ".")
                             drugi_podatak_rac_kota_provjera = drugi_podatak_rac_kota_provjera.Replace(",", ".")
                             bd_tacka_VISINAKOTE = bd_tacka_VISINAKOTE.Replace(",", ".")
@@ -164,7 +164,7 @@ Partial Module crtanje_uzduznog_module
                             broj_cifen = broj_cifen.Replace(",", ".")
                             AFK_AFK2 = AFK_AFK2.Replace(",", ".")
                         End If
-                        If Mid(tarareko.ToString, 2, 1) = "," Then
+                        If Mid(test_za_decimalu.ToString, 2, 1) = "," Then
                             bd_tacka_SMER_M = bd_tacka_SMER_M.Replace(".", ",")
                             drugi_podatak_rac_kota_provjera = drugi_podatak_rac_kota_provjera.Replace(".", ",")
                             bd_tacka_VISINAKOTE = bd_tacka_VISINAKOTE.Replace(".", ",")
@@ -239,10 +239,10 @@ Partial Module crtanje_uzduznog_module
                                             br_po_boji_drugog = br_po_boji_drugog + 1
                                         Next
 
-                                        Dim tarareko_pair As Double
-                                        tarareko_pair = 0.6
+                                        Dim test_za_decimalu_pair As Double
+                                        test_za_decimalu_pair = 0.6
 
-                                        If Mid(tarareko_pair.ToString, 2, 1) = "." Then
+                                        If Mid(test_za_decimalu_pair.ToString, 2, 1) = "." Then
                                             bd_tacka_SMER_M_pair = bd_tacka_SMER_M_pair.Replace(",", ".")
                                             drugi_podatak_rac_kota_pair = drugi_podatak_rac_kota_pair.Replace(",", ".")
                                             bd_tacka_VISINAKOTE_pair = bd_tacka_VISINAKOTE_pair.Replace(",", ".")
@@ -250,7 +250,7 @@ Partial Module crtanje_uzduznog_module
                                             broj_cifen_pair = broj_cifen_pair.Replace(",", ".")
                                             AFK_AFK2_PAIR = AFK_AFK2_PAIR.Replace(",", ".")
                                         End If
-                                        If Mid(tarareko_pair.ToString, 2, 1) = "," Then
+                                        If Mid(test_za_decimalu_pair.ToString, 2, 1) = "," Then
                                             bd_tacka_SMER_M_pair = bd_tacka_SMER_M_pair.Replace(".", ",")
                                             drugi_podatak_rac_kota_pair = drugi_podatak_rac_kota_pair.Replace(".", ",")
                                             bd_tacka_VISINAKOTE_pair = bd_tacka_VISINAKOTE_pair.Replace(".", ",")
@@ -362,7 +362,7 @@ Partial Module crtanje_uzduznog_module
                                                             If Mid(testbroj.ToString, 2, 1) = "," Then
                                                                 VISINAKOTE_APL = VISINAKOTE_APL.Replace(".", ",")
                                                             End If
-                                                            If Mid(tarareko_pair.ToString, 2, 1) = "." Then
+                                                            If Mid(test_za_decimalu_pair.ToString, 2, 1) = "." Then
                                                                 VISINAKOTE_APL = VISINAKOTE_APL.Replace(",", ".")
                                                             End If
                                                             If Not IsNumeric(VISINAKOTE_APL) Then neispravan_broj = True
@@ -455,10 +455,10 @@ Partial Module crtanje_uzduznog_module
 
                                                     Dim RO_OBRADA_JSON As String
                                                     RO_OBRADA_JSON = ""
-                                                    For Each black_box_dinamika As Object In poljeID_UZOD
+                                                    For Each id_objekta_UZ As Object In poljeID_UZOD
 
                                                         Dim BB_UZ As Teigha.DatabaseServices.Entity
-                                                        BB_UZ = tr.GetObject(black_box_dinamika, Teigha.DatabaseServices.OpenMode.ForRead)
+                                                        BB_UZ = tr.GetObject(id_objekta_UZ, Teigha.DatabaseServices.OpenMode.ForRead)
                                                         Dim brojac_UZ As Integer
                                                         brojac_UZ = 0
                                                         wblResultBufferUZOD = BB_UZ.GetXDataForApplication("ESScad_KANAL" & brojkanala)
@@ -691,10 +691,10 @@ Partial Module crtanje_uzduznog_module
                         poljeID_UZOD = New Teigha.DatabaseServices.ObjectIdCollection(sset_aa_UZOD.GetObjectIds())
 
 
-                        For Each black_box_dinamika As Object In poljeID_UZOD
+                        For Each id_objekta_UZ As Object In poljeID_UZOD
 
                             Dim BB_UZ As Teigha.DatabaseServices.Entity
-                            BB_UZ = tr_UZOD.GetObject(black_box_dinamika, Teigha.DatabaseServices.OpenMode.ForRead)
+                            BB_UZ = tr_UZOD.GetObject(id_objekta_UZ, Teigha.DatabaseServices.OpenMode.ForRead)
                             Dim blok_UZ As Teigha.DatabaseServices.BlockReference = CType(BB_UZ,
                                                 Teigha.DatabaseServices.BlockReference)
                             Dim MENI_PATH As String
@@ -735,12 +735,12 @@ Partial Module crtanje_uzduznog_module
                                 End If
                                 If brojac_UZ = 3 Then
                                     VISINA_K = rb.Value.ToString
-                                    Dim tarareko_skoro_update As Double
-                                    tarareko_skoro_update = 0.6
-                                    If Mid(tarareko_skoro_update.ToString, 2, 1) = "," Then
+                                    Dim test_za_decimalu_skoro_update As Double
+                                    test_za_decimalu_skoro_update = 0.6
+                                    If Mid(test_za_decimalu_skoro_update.ToString, 2, 1) = "," Then
                                         VISINA_K = VISINA_K.Replace(".", ",")
                                     End If
-                                    If Mid(tarareko_skoro_update.ToString, 2, 1) = "." Then
+                                    If Mid(test_za_decimalu_skoro_update.ToString, 2, 1) = "." Then
                                         VISINA_K = VISINA_K.Replace(",", ".")
                                     End If
 

@@ -87,8 +87,8 @@ Partial Module crtanje_uzduznog_module
                     ' character is the culture's decimal separator. The stored fields are switched
                     ' to that separator so that later comparisons and CDbl parsing agree with the
                     ' current culture.
-                    Dim vv1 As Double = 0.6
-                    If Mid(vv1.ToString, 2, 1) = "." Then
+                    Dim test_za_decimalu1 As Double = 0.6
+                    If Mid(test_za_decimalu1.ToString, 2, 1) = "." Then
                         objekt_zavrsniNaziv = objekt_zavrsniNaziv.Replace(",", ".")
                         objekt_kraciNaziv = objekt_kraciNaziv.Replace(",", ".")
                         objekt_brojKanala = objekt_brojKanala.Replace(",", ".")
@@ -97,7 +97,7 @@ Partial Module crtanje_uzduznog_module
                         objekt_brojRevizija = objekt_brojRevizija.Replace(",", ".")
                     End If
 
-                    If Mid(vv1.ToString, 2, 1) = "," Then
+                    If Mid(test_za_decimalu1.ToString, 2, 1) = "," Then
                         objekt_zavrsniNaziv = objekt_zavrsniNaziv.Replace(".", ",")
                         objekt_kraciNaziv = objekt_kraciNaziv.Replace(".", ",")
                         objekt_brojKanala = objekt_brojKanala.Replace(".", ",")
@@ -240,8 +240,8 @@ Partial Module crtanje_uzduznog_module
                                     k4 += 1
                                 Next
 
-                                Dim vv2 As Double = 0.6
-                                If Mid(vv2.ToString, 2, 1) = "." Then
+                                Dim test_za_decimalu2 As Double = 0.6
+                                If Mid(test_za_decimalu2.ToString, 2, 1) = "." Then
                                     ime_layera2 = ime_layera2.Replace(",", ".")
                                     oznaka_f = oznaka_f.Replace(",", ".")
                                     objekt_namjena_DK = objekt_namjena_DK.Replace(",", ".")
@@ -250,7 +250,7 @@ Partial Module crtanje_uzduznog_module
                                     objekt_tk_DK_a_DK = objekt_tk_DK_a_DK.Replace(",", ".")
                                 End If
 
-                                If Mid(vv2.ToString, 2, 1) = "," Then
+                                If Mid(test_za_decimalu2.ToString, 2, 1) = "," Then
                                     ime_layera2 = ime_layera2.Replace(".", ",")
                                     oznaka_f = oznaka_f.Replace(".", ",")
                                     objekt_namjena_DK = objekt_namjena_DK.Replace(".", ",")
@@ -320,8 +320,8 @@ Partial Module crtanje_uzduznog_module
                                     k5 += 1
                                 Next
 
-                                Dim vv3 As Double = 0.6
-                                If Mid(vv3.ToString, 2, 1) = "." Then
+                                Dim test_za_decimalu3 As Double = 0.6
+                                If Mid(test_za_decimalu3.ToString, 2, 1) = "." Then
                                     ime_layera2 = ime_layera2.Replace(",", ".")
                                     oznaka_f = oznaka_f.Replace(",", ".")
                                     objekt_namjena_DK = objekt_namjena_DK.Replace(",", ".")
@@ -330,7 +330,7 @@ Partial Module crtanje_uzduznog_module
                                     objekt_tk_DK_a_DK = objekt_tk_DK_a_DK.Replace(",", ".")
                                 End If
 
-                                If Mid(vv3.ToString, 2, 1) = "," Then
+                                If Mid(test_za_decimalu3.ToString, 2, 1) = "," Then
                                     ime_layera2 = ime_layera2.Replace(".", ",")
                                     oznaka_f = oznaka_f.Replace(".", ",")
                                     objekt_namjena_DK = objekt_namjena_DK.Replace(".", ",")

@@ -18,7 +18,7 @@ Partial Module crtanje_uzduznog_module
         Dim doc As Bricscad.ApplicationServices.Document = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
         Dim db As Database = doc.Database
 
-        Dim peta As Double
+        Dim test_za_decimalu As Double
 
         Dim id As String = "0"
         Dim broj_dept As String = "0"
@@ -98,8 +98,8 @@ Partial Module crtanje_uzduznog_module
                         ' 0.6 as text ("0.6" or "0,6"). Every xdata field is converted to that
                         ' separator so CDbl and string comparisons work in either culture. For
                         ' example, "12.35" becomes "12,35" under a comma culture.
-                        peta = 0.6
-                        If Mid(peta.ToString, 2, 1) = "." Then
+                        test_za_decimalu = 0.6
+                        If Mid(test_za_decimalu.ToString, 2, 1) = "." Then
 
                             id = id.Replace(",", ".")
                             broj_dept = broj_dept.Replace(",", ".")
@@ -110,7 +110,7 @@ Partial Module crtanje_uzduznog_module
 
                         End If
 
-                        If Mid(peta.ToString, 2, 1) = "," Then
+                        If Mid(test_za_decimalu.ToString, 2, 1) = "," Then
                             id = id.Replace(".", ",")
                             broj_dept = broj_dept.Replace(".", ",")
                             nulti_dept = nulti_dept.Replace(".", ",")
@@ -249,8 +249,8 @@ Partial Module crtanje_uzduznog_module
                                         k_kota = k_kota + 1
                                     Next
 
-                                    peta = 0.6
-                                    If Mid(peta.ToString, 2, 1) = "." Then
+                                    test_za_decimalu = 0.6
+                                    If Mid(test_za_decimalu.ToString, 2, 1) = "." Then
 
                                         id_postojeci = id_postojeci.Replace(",", ".")
                                         drugi_dopisni_broj_postojeci = drugi_dopisni_broj_postojeci.Replace(",", ".")
@@ -262,7 +262,7 @@ Partial Module crtanje_uzduznog_module
 
                                     End If
 
-                                    If Mid(peta.ToString, 2, 1) = "," Then
+                                    If Mid(test_za_decimalu.ToString, 2, 1) = "," Then
                                         id_postojeci = id_postojeci.Replace(".", ",")
                                         drugi_dopisni_broj_postojeci = drugi_dopisni_broj_postojeci.Replace(".", ",")
                                         nulti_dopisni_broj_postojeci = nulti_dopisni_broj_postojeci.Replace(".", ",")
@@ -352,8 +352,8 @@ Partial Module crtanje_uzduznog_module
                                         k_kota = k_kota + 1
                                     Next
 
-                                    peta = 0.6
-                                    If Mid(peta.ToString, 2, 1) = "." Then
+                                    test_za_decimalu = 0.6
+                                    If Mid(test_za_decimalu.ToString, 2, 1) = "." Then
 
                                         id_postojeci = id_postojeci.Replace(",", ".")
                                         drugi_dopisni_broj_postojeci = drugi_dopisni_broj_postojeci.Replace(",", ".")
@@ -365,7 +365,7 @@ Partial Module crtanje_uzduznog_module
 
                                     End If
 
-                                    If Mid(peta.ToString, 2, 1) = "," Then
+                                    If Mid(test_za_decimalu.ToString, 2, 1) = "," Then
                                         id_postojeci = id_postojeci.Replace(".", ",")
                                         drugi_dopisni_broj_postojeci = drugi_dopisni_broj_postojeci.Replace(".", ",")
                                         nulti_dopisni_broj_postojeci = nulti_dopisni_broj_postojeci.Replace(".", ",")
@@ -427,7 +427,7 @@ Partial Module crtanje_uzduznog_module
         Dim doc As Bricscad.ApplicationServices.Document = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
         Dim db As Database = doc.Database
 
-        Dim peta As Double
+        Dim test_za_decimalu As Double
 
         Dim id As String = "0"
         Dim broj_dept As String = "0"
@@ -537,10 +537,10 @@ Partial Module crtanje_uzduznog_module
                                     k_kote = k_kote + 1
                                 Next
 
-                                peta = 0.6
+                                test_za_decimalu = 0.6
                                 ' The same culture-separator normalisation as in the function
                                 ' above.
-                                If Mid(peta.ToString, 2, 1) = "." Then
+                                If Mid(test_za_decimalu.ToString, 2, 1) = "." Then
 
                                     broj_dept_kota = broj_dept_kota.Replace(",", ".")
                                     nulti_dept_kota = nulti_dept_kota.Replace(",", ".")
@@ -551,7 +551,7 @@ Partial Module crtanje_uzduznog_module
 
                                 End If
 
-                                If Mid(peta.ToString, 2, 1) = "," Then
+                                If Mid(test_za_decimalu.ToString, 2, 1) = "," Then
                                     broj_dept_kota = broj_dept_kota.Replace(".", ",")
                                     nulti_dept_kota = nulti_dept_kota.Replace(".", ",")
                                     lijevi_dept_kota = lijevi_dept_kota.Replace(".", ",")

@@ -364,16 +364,16 @@ Partial Module crtanje_uzduznog_module
                                         ' round_posto of 2, 3 or 4 sets the slope decimals. Any
                                         ' other value keeps two decimals.
                                         If round_posto = 2 Then BR1_po_text.TextString = Format(CDbl(BR1_po_text.TextString), "0.00")
-                                        If round_posto = 3 Then BR1_po_text.TextString = Format(CDbl(vrati_pad_micanje_kota), "0.000")
-                                        If round_posto = 4 Then BR1_po_text.TextString = Format(CDbl(vrati_pad_micanje_kota), "0.0000")
+                                        If round_posto = 3 Then BR1_po_text.TextString = Format(vrati_pad_micanje_kota, "0.000")
+                                        If round_posto = 4 Then BR1_po_text.TextString = Format(vrati_pad_micanje_kota, "0.0000")
                                     End If
                                 End If
                             Next
                             ' The new elevation is stored with the manhole data. This happens only
                             ' when the text selection succeeded.
-                            Dim VEE As String = (tocka.Y - tocka_pointera.Y + visina_kote_P)
-                            VEE = Format(CDbl(VEE), "0.00")
-                            promjeni_podatke_ro(CD_SS_KU, pozicija_bloka_P_P.Y, VEE, "KU", BR1.Layer)
+                            Dim nova_kota_tekst As String = (tocka.Y - tocka_pointera.Y + visina_kote_P)
+                            nova_kota_tekst = Format(CDbl(nova_kota_tekst), "0.00")
+                            promjeni_podatke_ro(CD_SS_KU, pozicija_bloka_P_P.Y, nova_kota_tekst, "KU", BR1.Layer)
                         End If
                         'KRAJ  DOBIVANJE GORNJE KOTE NA BRIJEGU
                         BR1.Position = New Point3d(BR1.Position.X, tocka.Y, 0)

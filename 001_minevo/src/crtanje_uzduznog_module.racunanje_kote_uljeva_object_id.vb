@@ -579,10 +579,10 @@ Partial Module crtanje_uzduznog_module
 
                                     End If
                                     If Module1.round_posto = 3 Then
-                                        Text_T.TextString = Format(CDbl(vrati_pad_micanje_kota), "0.000")
+                                        Text_T.TextString = Format(vrati_pad_micanje_kota, "0.000")
                                     End If
                                     If Module1.round_posto = 4 Then
-                                        Text_T.TextString = Format(CDbl(vrati_pad_micanje_kota), "0.0000")
+                                        Text_T.TextString = Format(vrati_pad_micanje_kota, "0.0000")
 
                                     End If
                                 End If
