@@ -65,7 +65,7 @@ Partial Module Module1
                             acTrans.AddNewlyCreatedDBObject(acRegAppTblRec, True)
                         End If
 
-                        Dim ff As Integer = 0
+                        Dim pozicija_xdata As Integer = 0
                         Dim rbresBuffer As ResultBuffer = acEnt.GetXDataForApplication(objekt.Layer + "_N")
 
                         ' Disposing without Commit aborts the transaction, so a regapp record
@@ -83,26 +83,26 @@ Partial Module Module1
                         ' defaults set above.
                         For Each tvValue As TypedValue In rbresBuffer
 
-                            If ff = 1 Then
+                            If pozicija_xdata = 1 Then
                                 promjena_visine_vode_s = tvValue.Value.ToString()
                             End If
-                            If ff = 2 Then
+                            If pozicija_xdata = 2 Then
                                 ' CDbl throws if the stored value is not numeric.
                                 promjena_velicine_podloge = CDbl(tvValue.Value.ToString())
                             End If
-                            If ff = 3 Then
+                            If pozicija_xdata = 3 Then
                                 promjena_dimenzije = CDbl(tvValue.Value.ToString())
                             End If
 
-                            If ff = 4 Then
+                            If pozicija_xdata = 4 Then
                                 ime = tvValue.Value.ToString()
                             End If
 
-                            If ff = 5 Then
+                            If pozicija_xdata = 5 Then
                                 promjena_dimenzije_s = tvValue.Value.ToString()
                             End If
 
-                            ff = ff + 1
+                            pozicija_xdata = pozicija_xdata + 1
                         Next
 
                         ' Only a marker whose entry 4 reads "POINTER" starts the excavation
@@ -149,16 +149,16 @@ Partial Module Module1
                     Dim acEnt As Teigha.DatabaseServices.Entity = CType(resul.objectid.getobject(OpenMode.ForRead), Teigha.DatabaseServices.Entity)
                     ' Gets the colour of the picked entity's layer, or 0 if no layer matches, to
                     ' preselect it in the dialog.
-                    Dim qq = provjera_boje_lejera1(acEnt.Layer)
+                    Dim boja_lejera = provjera_boje_lejera1(acEnt.Layer)
 
-                    Dim cowi As New Bricscad.Windows.ColorDialog
-                    cowi.Color = qq
+                    Dim dijalog_boje As New Bricscad.Windows.ColorDialog
+                    dijalog_boje.Color = boja_lejera
 
-                    Dim res = cowi.ShowDialog()
+                    Dim res = dijalog_boje.ShowDialog()
                     If res = DialogResult.OK Then
                         ' This changes the layer record, so every object on that layer takes the
                         ' new colour, not only the picked one.
-                        promjena_boje_lejera(acEnt.Layer, cowi.Color)
+                        promjena_boje_lejera(acEnt.Layer, dijalog_boje.Color)
                     End If
                     acTrans.Commit()
                     acTrans.Dispose()
@@ -190,10 +190,10 @@ Partial Module Module1
                 Dim acLyrTblRec As LayerTableRecord
                 acLyrTblRec = acTrans.GetObject(acObjId, OpenMode.ForWrite)
                 If acObjId = acLyrTbl(ime_l) Then
-                    Dim qq = acLyrTblRec.Color()
+                    Dim boja_lejera = acLyrTblRec.Color()
                     acTrans.Commit()
                     acTrans.Dispose()
-                    Return qq
+                    Return boja_lejera
                 End If
 
             Next

@@ -102,13 +102,13 @@ Partial Module Module1
 								' Example: "3;5;7" with broj_s "5" gives "3;7". Every match is
 								' removed and compared as text, so "05" stays. If all entries
 								' match, an empty string is written and the circle is kept.
-								Dim aa = s_broj.Split(";")
-								For qw = 0 To UBound(aa)
-									If aa(qw) <> broj_s Then
+								Dim popis_brojeva = s_broj.Split(";")
+								For i_broja = 0 To UBound(popis_brojeva)
+									If popis_brojeva(i_broja) <> broj_s Then
 										If br = 0 Then
-											s_broj_2 = s_broj_2 & aa(qw)
+											s_broj_2 = s_broj_2 & popis_brojeva(i_broja)
 										Else
-											s_broj_2 = s_broj_2 & ";" & aa(qw)
+											s_broj_2 = s_broj_2 & ";" & popis_brojeva(i_broja)
 										End If
 										br = br + 1
 									End If

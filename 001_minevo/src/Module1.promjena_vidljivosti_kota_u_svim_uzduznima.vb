@@ -180,39 +180,39 @@ Partial Module Module1
                                 ent.Visible = True
                                 ' The upper bound is 6, so the array holds seven values, one for
                                 ' each item written below.
-                                Dim tip_koda_aaa(6) As TypedValue
-                                tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & podatak22 & "_P"), 0)
+                                Dim vrijednosti_xdata(6) As TypedValue
+                                vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & podatak22 & "_P"), 0)
                                 ' The layout written back is: app name, oib_p, kind, tag, then
                                 ' three empty strings. The tag is empty here and FIXEDFIRST or
                                 ' FIXEDLAST in the bend blocks. An empty tag removes a FIXEDFIRST
                                 ' or FIXEDLAST left by an earlier run.
-                                tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
-                                tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "KT"), 2)
-                                tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 3)
-                                tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
-                                tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
-                                tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
+                                vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
+                                vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "KT"), 2)
+                                vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 3)
+                                vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
+                                vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
+                                vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
                                 ' The buffer starts with the same app name, so assigning it
                                 ' replaces this application's xdata on the entity. The label
                                 ' therefore still matches the selection filter on later runs.
                                 ' Items 3 to 6 are written fresh, so anything stored there before
                                 ' becomes an empty string.
-                                Dim xVal_ll As New ResultBuffer(tip_koda_aaa)
-                                ent.XData = xVal_ll
+                                Dim nova_xdata As New ResultBuffer(vrijednosti_xdata)
+                                ent.XData = nova_xdata
                             End If
 
                             If podatak_jedan = oib_p And podatak_dva = "KN" Then
                                 ent.Visible = True
-                                Dim tip_koda_aaa(6) As TypedValue
-                                tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & podatak22 & "_P"), 0)
-                                tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
-                                tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "KN"), 2)
-                                tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 3)
-                                tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
-                                tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
-                                tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
-                                Dim xVal_ll As New ResultBuffer(tip_koda_aaa)
-                                ent.XData = xVal_ll
+                                Dim vrijednosti_xdata(6) As TypedValue
+                                vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & podatak22 & "_P"), 0)
+                                vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
+                                vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "KN"), 2)
+                                vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 3)
+                                vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
+                                vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
+                                vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
+                                Dim nova_xdata As New ResultBuffer(vrijednosti_xdata)
+                                ent.XData = nova_xdata
                             End If
                         End If
                         ' These checks sit outside the RO test, so they also run for a bend. KU,
@@ -221,69 +221,69 @@ Partial Module Module1
                         ' KN labels of a bend are not touched before the position blocks.
                         If podatak_jedan = oib_p And podatak_dva = "KU" Then
                             ent.Visible = True
-                            Dim tip_koda_aaa(6) As TypedValue
-                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & podatak22 & "_P"), 0)
-                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
-                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "KU"), 2)
-                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 3)
-                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
-                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
-                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
-                            Dim xVal_ll As New ResultBuffer(tip_koda_aaa)
-                            ent.XData = xVal_ll
+                            Dim vrijednosti_xdata(6) As TypedValue
+                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & podatak22 & "_P"), 0)
+                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
+                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "KU"), 2)
+                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 3)
+                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
+                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
+                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
+                            Dim nova_xdata As New ResultBuffer(vrijednosti_xdata)
+                            ent.XData = nova_xdata
                         End If
                         If podatak_jedan = oib_p And podatak_dva = "KD" Then
                             ent.Visible = True
-                            Dim tip_koda_aaa(6) As TypedValue
-                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & podatak22 & "_P"), 0)
-                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
-                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "KD"), 2)
-                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 3)
-                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
-                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
-                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
-                            Dim xVal_ll As New ResultBuffer(tip_koda_aaa)
-                            ent.XData = xVal_ll
+                            Dim vrijednosti_xdata(6) As TypedValue
+                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & podatak22 & "_P"), 0)
+                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
+                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "KD"), 2)
+                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 3)
+                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
+                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
+                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
+                            Dim nova_xdata As New ResultBuffer(vrijednosti_xdata)
+                            ent.XData = nova_xdata
                         End If
                         If podatak_jedan = oib_p And podatak_dva = "LLS" Then
                             ent.Visible = True
-                            Dim tip_koda_aaa(6) As TypedValue
-                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & podatak22 & "_P"), 0)
-                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
-                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "LLS"), 2)
-                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 3)
-                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
-                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
-                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
-                            Dim xVal_ll As New ResultBuffer(tip_koda_aaa)
-                            ent.XData = xVal_ll
+                            Dim vrijednosti_xdata(6) As TypedValue
+                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & podatak22 & "_P"), 0)
+                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
+                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "LLS"), 2)
+                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 3)
+                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
+                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
+                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
+                            Dim nova_xdata As New ResultBuffer(vrijednosti_xdata)
+                            ent.XData = nova_xdata
                         End If
                         If podatak_jedan = oib_p And podatak_dva = "DLS" Then
                             ent.Visible = True
-                            Dim tip_koda_aaa(6) As TypedValue
-                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & podatak22 & "_P"), 0)
-                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
-                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "DLS"), 2)
-                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 3)
-                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
-                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
-                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
-                            Dim xVal_ll As New ResultBuffer(tip_koda_aaa)
-                            ent.XData = xVal_ll
+                            Dim vrijednosti_xdata(6) As TypedValue
+                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & podatak22 & "_P"), 0)
+                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
+                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "DLS"), 2)
+                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 3)
+                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
+                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
+                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
+                            Dim nova_xdata As New ResultBuffer(vrijednosti_xdata)
+                            ent.XData = nova_xdata
                         End If
 
                         If podatak_jedan = oib_p And podatak_dva = "TDI" Then
                             ent.Visible = True
-                            Dim tip_koda_aaa(6) As TypedValue
-                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & podatak22 & "_P"), 0)
-                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
-                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "TDI"), 2)
-                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 3)
-                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
-                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
-                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
-                            Dim xVal_ll As New ResultBuffer(tip_koda_aaa)
-                            ent.XData = xVal_ll
+                            Dim vrijednosti_xdata(6) As TypedValue
+                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & podatak22 & "_P"), 0)
+                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
+                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "TDI"), 2)
+                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 3)
+                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
+                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
+                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
+                            Dim nova_xdata As New ResultBuffer(vrijednosti_xdata)
+                            ent.XData = nova_xdata
                         End If
 
 
@@ -321,100 +321,100 @@ Partial Module Module1
 
                                         ent.Visible = False
 
-                                        Dim tip_koda_aaa(6) As TypedValue
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & podatak22 & "_P"), 0)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "KT"), 2)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDFIRST"), 3)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
-                                        Dim xVal_ll As New ResultBuffer(tip_koda_aaa)
-                                        ent.XData = xVal_ll
+                                        Dim vrijednosti_xdata(6) As TypedValue
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & podatak22 & "_P"), 0)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "KT"), 2)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDFIRST"), 3)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
+                                        Dim nova_xdata As New ResultBuffer(vrijednosti_xdata)
+                                        ent.XData = nova_xdata
                                     End If
                                     If podatak_jedan = oib_p And podatak_dva = "KN" Then
                                         ent.Visible = False
 
-                                        Dim tip_koda_aaa(6) As TypedValue
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & podatak22 & "_P"), 0)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "KN"), 2)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDFIRST"), 3)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
-                                        Dim xVal_ll As New ResultBuffer(tip_koda_aaa)
-                                        ent.XData = xVal_ll
+                                        Dim vrijednosti_xdata(6) As TypedValue
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & podatak22 & "_P"), 0)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "KN"), 2)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDFIRST"), 3)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
+                                        Dim nova_xdata As New ResultBuffer(vrijednosti_xdata)
+                                        ent.XData = nova_xdata
                                     End If
                                     If podatak_jedan = oib_p And podatak_dva = "KU" Then
                                         ent.Visible = True
-                                        Dim tip_koda_aaa(6) As TypedValue
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & podatak22 & "_P"), 0)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "KU"), 2)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDFIRST"), 3)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
-                                        Dim xVal_ll As New ResultBuffer(tip_koda_aaa)
-                                        ent.XData = xVal_ll
+                                        Dim vrijednosti_xdata(6) As TypedValue
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & podatak22 & "_P"), 0)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "KU"), 2)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDFIRST"), 3)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
+                                        Dim nova_xdata As New ResultBuffer(vrijednosti_xdata)
+                                        ent.XData = nova_xdata
                                     End If
 
                                     If podatak_jedan = oib_p And podatak_dva = "KD" Then
                                         ent.Visible = False
 
-                                        Dim tip_koda_aaa(6) As TypedValue
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & podatak22 & "_P"), 0)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "KD"), 2)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDFIRST"), 3)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
-                                        Dim xVal_ll As New ResultBuffer(tip_koda_aaa)
-                                        ent.XData = xVal_ll
+                                        Dim vrijednosti_xdata(6) As TypedValue
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & podatak22 & "_P"), 0)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "KD"), 2)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDFIRST"), 3)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
+                                        Dim nova_xdata As New ResultBuffer(vrijednosti_xdata)
+                                        ent.XData = nova_xdata
                                     End If
                                     If podatak_jedan = oib_p And podatak_dva = "LLS" Then
                                         ent.Visible = False
 
-                                        Dim tip_koda_aaa(6) As TypedValue
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & podatak22 & "_P"), 0)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "LLS"), 2)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDFIRST"), 3)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
-                                        Dim xVal_ll As New ResultBuffer(tip_koda_aaa)
-                                        ent.XData = xVal_ll
+                                        Dim vrijednosti_xdata(6) As TypedValue
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & podatak22 & "_P"), 0)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "LLS"), 2)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDFIRST"), 3)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
+                                        Dim nova_xdata As New ResultBuffer(vrijednosti_xdata)
+                                        ent.XData = nova_xdata
                                     End If
 
                                     If podatak_jedan = oib_p And podatak_dva = "DLS" Then
                                         ent.Visible = False
 
-                                        Dim tip_koda_aaa(6) As TypedValue
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & podatak22 & "_P"), 0)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "DLS"), 2)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDFIRST"), 3)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
-                                        Dim xVal_ll As New ResultBuffer(tip_koda_aaa)
-                                        ent.XData = xVal_ll
+                                        Dim vrijednosti_xdata(6) As TypedValue
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & podatak22 & "_P"), 0)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "DLS"), 2)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDFIRST"), 3)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
+                                        Dim nova_xdata As New ResultBuffer(vrijednosti_xdata)
+                                        ent.XData = nova_xdata
                                     End If
                                     If podatak_jedan = oib_p And podatak_dva = "TDI" Then
                                         ent.Visible = False
-                                        Dim tip_koda_aaa(6) As TypedValue
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & podatak22 & "_P"), 0)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "TDI"), 2)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDFIRST"), 3)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
-                                        Dim xVal_ll As New ResultBuffer(tip_koda_aaa)
-                                        ent.XData = xVal_ll
+                                        Dim vrijednosti_xdata(6) As TypedValue
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & podatak22 & "_P"), 0)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "TDI"), 2)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDFIRST"), 3)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
+                                        Dim nova_xdata As New ResultBuffer(vrijednosti_xdata)
+                                        ent.XData = nova_xdata
                                     End If
 
 
@@ -427,97 +427,97 @@ Partial Module Module1
 
                                         ent.Visible = False
 
-                                        Dim tip_koda_aaa(6) As TypedValue
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & podatak22 & "_P"), 0)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "KT"), 2)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDLAST"), 3)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
-                                        Dim xVal_ll As New ResultBuffer(tip_koda_aaa)
-                                        ent.XData = xVal_ll
+                                        Dim vrijednosti_xdata(6) As TypedValue
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & podatak22 & "_P"), 0)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "KT"), 2)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDLAST"), 3)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
+                                        Dim nova_xdata As New ResultBuffer(vrijednosti_xdata)
+                                        ent.XData = nova_xdata
                                     End If
                                     If podatak_jedan = oib_p And podatak_dva = "KN" Then
                                         ent.Visible = True
 
-                                        Dim tip_koda_aaa(6) As TypedValue
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & podatak22 & "_P"), 0)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "KN"), 2)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDLAST"), 3)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
-                                        Dim xVal_ll As New ResultBuffer(tip_koda_aaa)
-                                        ent.XData = xVal_ll
+                                        Dim vrijednosti_xdata(6) As TypedValue
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & podatak22 & "_P"), 0)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "KN"), 2)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDLAST"), 3)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
+                                        Dim nova_xdata As New ResultBuffer(vrijednosti_xdata)
+                                        ent.XData = nova_xdata
                                     End If
                                     If podatak_jedan = oib_p And podatak_dva = "KU" Then
                                         ent.Visible = False
-                                        Dim tip_koda_aaa(6) As TypedValue
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & podatak22 & "_P"), 0)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "KU"), 2)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDLAST"), 3)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
-                                        Dim xVal_ll As New ResultBuffer(tip_koda_aaa)
-                                        ent.XData = xVal_ll
+                                        Dim vrijednosti_xdata(6) As TypedValue
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & podatak22 & "_P"), 0)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "KU"), 2)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDLAST"), 3)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
+                                        Dim nova_xdata As New ResultBuffer(vrijednosti_xdata)
+                                        ent.XData = nova_xdata
                                     End If
                                     If podatak_jedan = oib_p And podatak_dva = "KD" Then
                                         ent.Visible = False
 
-                                        Dim tip_koda_aaa(6) As TypedValue
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & podatak22 & "_P"), 0)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "KD"), 2)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDLAST"), 3)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
-                                        Dim xVal_ll As New ResultBuffer(tip_koda_aaa)
-                                        ent.XData = xVal_ll
+                                        Dim vrijednosti_xdata(6) As TypedValue
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & podatak22 & "_P"), 0)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "KD"), 2)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDLAST"), 3)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
+                                        Dim nova_xdata As New ResultBuffer(vrijednosti_xdata)
+                                        ent.XData = nova_xdata
                                     End If
                                     If podatak_jedan = oib_p And podatak_dva = "LLS" Then
                                         ent.Visible = False
-                                        Dim tip_koda_aaa(6) As TypedValue
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & podatak22 & "_P"), 0)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "LLS"), 2)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDLAST"), 3)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
-                                        Dim xVal_ll As New ResultBuffer(tip_koda_aaa)
-                                        ent.XData = xVal_ll
+                                        Dim vrijednosti_xdata(6) As TypedValue
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & podatak22 & "_P"), 0)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "LLS"), 2)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDLAST"), 3)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
+                                        Dim nova_xdata As New ResultBuffer(vrijednosti_xdata)
+                                        ent.XData = nova_xdata
                                     End If
 
                                     If podatak_jedan = oib_p And podatak_dva = "DLS" Then
                                         ent.Visible = False
-                                        Dim tip_koda_aaa(6) As TypedValue
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & podatak22 & "_P"), 0)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "DLS"), 2)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDLAST"), 3)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
-                                        Dim xVal_ll As New ResultBuffer(tip_koda_aaa)
-                                        ent.XData = xVal_ll
+                                        Dim vrijednosti_xdata(6) As TypedValue
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & podatak22 & "_P"), 0)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "DLS"), 2)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDLAST"), 3)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
+                                        Dim nova_xdata As New ResultBuffer(vrijednosti_xdata)
+                                        ent.XData = nova_xdata
                                     End If
                                     If podatak_jedan = oib_p And podatak_dva = "TDI" Then
                                         ent.Visible = False
-                                        Dim tip_koda_aaa(6) As TypedValue
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & podatak22 & "_P"), 0)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "TDI"), 2)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDLAST"), 3)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
-                                        tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
-                                        Dim xVal_ll As New ResultBuffer(tip_koda_aaa)
-                                        ent.XData = xVal_ll
+                                        Dim vrijednosti_xdata(6) As TypedValue
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & podatak22 & "_P"), 0)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "TDI"), 2)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDLAST"), 3)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
+                                        vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
+                                        Dim nova_xdata As New ResultBuffer(vrijednosti_xdata)
+                                        ent.XData = nova_xdata
                                     End If
 
                                 End If
@@ -694,30 +694,30 @@ Partial Module Module1
                             If tip_objekta = "RO" Then
                                 If podatak_jedan = oib_p And podatak_dva = "KT" Then
                                     ent.Visible = True
-                                    Dim tip_koda_aaa(6) As TypedValue
-                                    tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & niz(brojac) & "_P"), 0)
-                                    tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
-                                    tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "KT"), 2)
-                                    tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 3)
-                                    tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
-                                    tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
-                                    tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
-                                    Dim xVal_ll As New ResultBuffer(tip_koda_aaa)
-                                    ent.XData = xVal_ll
+                                    Dim vrijednosti_xdata(6) As TypedValue
+                                    vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & niz(brojac) & "_P"), 0)
+                                    vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
+                                    vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "KT"), 2)
+                                    vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 3)
+                                    vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
+                                    vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
+                                    vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
+                                    Dim nova_xdata As New ResultBuffer(vrijednosti_xdata)
+                                    ent.XData = nova_xdata
                                 End If
 
                                 If podatak_jedan = oib_p And podatak_dva = "KN" Then
                                     ent.Visible = True
-                                    Dim tip_koda_aaa(6) As TypedValue
-                                    tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & niz(brojac) & "_P"), 0)
-                                    tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
-                                    tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "KN"), 2)
-                                    tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 3)
-                                    tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
-                                    tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
-                                    tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
-                                    Dim xVal_ll As New ResultBuffer(tip_koda_aaa)
-                                    ent.XData = xVal_ll
+                                    Dim vrijednosti_xdata(6) As TypedValue
+                                    vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & niz(brojac) & "_P"), 0)
+                                    vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
+                                    vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "KN"), 2)
+                                    vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 3)
+                                    vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
+                                    vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
+                                    vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
+                                    Dim nova_xdata As New ResultBuffer(vrijednosti_xdata)
+                                    ent.XData = nova_xdata
                                 End If
 
                             End If
@@ -727,58 +727,58 @@ Partial Module Module1
                             ' visibility and xdata for every channel in the list.
                             If podatak_jedan = oib_p And podatak_dva = "KU" Then
                                 ent.Visible = True
-                                Dim tip_koda_aaa(6) As TypedValue
-                                tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & niz(brojac) & "_P"), 0)
-                                tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
-                                tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "KU"), 2)
-                                tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 3)
-                                tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
-                                tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
-                                tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
-                                Dim xVal_ll As New ResultBuffer(tip_koda_aaa)
-                                ent.XData = xVal_ll
+                                Dim vrijednosti_xdata(6) As TypedValue
+                                vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & niz(brojac) & "_P"), 0)
+                                vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
+                                vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "KU"), 2)
+                                vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 3)
+                                vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
+                                vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
+                                vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
+                                Dim nova_xdata As New ResultBuffer(vrijednosti_xdata)
+                                ent.XData = nova_xdata
                             End If
 
                             If podatak_jedan = oib_p And podatak_dva = "KD" Then
                                 ent.Visible = True
-                                Dim tip_koda_aaa(6) As TypedValue
-                                tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & niz(brojac) & "_P"), 0)
-                                tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
-                                tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "KD"), 2)
-                                tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 3)
-                                tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
-                                tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
-                                tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
-                                Dim xVal_ll As New ResultBuffer(tip_koda_aaa)
-                                ent.XData = xVal_ll
+                                Dim vrijednosti_xdata(6) As TypedValue
+                                vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & niz(brojac) & "_P"), 0)
+                                vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
+                                vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "KD"), 2)
+                                vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 3)
+                                vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
+                                vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
+                                vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
+                                Dim nova_xdata As New ResultBuffer(vrijednosti_xdata)
+                                ent.XData = nova_xdata
                             End If
 
                             If podatak_jedan = oib_p And podatak_dva = "LLS" Then
                                 ent.Visible = True
-                                Dim tip_koda_aaa(6) As TypedValue
-                                tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & niz(brojac) & "_P"), 0)
-                                tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
-                                tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "LLS"), 2)
-                                tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 3)
-                                tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
-                                tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
-                                tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
-                                Dim xVal_ll As New ResultBuffer(tip_koda_aaa)
-                                ent.XData = xVal_ll
+                                Dim vrijednosti_xdata(6) As TypedValue
+                                vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & niz(brojac) & "_P"), 0)
+                                vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
+                                vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "LLS"), 2)
+                                vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 3)
+                                vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
+                                vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
+                                vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
+                                Dim nova_xdata As New ResultBuffer(vrijednosti_xdata)
+                                ent.XData = nova_xdata
                             End If
 
                             If podatak_jedan = oib_p And podatak_dva = "DLS" Then
                                 ent.Visible = True
-                                Dim tip_koda_aaa(6) As TypedValue
-                                tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & niz(brojac) & "_P"), 0)
-                                tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
-                                tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "DLS"), 2)
-                                tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 3)
-                                tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
-                                tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
-                                tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
-                                Dim xVal_ll As New ResultBuffer(tip_koda_aaa)
-                                ent.XData = xVal_ll
+                                Dim vrijednosti_xdata(6) As TypedValue
+                                vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & niz(brojac) & "_P"), 0)
+                                vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
+                                vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "DLS"), 2)
+                                vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 3)
+                                vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
+                                vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
+                                vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
+                                Dim nova_xdata As New ResultBuffer(vrijednosti_xdata)
+                                ent.XData = nova_xdata
                             End If
 
 
@@ -803,87 +803,87 @@ Partial Module Module1
 
                                             ent.Visible = False
 
-                                            Dim tip_koda_aaa(6) As TypedValue
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & niz(brojac) & "_P"), 0)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "KT"), 2)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDFIRST"), 3)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
-                                            Dim xVal_ll As New ResultBuffer(tip_koda_aaa)
-                                            ent.XData = xVal_ll
+                                            Dim vrijednosti_xdata(6) As TypedValue
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & niz(brojac) & "_P"), 0)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "KT"), 2)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDFIRST"), 3)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
+                                            Dim nova_xdata As New ResultBuffer(vrijednosti_xdata)
+                                            ent.XData = nova_xdata
                                         End If
                                         If podatak_jedan = oib_p And podatak_dva = "KN" Then
                                             ent.Visible = False
 
-                                            Dim tip_koda_aaa(6) As TypedValue
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & niz(brojac) & "_P"), 0)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "KN"), 2)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDFIRST"), 3)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
-                                            Dim xVal_ll As New ResultBuffer(tip_koda_aaa)
-                                            ent.XData = xVal_ll
+                                            Dim vrijednosti_xdata(6) As TypedValue
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & niz(brojac) & "_P"), 0)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "KN"), 2)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDFIRST"), 3)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
+                                            Dim nova_xdata As New ResultBuffer(vrijednosti_xdata)
+                                            ent.XData = nova_xdata
                                         End If
                                         If podatak_jedan = oib_p And podatak_dva = "KU" Then
                                             ent.Visible = True
-                                            Dim tip_koda_aaa(6) As TypedValue
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & niz(brojac) & "_P"), 0)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "KU"), 2)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDFIRST"), 3)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
-                                            Dim xVal_ll As New ResultBuffer(tip_koda_aaa)
-                                            ent.XData = xVal_ll
+                                            Dim vrijednosti_xdata(6) As TypedValue
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & niz(brojac) & "_P"), 0)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "KU"), 2)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDFIRST"), 3)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
+                                            Dim nova_xdata As New ResultBuffer(vrijednosti_xdata)
+                                            ent.XData = nova_xdata
                                         End If
 
                                         If podatak_jedan = oib_p And podatak_dva = "KD" Then
                                             ent.Visible = False
 
-                                            Dim tip_koda_aaa(6) As TypedValue
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & niz(brojac) & "_P"), 0)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "KD"), 2)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDFIRST"), 3)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
-                                            Dim xVal_ll As New ResultBuffer(tip_koda_aaa)
-                                            ent.XData = xVal_ll
+                                            Dim vrijednosti_xdata(6) As TypedValue
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & niz(brojac) & "_P"), 0)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "KD"), 2)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDFIRST"), 3)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
+                                            Dim nova_xdata As New ResultBuffer(vrijednosti_xdata)
+                                            ent.XData = nova_xdata
                                         End If
                                         If podatak_jedan = oib_p And podatak_dva = "LLS" Then
                                             ent.Visible = False
 
-                                            Dim tip_koda_aaa(6) As TypedValue
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & niz(brojac) & "_P"), 0)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "LLS"), 2)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDFIRST"), 3)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
-                                            Dim xVal_ll As New ResultBuffer(tip_koda_aaa)
-                                            ent.XData = xVal_ll
+                                            Dim vrijednosti_xdata(6) As TypedValue
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & niz(brojac) & "_P"), 0)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "LLS"), 2)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDFIRST"), 3)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
+                                            Dim nova_xdata As New ResultBuffer(vrijednosti_xdata)
+                                            ent.XData = nova_xdata
                                         End If
 
                                         If podatak_jedan = oib_p And podatak_dva = "DLS" Then
                                             ent.Visible = False
 
-                                            Dim tip_koda_aaa(6) As TypedValue
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & niz(brojac) & "_P"), 0)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "DLS"), 2)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDFIRST"), 3)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
-                                            Dim xVal_ll As New ResultBuffer(tip_koda_aaa)
-                                            ent.XData = xVal_ll
+                                            Dim vrijednosti_xdata(6) As TypedValue
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & niz(brojac) & "_P"), 0)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "DLS"), 2)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDFIRST"), 3)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
+                                            Dim nova_xdata As New ResultBuffer(vrijednosti_xdata)
+                                            ent.XData = nova_xdata
                                         End If
                                     End If
 
@@ -894,84 +894,84 @@ Partial Module Module1
 
                                             ent.Visible = False
 
-                                            Dim tip_koda_aaa(6) As TypedValue
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & niz(brojac) & "_P"), 0)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "KT"), 2)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDLAST"), 3)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
-                                            Dim xVal_ll As New ResultBuffer(tip_koda_aaa)
-                                            ent.XData = xVal_ll
+                                            Dim vrijednosti_xdata(6) As TypedValue
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & niz(brojac) & "_P"), 0)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "KT"), 2)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDLAST"), 3)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
+                                            Dim nova_xdata As New ResultBuffer(vrijednosti_xdata)
+                                            ent.XData = nova_xdata
                                         End If
                                         If podatak_jedan = oib_p And podatak_dva = "KN" Then
                                             ent.Visible = True
 
-                                            Dim tip_koda_aaa(6) As TypedValue
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & niz(brojac) & "_P"), 0)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "KN"), 2)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDLAST"), 3)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
-                                            Dim xVal_ll As New ResultBuffer(tip_koda_aaa)
-                                            ent.XData = xVal_ll
+                                            Dim vrijednosti_xdata(6) As TypedValue
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & niz(brojac) & "_P"), 0)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "KN"), 2)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDLAST"), 3)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
+                                            Dim nova_xdata As New ResultBuffer(vrijednosti_xdata)
+                                            ent.XData = nova_xdata
                                         End If
                                         If podatak_jedan = oib_p And podatak_dva = "KU" Then
                                             ent.Visible = False
-                                            Dim tip_koda_aaa(6) As TypedValue
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & niz(brojac) & "_P"), 0)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "KU"), 2)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDLAST"), 3)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
-                                            Dim xVal_ll As New ResultBuffer(tip_koda_aaa)
-                                            ent.XData = xVal_ll
+                                            Dim vrijednosti_xdata(6) As TypedValue
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & niz(brojac) & "_P"), 0)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "KU"), 2)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDLAST"), 3)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
+                                            Dim nova_xdata As New ResultBuffer(vrijednosti_xdata)
+                                            ent.XData = nova_xdata
                                         End If
                                         If podatak_jedan = oib_p And podatak_dva = "KD" Then
                                             ent.Visible = False
 
-                                            Dim tip_koda_aaa(6) As TypedValue
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & niz(brojac) & "_P"), 0)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "KD"), 2)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDLAST"), 3)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
-                                            Dim xVal_ll As New ResultBuffer(tip_koda_aaa)
-                                            ent.XData = xVal_ll
+                                            Dim vrijednosti_xdata(6) As TypedValue
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & niz(brojac) & "_P"), 0)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "KD"), 2)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDLAST"), 3)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
+                                            Dim nova_xdata As New ResultBuffer(vrijednosti_xdata)
+                                            ent.XData = nova_xdata
                                         End If
                                         If podatak_jedan = oib_p And podatak_dva = "LLS" Then
                                             ent.Visible = False
-                                            Dim tip_koda_aaa(6) As TypedValue
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & niz(brojac) & "_P"), 0)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "LLS"), 2)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDLAST"), 3)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
-                                            Dim xVal_ll As New ResultBuffer(tip_koda_aaa)
-                                            ent.XData = xVal_ll
+                                            Dim vrijednosti_xdata(6) As TypedValue
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & niz(brojac) & "_P"), 0)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "LLS"), 2)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDLAST"), 3)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
+                                            Dim nova_xdata As New ResultBuffer(vrijednosti_xdata)
+                                            ent.XData = nova_xdata
                                         End If
 
                                         If podatak_jedan = oib_p And podatak_dva = "DLS" Then
                                             ent.Visible = False
-                                            Dim tip_koda_aaa(6) As TypedValue
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & niz(brojac) & "_P"), 0)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "DLS"), 2)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDLAST"), 3)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
-                                            tip_koda_aaa.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
-                                            Dim xVal_ll As New ResultBuffer(tip_koda_aaa)
-                                            ent.XData = xVal_ll
+                                            Dim vrijednosti_xdata(6) As TypedValue
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & niz(brojac) & "_P"), 0)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "DLS"), 2)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDLAST"), 3)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
+                                            Dim nova_xdata As New ResultBuffer(vrijednosti_xdata)
+                                            ent.XData = nova_xdata
                                         End If
 
 

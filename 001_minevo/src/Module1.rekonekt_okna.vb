@@ -25,7 +25,7 @@ Partial Module Module1
         ' are disposed without commit, and the error text is shown to the user.
         On Error GoTo Greska_rekonekt
 
-        Dim ume As Point3d
+        Dim tocka_okna As Point3d
         Dim txt1a As String = ""
         Dim txt1b As String = ""
         Dim rez5 As String = ""
@@ -533,7 +533,7 @@ Re_2:
                         Dim create1 As BlockReference = CType(myEntity4, BlockReference)
                         ' Insertion point of the manhole block, which is passed to the drawing
                         ' routines.
-                        ume = create1.Position
+                        tocka_okna = create1.Position
                     End If
 
 
@@ -908,7 +908,7 @@ Re_21:
                     brisi_uzduzni_profil(up2)
                     Call OBRISI_POSTAVKE_UZDUZNOG_J(up2)
 
-                    crtanje_i_farbanje_cijevi_za_rekonekt(rez5, up1a_prvo, brojka1, up2, up1, ume, txt1b)
+                    crtanje_i_farbanje_cijevi_za_rekonekt(rez5, up1a_prvo, brojka1, up2, up1, tocka_okna, txt1b)
 
                     Dim trans3 As Transaction = dbase.TransactionManager.StartTransaction()
                     Using trans3
@@ -979,7 +979,7 @@ Re_21:
                 brisi_uzduzni_profil(up2)
                 ' Both run lists, the pipe id, the manhole position and the chosen run number go
                 ' to the redraw, after the old long section of the pipe run is gone.
-                crtanje_i_farbanje_cijevi_za_rekonekt1(rez5, up1a_prvo, brojka1, up2, up1, ume, txt1b, vel_broj, up1a_drugo)
+                crtanje_i_farbanje_cijevi_za_rekonekt1(rez5, up1a_prvo, brojka1, up2, up1, tocka_okna, txt1b, vel_broj, up1a_drugo)
                 trans1.Commit()
                 trans1.Dispose()
                 Exit Function

@@ -372,10 +372,10 @@ Partial Module Module2
 										Dim pokareje_oib4 As Double
 
 										Dim Primljena As Point3d
-										Dim zz1 As String
-										Dim zz2 As String
-										Dim ff1 As String
-										Dim ff2 As String
+										Dim oib_okna_prije1 As String
+										Dim oib_okna_prije2 As String
+										Dim oib_okna_poslije1 As String
+										Dim oib_okna_poslije2 As String
 
 										Dim pPtOpts As New PromptPointOptions("")
 										pPtOpts.Message = vbLf & "Oznacite sjeciste instalacija (ili pritisnite ESC za izlaz): "
@@ -394,20 +394,20 @@ Partial Module Module2
 										' layer name shorter than 10 characters gives Right a
 										' negative length, and it throws.
 										pppL1 = Right(line1.Layer, line1.Layer.Length - 10)
-										zz1 = crtanje_uzduznog_module.oib_cijevi_prije(pprom1, pppL1)
-										ff1 = crtanje_uzduznog_module.oib_cijevi_poslije(pprom1, pppL1)
+										oib_okna_prije1 = crtanje_uzduznog_module.oib_cijevi_prije(pprom1, pppL1)
+										oib_okna_poslije1 = crtanje_uzduznog_module.oib_cijevi_poslije(pprom1, pppL1)
 
-										' These are the chainages of zz1 and ff1 on this pipe's
-										' layer. The crossing's chainage is zz1's chainage plus
-										' the plan distance from zz1 to the picked point.
-										pppOK1 = Module2.vrati_STACIONAZu_okna(zz1, line1.Layer)
-										pppOK2 = Module2.vrati_STACIONAZu_okna(ff1, line1.Layer)
+										' These are the chainages of oib_okna_prije1 and oib_okna_poslije1 on this pipe's
+										' layer. The crossing's chainage is oib_okna_prije1's chainage plus
+										' the plan distance from oib_okna_prije1 to the picked point.
+										pppOK1 = Module2.vrati_STACIONAZu_okna(oib_okna_prije1, line1.Layer)
+										pppOK2 = Module2.vrati_STACIONAZu_okna(oib_okna_poslije1, line1.Layer)
 
-										point11 = Module2.vrati_poziciju_i_kt_okna(zz1)
-										point12 = Module2.vrati_poziciju_i_kt_okna(ff1)
+										point11 = Module2.vrati_poziciju_i_kt_okna(oib_okna_prije1)
+										point12 = Module2.vrati_poziciju_i_kt_okna(oib_okna_poslije1)
 
-										pppoker1 = Module2.vrati_kotu_uljeva_ili_izljeva(zz1, line1.Layer, "KU")
-										pppoker2 = Module2.vrati_kotu_uljeva_ili_izljeva(ff1, line1.Layer, "KN")
+										pppoker1 = Module2.vrati_kotu_uljeva_ili_izljeva(oib_okna_prije1, line1.Layer, "KU")
+										pppoker2 = Module2.vrati_kotu_uljeva_ili_izljeva(oib_okna_poslije1, line1.Layer, "KN")
 
 										' This is a plan distance only, and Z is ignored. Example:
 										' offsets of 3 and 4 from point11 give 5.00 after rounding
@@ -424,23 +424,23 @@ Partial Module Module2
 										phord2 = Math.Sqrt(ppp12 + ppp14)
 										pokareje_oib2 = Math.Round(phord2, 2)
 
-										' These levels, taken from the points returned for zz1 and
-										' ff1, set the data point on this pipe's own profile.
-										Dim zzzz As Double = point11.Z
-										Dim zzz2 As Double = point12.Z
+										' These levels, taken from the points returned for oib_okna_prije1 and
+										' oib_okna_poslije1, set the data point on this pipe's own profile.
+										Dim kota_terena_okna11 As Double = point11.Z
+										Dim kota_terena_okna12 As Double = point12.Z
 
 										pppL2 = Right(line2.Layer, line2.Layer.Length - 10)
-										zz2 = crtanje_uzduznog_module.oib_cijevi_prije(pprom1_1, pppL2)
-										ff2 = crtanje_uzduznog_module.oib_cijevi_poslije(pprom1_1, pppL2)
+										oib_okna_prije2 = crtanje_uzduznog_module.oib_cijevi_prije(pprom1_1, pppL2)
+										oib_okna_poslije2 = crtanje_uzduznog_module.oib_cijevi_poslije(pprom1_1, pppL2)
 
-										pppOK3 = Module2.vrati_STACIONAZu_okna(zz2, line2.Layer)
-										pppOK4 = Module2.vrati_STACIONAZu_okna(ff2, line2.Layer)
+										pppOK3 = Module2.vrati_STACIONAZu_okna(oib_okna_prije2, line2.Layer)
+										pppOK4 = Module2.vrati_STACIONAZu_okna(oib_okna_poslije2, line2.Layer)
 
-										point21 = Module2.vrati_poziciju_i_kt_okna(zz2)
-										point22 = Module2.vrati_poziciju_i_kt_okna(ff2)
+										point21 = Module2.vrati_poziciju_i_kt_okna(oib_okna_prije2)
+										point22 = Module2.vrati_poziciju_i_kt_okna(oib_okna_poslije2)
 
-										pppoker3 = Module2.vrati_kotu_uljeva_ili_izljeva(zz2, line2.Layer, "KU")
-										pppoker4 = Module2.vrati_kotu_uljeva_ili_izljeva(ff2, line2.Layer, "KN")
+										pppoker3 = Module2.vrati_kotu_uljeva_ili_izljeva(oib_okna_prije2, line2.Layer, "KU")
+										pppoker4 = Module2.vrati_kotu_uljeva_ili_izljeva(oib_okna_poslije2, line2.Layer, "KN")
 
 										ppp21 = Math.Pow((Primljena.X - point21.X), 2)
 										ppp23 = Math.Pow((Primljena.Y - point21.Y), 2)
@@ -454,8 +454,8 @@ Partial Module Module2
 										phord4 = Math.Sqrt(ppp22 + ppp24)
 										pokareje_oib4 = Math.Round(phord4, 2)
 
-										Dim zzzz2 As Double = point21.Z
-										Dim zzz22 As Double = point22.Z
+										Dim kota_terena_okna21 As Double = point21.Z
+										Dim kota_terena_okna22 As Double = point22.Z
 										' The crossing must lie between the two chainages, checked
 										' from both ends, with a tolerance of 1 drawing unit
 										' beyond either end.
@@ -521,14 +521,14 @@ Partial Module Module2
 														End If
 
 														' This is the fraction of the pipe covered up to the
-														' crossing, used to interpolate linearly between zz1
-														' and ff1. Example: chainages 100 and 150 with the
-														' crossing 20 from zz1 give 0.4, and levels 210.00
+														' crossing, used to interpolate linearly between oib_okna_prije1
+														' and oib_okna_poslije1. Example: chainages 100 and 150 with the
+														' crossing 20 from oib_okna_prije1 give 0.4, and levels 210.00
 														' and 209.00 then give 209.60. Equal chainages make
 														' the divisor zero, and Double division then gives
 														' Infinity or NaN rather than an exception.
 														Dim obrno As Double = pokareje_oib1 / (pppOK2 - pppOK1)
-														Dim tacka1_final As Double = zzzz + (zzz2 - zzzz) * obrno
+														Dim tacka1_final As Double = kota_terena_okna11 + (kota_terena_okna12 - kota_terena_okna11) * obrno
 
 														Dim obrno2 As Double = pokareje_oib3 / (pppOK4 - pppOK3)
 														' The other pipe's level comes from the levels
@@ -602,7 +602,7 @@ Partial Module Module2
 														' The cross product of the UCS X and Y axes is the
 														' UCS Z axis, so the ellipses lie in the UCS plane.
 														normal_vector = acVec3d.CrossProduct(avec3s)
-														Dim przz_ves As Vector3d = normal_vector.GetNormal()
+														Dim jedinicna_normala As Vector3d = normal_vector.GetNormal()
 
 														' An ellipse needs a non-zero major axis, so no
 														' section is drawn when the inner radius is 0. This
@@ -615,13 +615,13 @@ Partial Module Module2
 															' the section matches the profile's scales. Example:
 															' radius 0.15 with scale4 2 gives a horizontal
 															' half-width of 0.075.
-															Dim elip1 As New Ellipse(tacka_2_podatak, przz_ves, New Vector3d(0, offset_y, 0), 1 / CDbl(scale4), 0, 2 * Math.PI)
+															Dim elip1 As New Ellipse(tacka_2_podatak, jedinicna_normala, New Vector3d(0, offset_y, 0), 1 / CDbl(scale4), 0, 2 * Math.PI)
 															elip1.SetDatabaseDefaults(mdb)
 															elip1.Layer = line2.Layer
 															btr.AppendEntity(elip1)
 															tr.AddNewlyCreatedDBObject(elip1, True)
 
-															Dim elp_offset As New Ellipse(tacka_2_podatak, przz_ves, New Vector3d(0, offset_y2, 0), 1 / CDbl(scale4), 0, 2 * Math.PI)
+															Dim elp_offset As New Ellipse(tacka_2_podatak, jedinicna_normala, New Vector3d(0, offset_y2, 0), 1 / CDbl(scale4), 0, 2 * Math.PI)
 															elp_offset.SetDatabaseDefaults(mdb)
 															elp_offset.Layer = line2.Layer
 															btr.AppendEntity(elp_offset)
@@ -777,7 +777,7 @@ Partial Module Module2
 														End If
 
 														Dim obrno As Double = pokareje_oib3 / (pppOK4 - pppOK3)
-														Dim tacka1_final As Double = zzzz2 + (zzz22 - zzzz2) * obrno
+														Dim tacka1_final As Double = kota_terena_okna21 + (kota_terena_okna22 - kota_terena_okna21) * obrno
 
 														Dim obrno2 As Double = pokareje_oib1 / (pppOK2 - pppOK1)
 														Dim tacka2_final As Double = pppoker1 + (pppoker2 - pppoker1) * obrno2
@@ -823,17 +823,17 @@ Partial Module Module2
 														Dim avec3s As Vector3d = mdb.Ucsydir
 														Dim normal_vector As Vector3d
 														normal_vector = acVec3d.CrossProduct(avec3s)
-														Dim przz_ves As Vector3d = normal_vector.GetNormal()
+														Dim jedinicna_normala As Vector3d = normal_vector.GetNormal()
 
 
 														If Not offset_y = 0 Then
-															Dim elip1 As New Ellipse(tacka_2_podatak, przz_ves, New Vector3d(0, offset_y, 0), 1 / CDbl(scale4), 0, 2 * Math.PI)
+															Dim elip1 As New Ellipse(tacka_2_podatak, jedinicna_normala, New Vector3d(0, offset_y, 0), 1 / CDbl(scale4), 0, 2 * Math.PI)
 															elip1.SetDatabaseDefaults(mdb)
 															elip1.Layer = line1.Layer
 															btr.AppendEntity(elip1)
 															tr.AddNewlyCreatedDBObject(elip1, True)
 
-															Dim elp_offset As New Ellipse(tacka_2_podatak, przz_ves, New Vector3d(0, offset_y2, 0), 1 / CDbl(scale4), 0, 2 * Math.PI)
+															Dim elp_offset As New Ellipse(tacka_2_podatak, jedinicna_normala, New Vector3d(0, offset_y2, 0), 1 / CDbl(scale4), 0, 2 * Math.PI)
 															elp_offset.SetDatabaseDefaults(mdb)
 															elp_offset.Layer = line1.Layer
 															btr.AppendEntity(elp_offset)

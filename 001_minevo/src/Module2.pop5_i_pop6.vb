@@ -32,8 +32,8 @@ Partial Module Module2
             Dim resEnt As Object = ed.GetEntity(optEnt)
             ' Declared as Object, so Status and ObjectId are late-bound and this compiles only
             ' with Option Strict Off.
-            Dim ovvalue As Object = resEnt.status
-            Select Case ovvalue
+            Dim status_odabira As Object = resEnt.status
+            Select Case status_odabira
                 Case PromptStatus.OK
                     Using trans As Transaction = oDB.TransactionManager.StartTransaction
                         Dim oBt As BlockTable = trans.GetObject(oDB.BlockTableId, OpenMode.ForRead)
@@ -184,8 +184,8 @@ Partial Module Module2
             optEnt.SetRejectMessage("Niste oznacili dobar objekat:" & vbCrLf)
             optEnt.AddAllowedClass(GetType(BlockReference), True)
             Dim resEnt As Object = ed.GetEntity(optEnt)
-            Dim ovvalue As Object = resEnt.status
-            Select Case ovvalue
+            Dim status_odabira As Object = resEnt.status
+            Select Case status_odabira
                 Case PromptStatus.OK
                     Using trans As Transaction = oDB.TransactionManager.StartTransaction
                         Dim oBt As BlockTable = trans.GetObject(oDB.BlockTableId, OpenMode.ForRead)

@@ -397,7 +397,7 @@ KOTA_RJESENJA_NIVELETE:
                                 ddPRES = Math.Sqrt(ddX + ddY)
                                 Dim duzina_pres As Double
                                 ' The section length is rounded to 0.01 before it sizes the table
-                                ' rows. wZd012 further down is the same rounded value, used for
+                                ' rows. duljina_presjeka_zaokruzena further down is the same rounded value, used for
                                 ' the terrain samples and the terrain end point.
                                 duzina_pres = Math.Round(ddPRES, 2)
                                 'Insert presjeka
@@ -728,12 +728,12 @@ KOTA_RJESENJA_NIVELETE:
 
                                     Dim weq12 As Double
                                     Dim weq22 As Double
-                                    Dim wd012 As Double
-                                    Dim wZd012 As Double
+                                    Dim duljina_presjeka As Double
+                                    Dim duljina_presjeka_zaokruzena As Double
                                     weq12 = Math.Pow(tocka_presjeka_2.X - tocka_presjeka_1.X, 2)
                                     weq22 = Math.Pow(tocka_presjeka_2.Y - tocka_presjeka_1.Y, 2)
-                                    wd012 = Math.Sqrt(weq12 + weq22)
-                                    wZd012 = Math.Round(wd012, 2)
+                                    duljina_presjeka = Math.Sqrt(weq12 + weq22)
+                                    duljina_presjeka_zaokruzena = Math.Round(duljina_presjeka, 2)
 
 
                                     ' 3D mode samples the terrain model at 101 evenly spaced
@@ -743,16 +743,16 @@ KOTA_RJESENJA_NIVELETE:
                                     ' pipe loop. Only one of the two branches runs, so pl_prof is
                                     ' appended once.
                                     If ESS_3D_TEREN = 1 Then
-                                        Dim Ijk As Integer
+                                        Dim postotak As Integer
 
-                                        Ijk = 0
+                                        postotak = 0
                                         Dim duz_prof_pres, koo_Z As Double
                                         Dim koo_teren As Teigha.Geometry.Point3d
 
-                                        For Ijk = 0 To 100
+                                        For postotak = 0 To 100
                                             ' Example: a section 25.00 long is sampled every 0.25,
                                             ' stepping along alfa_pres from tocka_presjeka_1.
-                                            duz_prof_pres = wZd012 * 0.01 * Ijk
+                                            duz_prof_pres = duljina_presjeka_zaokruzena * 0.01 * postotak
                                             koo_teren = PolarPoint(tocka_presjeka_1, alfa_pres, duz_prof_pres)
                                             koo_Z = Class_tri.visina_uredenog_terena_3D(koo_teren)
                                             prof_teren_tocke.Add(New Point2d(pozicija_presjeka.X + duz_prof_pres, pozicija_presjeka.Y + (koo_Z - pos)))
@@ -770,10 +770,10 @@ KOTA_RJESENJA_NIVELETE:
                                                 Dim acDBObjCol As Point3dCollection = New Point3dCollection
                                                 pl_prof.SetDatabaseDefaults(acCurDb)
                                                 'Stavi AddVertexAt funkciju! Visita je promjenljiva!!!
-                                                Dim pammm As Integer
-                                                pammm = 0
-                                                For pammm = 0 To prof_teren_tocke.Count - 1
-                                                    pl_prof.AddVertexAt(pammm, prof_teren_tocke(pammm), 0, 0, 0)
+                                                Dim indeks_vrha As Integer
+                                                indeks_vrha = 0
+                                                For indeks_vrha = 0 To prof_teren_tocke.Count - 1
+                                                    pl_prof.AddVertexAt(indeks_vrha, prof_teren_tocke(indeks_vrha), 0, 0, 0)
                                                 Next
                                                 pl_prof.Closed = False
 
@@ -798,13 +798,13 @@ KOTA_RJESENJA_NIVELETE:
 
                                     For i As Integer = 0 To id_cijevi_uz_prof.Count - 1
 
-                                        Dim eentr As Teigha.DatabaseServices.Entity
-                                        eentr = acTrans.GetObject(id_cijevi_uz_prof(i), OpenMode.ForRead)
+                                        Dim ent_cijevi As Teigha.DatabaseServices.Entity
+                                        ent_cijevi = acTrans.GetObject(id_cijevi_uz_prof(i), OpenMode.ForRead)
 
                                         Dim linija_c As Line
-                                        linija_c = eentr
+                                        linija_c = ent_cijevi
 
-                                        If TypeOf eentr Is Line Then
+                                        If TypeOf ent_cijevi Is Line Then
                                             Dim acRegAppTblC As RegAppTable
                                             acRegAppTblC = acTrans.GetObject(acCurDb.RegAppTableId, OpenMode.ForRead)
                                             If Not acRegAppTblC.Has("ESScad") Then
@@ -819,7 +819,7 @@ KOTA_RJESENJA_NIVELETE:
 
                                             pozicija1 = 0
 
-                                            rb_l = eentr.GetXDataForApplication("ESScad")
+                                            rb_l = ent_cijevi.GetXDataForApplication("ESScad")
                                             For Each TV As TypedValue In rb_l
                                                 If pozicija1 = 1 Then Rezultat_string = TV.Value.ToString
                                                 If pozicija1 = 2 Then ID_sloj = TV.Value.ToString
@@ -928,15 +928,15 @@ KOTA_RJESENJA_NIVELETE:
                                             Dim vratiPozP As Teigha.Geometry.Point3d
                                             Dim vratiPozPp As Teigha.Geometry.Point3d
                                             Dim kotauljeva, kotaizljeva As Double
-                                            oznaka_cij = Right(eentr.Layer, eentr.Layer.Length - 10)
+                                            oznaka_cij = Right(ent_cijevi.Layer, ent_cijevi.Layer.Length - 10)
                                             poziz_cij = crtanje_uzduznog_module.oib_cijevi_prije(Rezultat_string, oznaka_cij)
                                             poziz_cij_pos = crtanje_uzduznog_module.oib_cijevi_poslije(Rezultat_string, oznaka_cij)
-                                            vratiSTp = vrati_STACIONAZu_okna(poziz_cij, eentr.Layer)
-                                            vratiST = vrati_STACIONAZu_okna(poziz_cij_pos, eentr.Layer)
+                                            vratiSTp = vrati_STACIONAZu_okna(poziz_cij, ent_cijevi.Layer)
+                                            vratiST = vrati_STACIONAZu_okna(poziz_cij_pos, ent_cijevi.Layer)
                                             vratiPozPp = vrati_poziciju_i_kt_okna(poziz_cij)
                                             vratiPozP = vrati_poziciju_i_kt_okna(poziz_cij_pos)
-                                            kotauljeva = vrati_kotu_uljeva_ili_izljeva(poziz_cij, eentr.Layer, "KU")
-                                            kotaizljeva = vrati_kotu_uljeva_ili_izljeva(poziz_cij_pos, eentr.Layer, "KN")
+                                            kotauljeva = vrati_kotu_uljeva_ili_izljeva(poziz_cij, ent_cijevi.Layer, "KU")
+                                            kotaizljeva = vrati_kotu_uljeva_ili_izljeva(poziz_cij_pos, ent_cijevi.Layer, "KN")
 
 
                                             Dim tocka_okna_ro As Teigha.Geometry.Point3d
@@ -1038,7 +1038,7 @@ KOTA_RJESENJA_NIVELETE:
                                                 End If
                                                 ' After the last pipe, the terrain is carried to
                                                 ' both ends of the section at the level of the
-                                                ' outermost crossings: one point at X + wZd012 with
+                                                ' outermost crossings: one point at X + duljina_presjeka_zaokruzena with
                                                 ' the Y of the last vertex, then one at X + 0 with
                                                 ' the Y of the first. The end point is added before
                                                 ' the start point is inserted, so index Count - 1
@@ -1046,7 +1046,7 @@ KOTA_RJESENJA_NIVELETE:
                                                 ' while every entry of id_cijevi_uz_prof has added
                                                 ' exactly one vertex.
                                                 If i = id_cijevi_uz_prof.Count - 1 Then
-                                                    prof_teren_tocke.Add(New Point2d(pozicija_presjeka.X + wZd012, prof_teren_tocke.Item(id_cijevi_uz_prof.Count - 1).Y))
+                                                    prof_teren_tocke.Add(New Point2d(pozicija_presjeka.X + duljina_presjeka_zaokruzena, prof_teren_tocke.Item(id_cijevi_uz_prof.Count - 1).Y))
                                                     prof_teren_tocke.Insert(0, New Point2d(pozicija_presjeka.X + 0, prof_teren_tocke.Item(0).Y))
 
                                                 End If
@@ -1062,10 +1062,10 @@ KOTA_RJESENJA_NIVELETE:
                                             tocka_vise_pres = kotauljeva + (kotaizljeva - kotauljeva) * omjer
 
                                             Dim x_ten, y_ten As Double
-                                            Dim tokaTEN2 As Teigha.Geometry.Point3d
+                                            Dim tocka_terena As Teigha.Geometry.Point3d
                                             x_ten = pozicija_presjeka.X + Zd_pr
                                             y_ten = pozicija_presjeka.Y + (visina_cijevi_pres - pos)
-                                            tokaTEN2 = New Teigha.Geometry.Point3d(x_ten, y_ten, 0)
+                                            tocka_terena = New Teigha.Geometry.Point3d(x_ten, y_ten, 0)
 
                                             Dim mjera_cijevi, debljina_cijevi As String
                                             mjera_cijevi = "ID"
@@ -1128,12 +1128,12 @@ KOTA_RJESENJA_NIVELETE:
                                                 ' case.
                                                 eell = New Ellipse(tocka_okna_pr, mezxy1, New Vector3d(0, promjer_cijevi, 0), 1, 0.0, 2 * PI)
                                                 eell.SetDatabaseDefaults(acCurDb)
-                                                eell.Layer = eentr.Layer
+                                                eell.Layer = ent_cijevi.Layer
                                                 acBlkTblRec.AppendEntity(eell)
                                                 acTrans.AddNewlyCreatedDBObject(eell, True)
                                                 eell1 = New Ellipse(tocka_okna_pr, mezxy1, New Vector3d(0, promjer_cijevi_pr, 0), 1, 0.0, 2 * PI)
                                                 eell1.SetDatabaseDefaults(acCurDb)
-                                                eell1.Layer = eentr.Layer
+                                                eell1.Layer = ent_cijevi.Layer
                                                 acBlkTblRec.AppendEntity(eell1)
                                                 acTrans.AddNewlyCreatedDBObject(eell1, True)
                                             End If
@@ -1142,7 +1142,7 @@ KOTA_RJESENJA_NIVELETE:
                                             ' Vertical line from the base of the table up to the
                                             ' terrain point above the pipe, joining the circle to
                                             ' its column in the rows.
-                                            linija_okc = New Line(New Teigha.Geometry.Point3d(tocka_okna_pr.X, pozicija_presjeka.Y, 0), tokaTEN2)
+                                            linija_okc = New Line(New Teigha.Geometry.Point3d(tocka_okna_pr.X, pozicija_presjeka.Y, 0), tocka_terena)
                                             linija_okc.SetDatabaseDefaults(acCurDb)
                                             linija_okc.ColorIndex = 8
                                             acBlkTblRec.AppendEntity(linija_okc)
@@ -1156,7 +1156,7 @@ KOTA_RJESENJA_NIVELETE:
                                             tekstDN.SetDatabaseDefaults(acCurDb)
                                             tekstDN.VerticalMode = TextVerticalMode.TextVerticalMid
                                             tekstDN.HorizontalMode = TextHorizontalMode.TextLeft
-                                            tekstDN.AlignmentPoint = New Teigha.Geometry.Point3d(tokaTEN2.X, tokaTEN2.Y + 0.3, 0)
+                                            tekstDN.AlignmentPoint = New Teigha.Geometry.Point3d(tocka_terena.X, tocka_terena.Y + 0.3, 0)
                                             tekstDN.Rotation = kut90
                                             tekstDN.Height = 0.2
                                             tekstDN.WidthFactor = 0.8
@@ -1168,7 +1168,7 @@ KOTA_RJESENJA_NIVELETE:
                                                 End If
                                             Next
 
-                                            tekstDN.Layer = eentr.Layer
+                                            tekstDN.Layer = ent_cijevi.Layer
                                             acBlkTblRec.AppendEntity(tekstDN)
                                             acTrans.AddNewlyCreatedDBObject(tekstDN, True)
 
@@ -1188,11 +1188,11 @@ KOTA_RJESENJA_NIVELETE:
                                             ' tocka_presjeka_1 and the axis gets a negative value:
                                             ' axis at 4.20 and pipe at 2.75 give -1.45m.
                                             distanca_pres = Zd_pr - Zd_pix
-                                            Dim antiwAT As Decimal
+                                            Dim distanca_dec As Decimal
                                             ' Format uses the current culture, so the distance
                                             ' prints with the same decimal separator the xdata
                                             ' fields were converted to.
-                                            antiwAT = distanca_pres
+                                            distanca_dec = distanca_pres
                                             Dim tekstd As DBText
 
                                             tekstd = New DBText
@@ -1202,12 +1202,12 @@ KOTA_RJESENJA_NIVELETE:
                                             ' The three row values sit 0.75, 2.25 and 3.75 below
                                             ' the base, the centres of the header rows, and 0.2 to
                                             ' one side of the pipe's vertical line.
-                                            tekstd.AlignmentPoint = New Teigha.Geometry.Point3d(tokaTEN2.X - 0.2, pozicija_presjeka.Y - 0.75, 0)
+                                            tekstd.AlignmentPoint = New Teigha.Geometry.Point3d(tocka_terena.X - 0.2, pozicija_presjeka.Y - 0.75, 0)
                                             tekstd.Rotation = kut90
                                             tekstd.Height = 0.2
                                             tekstd.WidthFactor = 0.8
-                                            tekstd.TextString = Format(antiwAT, "0.00") & "m"
-                                            tekstd.Layer = eentr.Layer
+                                            tekstd.TextString = Format(distanca_dec, "0.00") & "m"
+                                            tekstd.Layer = ent_cijevi.Layer
                                             acBlkTblRec.AppendEntity(tekstd)
                                             acTrans.AddNewlyCreatedDBObject(tekstd, True)
                                             visina_cijevi_pres = Math.Round(visina_cijevi_pres, 2)
@@ -1215,12 +1215,12 @@ KOTA_RJESENJA_NIVELETE:
                                             tekstDN_kota.SetDatabaseDefaults(acCurDb)
                                             tekstDN_kota.VerticalMode = TextVerticalMode.TextBottom
                                             tekstDN_kota.HorizontalMode = TextHorizontalMode.TextMid
-                                            tekstDN_kota.AlignmentPoint = New Teigha.Geometry.Point3d(tokaTEN2.X - 0.2, pozicija_presjeka.Y - 0.75 - 1.5, 0)
+                                            tekstDN_kota.AlignmentPoint = New Teigha.Geometry.Point3d(tocka_terena.X - 0.2, pozicija_presjeka.Y - 0.75 - 1.5, 0)
                                             tekstDN_kota.Rotation = kut90
                                             tekstDN_kota.Height = 0.2
                                             tekstDN_kota.WidthFactor = 0.8
                                             tekstDN_kota.TextString = Format((visina_cijevi_pres), "0.00")
-                                            tekstDN_kota.Layer = eentr.Layer
+                                            tekstDN_kota.Layer = ent_cijevi.Layer
                                             acBlkTblRec.AppendEntity(tekstDN_kota)
                                             acTrans.AddNewlyCreatedDBObject(tekstDN_kota, True)
                                             tocka_vise_pres = Math.Round(tocka_vise_pres, 2)
@@ -1228,12 +1228,12 @@ KOTA_RJESENJA_NIVELETE:
                                             tekstDNnivelete.SetDatabaseDefaults(acCurDb)
                                             tekstDNnivelete.VerticalMode = TextVerticalMode.TextBottom
                                             tekstDNnivelete.HorizontalMode = TextHorizontalMode.TextMid
-                                            tekstDNnivelete.AlignmentPoint = New Teigha.Geometry.Point3d(tokaTEN2.X - 0.2, pozicija_presjeka.Y - 0.75 - 3, 0)
+                                            tekstDNnivelete.AlignmentPoint = New Teigha.Geometry.Point3d(tocka_terena.X - 0.2, pozicija_presjeka.Y - 0.75 - 3, 0)
                                             tekstDNnivelete.Rotation = kut90
                                             tekstDNnivelete.Height = 0.2
                                             tekstDNnivelete.WidthFactor = 0.8
                                             tekstDNnivelete.TextString = Format((tocka_vise_pres), "0.00")
-                                            tekstDNnivelete.Layer = eentr.Layer
+                                            tekstDNnivelete.Layer = ent_cijevi.Layer
                                             acBlkTblRec.AppendEntity(tekstDNnivelete)
                                             acTrans.AddNewlyCreatedDBObject(tekstDNnivelete, True)
 
@@ -1275,10 +1275,10 @@ KOTA_RJESENJA_NIVELETE:
                                                 Dim acDBObjCol As Point3dCollection = New Point3dCollection
                                                 pl_prof.SetDatabaseDefaults(acCurDb)
                                                 'Stavi AddVertexAt funkciju! Visita je promjenljiva!!!
-                                                Dim pammm As Integer
-                                                pammm = 0
-                                                For pammm = 0 To prof_teren_tocke.Count - 1
-                                                    pl_prof.AddVertexAt(pammm, prof_teren_tocke(pammm), 0, 0, 0)
+                                                Dim indeks_vrha As Integer
+                                                indeks_vrha = 0
+                                                For indeks_vrha = 0 To prof_teren_tocke.Count - 1
+                                                    pl_prof.AddVertexAt(indeks_vrha, prof_teren_tocke(indeks_vrha), 0, 0, 0)
                                                 Next
                                                 pl_prof.Closed = False
 
@@ -1304,12 +1304,12 @@ KOTA_RJESENJA_NIVELETE:
                                     ' xdata.
                                     For i As Integer = 0 To id_cijevi.Count - 1
 
-                                        Dim eentr As Teigha.DatabaseServices.Entity
-                                        eentr = acTrans.GetObject(id_cijevi(i), OpenMode.ForRead)
+                                        Dim ent_cijevi As Teigha.DatabaseServices.Entity
+                                        ent_cijevi = acTrans.GetObject(id_cijevi(i), OpenMode.ForRead)
 
-                                        If TypeOf eentr Is Line Then
+                                        If TypeOf ent_cijevi Is Line Then
                                             Dim linija_inst As Line
-                                            linija_inst = eentr
+                                            linija_inst = ent_cijevi
                                             Dim acRegAppTblC As RegAppTable
                                             acRegAppTblC = acTrans.GetObject(acCurDb.RegAppTableId, OpenMode.ForRead)
                                             If Not acRegAppTblC.Has("ESScad_INSTALACIJE") Then
@@ -1324,7 +1324,7 @@ KOTA_RJESENJA_NIVELETE:
 
                                             pozicija1 = 0
 
-                                            rb_l = eentr.GetXDataForApplication("ESScad_INSTALACIJE")
+                                            rb_l = ent_cijevi.GetXDataForApplication("ESScad_INSTALACIJE")
                                             For Each TV As TypedValue In rb_l
                                                 If pozicija1 = 1 Then Rezultat_string = TV.Value.ToString
                                                 If pozicija1 = 2 Then ID_sloj = TV.Value.ToString
@@ -1540,7 +1540,7 @@ KOTA_RJESENJA_NIVELETE:
                                                 Dim eell As Ellipse
                                                 eell = New Ellipse(tocka_inst_pr, mezxy, New Vector3d(0, promjer_inst, 0), 1, 0.0, 2 * PI)
                                                 eell.SetDatabaseDefaults(acCurDb)
-                                                eell.Layer = eentr.Layer
+                                                eell.Layer = ent_cijevi.Layer
                                                 acBlkTblRec.AppendEntity(eell)
                                                 acTrans.AddNewlyCreatedDBObject(eell, True)
                                             End If
@@ -1579,7 +1579,7 @@ KOTA_RJESENJA_NIVELETE:
                                                     tekstDN.TextString = (Mid(linija_inst.Layer, 9))
                                                 End If
                                             End If
-                                            tekstDN.Layer = eentr.Layer
+                                            tekstDN.Layer = ent_cijevi.Layer
                                             acBlkTblRec.AppendEntity(tekstDN)
                                             acTrans.AddNewlyCreatedDBObject(tekstDN, True)
 
@@ -1594,8 +1594,8 @@ KOTA_RJESENJA_NIVELETE:
 
                                             Dim distanca_pres As Double
                                             distanca_pres = Zd_pr - Zd_pix
-                                            Dim antiwAT As Decimal
-                                            antiwAT = distanca_pres
+                                            Dim distanca_dec As Decimal
+                                            distanca_dec = distanca_pres
                                             Dim tekstd As DBText
 
                                             tekstd = New DBText
@@ -1606,8 +1606,8 @@ KOTA_RJESENJA_NIVELETE:
                                             tekstd.Rotation = kut90
                                             tekstd.Height = 0.2
                                             tekstd.WidthFactor = 0.8
-                                            tekstd.TextString = Format(antiwAT, "0.00") & "m"
-                                            tekstd.Layer = eentr.Layer
+                                            tekstd.TextString = Format(distanca_dec, "0.00") & "m"
+                                            tekstd.Layer = ent_cijevi.Layer
                                             acBlkTblRec.AppendEntity(tekstd)
                                             acTrans.AddNewlyCreatedDBObject(tekstd, True)
                                             visina_terena_inst = Math.Round(visina_terena_inst, 2)
@@ -1620,7 +1620,7 @@ KOTA_RJESENJA_NIVELETE:
                                             tekstDN_kota.Height = 0.2
                                             tekstDN_kota.WidthFactor = 0.8
                                             tekstDN_kota.TextString = Format((visina_terena_inst), "0.00")
-                                            tekstDN_kota.Layer = eentr.Layer
+                                            tekstDN_kota.Layer = ent_cijevi.Layer
                                             acBlkTblRec.AppendEntity(tekstDN_kota)
                                             acTrans.AddNewlyCreatedDBObject(tekstDN_kota, True)
                                             visina_inst = Math.Round(visina_inst, 2)
@@ -1633,7 +1633,7 @@ KOTA_RJESENJA_NIVELETE:
                                             tekstDNnivelete.Height = 0.2
                                             tekstDNnivelete.WidthFactor = 0.8
                                             tekstDNnivelete.TextString = Format((visina_inst), "0.00")
-                                            tekstDNnivelete.Layer = eentr.Layer
+                                            tekstDNnivelete.Layer = ent_cijevi.Layer
                                             acBlkTblRec.AppendEntity(tekstDNnivelete)
                                             acTrans.AddNewlyCreatedDBObject(tekstDNnivelete, True)
 
@@ -1659,15 +1659,15 @@ KOTA_RJESENJA_NIVELETE:
 
                                     For i As Integer = 0 To id_cijevi_pol.Count - 1
 
-                                        Dim eentr As Teigha.DatabaseServices.Entity
-                                        eentr = acTrans.GetObject(id_cijevi_pol(i), OpenMode.ForRead)
+                                        Dim ent_cijevi As Teigha.DatabaseServices.Entity
+                                        ent_cijevi = acTrans.GetObject(id_cijevi_pol(i), OpenMode.ForRead)
 
                                         ' Polyline installations have no end levels. Their level
                                         ' comes from the terrain plus the polyline Elevation,
                                         ' computed further down.
-                                        If TypeOf eentr Is Polyline Then
+                                        If TypeOf ent_cijevi Is Polyline Then
                                             Dim linija_ce As Polyline
-                                            linija_ce = eentr
+                                            linija_ce = ent_cijevi
                                             Dim acRegAppTblC As RegAppTable
                                             acRegAppTblC = acTrans.GetObject(acCurDb.RegAppTableId, OpenMode.ForRead)
                                             If Not acRegAppTblC.Has("ESScad_INSTALACIJE") Then
@@ -1682,7 +1682,7 @@ KOTA_RJESENJA_NIVELETE:
 
                                             pozicija1 = 0
 
-                                            rb_l = eentr.GetXDataForApplication("ESScad_INSTALACIJE")
+                                            rb_l = ent_cijevi.GetXDataForApplication("ESScad_INSTALACIJE")
                                             For Each TV As TypedValue In rb_l
                                                 If pozicija1 = 1 Then Rezultat_string = TV.Value.ToString
                                                 If pozicija1 = 2 Then ID_sloj = TV.Value.ToString
@@ -1870,7 +1870,7 @@ KOTA_RJESENJA_NIVELETE:
                                                     Dim eell As Ellipse
                                                     eell = New Ellipse(tocka_okna_pr, mezxy, New Vector3d(0, promjer_cijevi_v, 0), 1, 0.0, 2 * PI)
                                                     eell.SetDatabaseDefaults(acCurDb)
-                                                    eell.Layer = eentr.Layer
+                                                    eell.Layer = ent_cijevi.Layer
                                                     acBlkTblRec.AppendEntity(eell)
                                                     acTrans.AddNewlyCreatedDBObject(eell, True)
                                                 End If
@@ -1918,7 +1918,7 @@ KOTA_RJESENJA_NIVELETE:
                                                 End If
                                             End If
 
-                                            tekstDN.Layer = eentr.Layer
+                                            tekstDN.Layer = ent_cijevi.Layer
                                             acBlkTblRec.AppendEntity(tekstDN)
                                             acTrans.AddNewlyCreatedDBObject(tekstDN, True)
 
@@ -1933,8 +1933,8 @@ KOTA_RJESENJA_NIVELETE:
 
                                             Dim distanca_pres As Double
                                             distanca_pres = dy_lijeva - Zd_pix
-                                            Dim antiwAT As Decimal
-                                            antiwAT = distanca_pres
+                                            Dim distanca_dec As Decimal
+                                            distanca_dec = distanca_pres
                                             Dim tekstd As DBText
 
                                             tekstd = New DBText
@@ -1945,8 +1945,8 @@ KOTA_RJESENJA_NIVELETE:
                                             tekstd.Rotation = kut90
                                             tekstd.Height = 0.2
                                             tekstd.WidthFactor = 0.8
-                                            tekstd.TextString = Format(antiwAT, "0.00") & "m"
-                                            tekstd.Layer = eentr.Layer
+                                            tekstd.TextString = Format(distanca_dec, "0.00") & "m"
+                                            tekstd.Layer = ent_cijevi.Layer
                                             acBlkTblRec.AppendEntity(tekstd)
                                             acTrans.AddNewlyCreatedDBObject(tekstd, True)
                                             visina_cijevi_r = Math.Round(visina_cijevi_r, 2)
@@ -1959,7 +1959,7 @@ KOTA_RJESENJA_NIVELETE:
                                             tekstDN_kota.Height = 0.2
                                             tekstDN_kota.WidthFactor = 0.8
                                             tekstDN_kota.TextString = Format((visina_cijevi_r), "0.00")
-                                            tekstDN_kota.Layer = eentr.Layer
+                                            tekstDN_kota.Layer = ent_cijevi.Layer
                                             acBlkTblRec.AppendEntity(tekstDN_kota)
                                             acTrans.AddNewlyCreatedDBObject(tekstDN_kota, True)
                                             visina_cijevi_pr = Math.Round(visina_cijevi_pr, 2)
@@ -1977,7 +1977,7 @@ KOTA_RJESENJA_NIVELETE:
                                                 tekstDNnivelete.Height = 0.2
                                                 tekstDNnivelete.WidthFactor = 0.8
                                                 tekstDNnivelete.TextString = Format((visina_cijevi_pr), "0.00")
-                                                tekstDNnivelete.Layer = eentr.Layer
+                                                tekstDNnivelete.Layer = ent_cijevi.Layer
                                                 acBlkTblRec.AppendEntity(tekstDNnivelete)
                                                 acTrans.AddNewlyCreatedDBObject(tekstDNnivelete, True)
                                             End If
