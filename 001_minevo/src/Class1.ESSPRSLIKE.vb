@@ -28,8 +28,8 @@ Partial Public Class Class1
         On Error GoTo greska_redraw
         ' USERS1 carries the request marker and USERS2 one channel name or a comma-separated list
         ' of names.
-        Dim many1 = Bricscad.ApplicationServices.Application.GetSystemVariable("USERS1")
-        Dim many2 = Bricscad.ApplicationServices.Application.GetSystemVariable("USERS2")
+        Dim oznaka_zahtjeva = Bricscad.ApplicationServices.Application.GetSystemVariable("USERS1")
+        Dim nazivi_kanala = Bricscad.ApplicationServices.Application.GetSystemVariable("USERS2")
         Dim many3 = Bricscad.ApplicationServices.Application.GetSystemVariable("USERS3")
         Dim many4 = Bricscad.ApplicationServices.Application.GetSystemVariable("USERS4")
         Dim many5 = Bricscad.ApplicationServices.Application.GetSystemVariable("USERS5")
@@ -43,7 +43,7 @@ Partial Public Class Class1
         Bricscad.ApplicationServices.Application.SetSystemVariable("USERS5", "")
 
         ' Only this marker starts the redraw. Any other value skips to restoring focus.
-        If many1.ToString = "ELNEVO" Then
+        If oznaka_zahtjeva.ToString = "ELNEVO" Then
             Dim doc As Bricscad.ApplicationServices.Document = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
             Dim db As Teigha.DatabaseServices.Database = doc.Database
             'PARSIRANJE KANALA
@@ -51,11 +51,11 @@ Partial Public Class Class1
             Dim naziv_kanala As String
 
             ' Without a comma, USERS2 is taken as a single channel name.
-            If InStr(1, many2.ToString, ",") = 0 Then
+            If InStr(1, nazivi_kanala.ToString, ",") = 0 Then
                 ' A name is used only if it equals the first column of a ListView1 item. Names not
                 ' listed there are ignored.
                 For b = 0 To mypalleteWD.ListView1.Items.Count - 1
-                    If (many2.ToString = mypalleteWD.ListView1.Items(b).SubItems.Item(0).Text) Then
+                    If (nazivi_kanala.ToString = mypalleteWD.ListView1.Items(b).SubItems.Item(0).Text) Then
                         ' The "ESS_KANAL_" prefix is 10 characters, which the Right call below
                         ' strips off again.
                         naziv_kanala = "ESS_KANAL_" & mypalleteWD.ListView1.Items(b).SubItems.Item(0).Text
@@ -117,9 +117,9 @@ Partial Public Class Class1
                                                 ' the second character gives the current decimal
                                                 ' separator. The thickness is rewritten to use it,
                                                 ' e.g. "0.25" becomes "0,25" under a comma culture.
-                                                Dim mmm As Double = 0.6
-                                                If Mid(mmm, 2, 1) = "," Then debljina_sloja = debljina_sloja.Replace(".", ",")
-                                                If Mid(mmm, 2, 1) = "." Then debljina_sloja = debljina_sloja.Replace(",", ".")
+                                                Dim probni_broj As Double = 0.6
+                                                If Mid(probni_broj, 2, 1) = "," Then debljina_sloja = debljina_sloja.Replace(".", ",")
+                                                If Mid(probni_broj, 2, 1) = "." Then debljina_sloja = debljina_sloja.Replace(",", ".")
                                             End If
 
                                             If brojac_xdata = 5 Then
@@ -162,7 +162,7 @@ preskoci_kanal:
             Else
                 ' Parts are compared untrimmed, so a space after a comma stops that name from
                 ' matching. An empty part between two commas matches only an item with empty text.
-                Dim niz_kanala() As String = many2.ToString.Split(",")
+                Dim niz_kanala() As String = nazivi_kanala.ToString.Split(",")
                 ' Each name is checked against every list item, so a name repeated in USERS2 is
                 ' redrawn repeatedly.
                 For j = 0 To UBound(niz_kanala)
@@ -214,9 +214,9 @@ preskoci_kanal:
                                                 ' branch.
                                                 If brojac_xdata = 3 Then
                                                     debljina_sloja = tv.Value.ToString
-                                                    Dim mmm As Double = 0.6
-                                                    If Mid(mmm, 2, 1) = "," Then debljina_sloja = debljina_sloja.Replace(".", ",")
-                                                    If Mid(mmm, 2, 1) = "." Then debljina_sloja = debljina_sloja.Replace(",", ".")
+                                                    Dim probni_broj As Double = 0.6
+                                                    If Mid(probni_broj, 2, 1) = "," Then debljina_sloja = debljina_sloja.Replace(".", ",")
+                                                    If Mid(probni_broj, 2, 1) = "." Then debljina_sloja = debljina_sloja.Replace(",", ".")
                                                 End If
                                                 If brojac_xdata = 5 Then
                                                     visina_sloja = CDbl(tv.Value.ToString)

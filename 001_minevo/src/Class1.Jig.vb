@@ -389,10 +389,10 @@ Public Class AU_DrawJig
 
 
             For i As Integer = 0 To UBound(split)
-                Dim myvar As String = split(i)
-                Dim lmessage As String() = myvar.Split(";")
+                Dim zapis_tocke As String = split(i)
+                Dim koordinate_tocke As String() = zapis_tocke.Split(";")
 
-                Dim variablaloc As Point3d = New Point3d(lmessage(0), lmessage(1), 0)
+                Dim variablaloc As Point3d = New Point3d(koordinate_tocke(0), koordinate_tocke(1), 0)
 
                 draw.Geometry.WorldLine(variablaloc, BasePt)
 

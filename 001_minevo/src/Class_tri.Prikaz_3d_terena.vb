@@ -59,8 +59,8 @@ Partial Public Class Class_tri
                         End If
 
 
-                        Dim x As Integer
-                        x = 0
+                        Dim brojac_xdata As Integer
+                        brojac_xdata = 0
 
                         Dim rb1 As ResultBuffer
                         rb1 = acEnt.GetXDataForApplication("ESScad_KANAL" & broj_s)
@@ -75,10 +75,10 @@ Partial Public Class Class_tri
                         ' The buffer starts with the 1001 application name, so the value at index
                         ' 1 is the first stored data item. Later items are ignored.
                         For Each tv1 As TypedValue In rb1
-                            If x = 1 Then
+                            If brojac_xdata = 1 Then
                                 out_oibove = tv1.Value.ToString
                             End If
-                            x += 1
+                            brojac_xdata += 1
 
                         Next
 

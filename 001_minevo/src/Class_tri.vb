@@ -47,8 +47,8 @@ Partial Public Class Class_tri
                     Dim res = doc.Editor.GetSelection(filter)
                     If res.Status = PromptStatus.OK Then
                         Dim ss = res.Value
-                        For Each blob As SelectedObject In ss
-                            Dim blRef As BlockReference = DirectCast(tr.GetObject(blob.ObjectId, OpenMode.ForWrite), BlockReference)
+                        For Each odabrani_blok As SelectedObject In ss
+                            Dim blRef As BlockReference = DirectCast(tr.GetObject(odabrani_blok.ObjectId, OpenMode.ForWrite), BlockReference)
                             Dim btr As BlockTableRecord = DirectCast(tr.GetObject(blRef.BlockTableRecord, OpenMode.ForWrite), BlockTableRecord)
 
                             For Each id As ObjectId In btr

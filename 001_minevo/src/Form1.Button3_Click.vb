@@ -129,7 +129,7 @@ Partial Public Class Form1
         ' Start a transaction
         Using acTransV
 
-            Dim tejp As New Teigha.DatabaseServices.ObjectIdCollection
+            Dim id_odabranih As New Teigha.DatabaseServices.ObjectIdCollection
             'define an array of type typedvalue
             Dim args_menu(1) As Teigha.DatabaseServices.TypedValue
             'define the different arguments from the ActiveX / LSP command
@@ -144,9 +144,9 @@ Partial Public Class Form1
             Dim selRes1 As Bricscad.EditorInput.PromptSelectionResult = acDocEd.GetSelection(selres)
             If selRes1.Status = Bricscad.EditorInput.PromptStatus.OK Then
                 Dim selSet As Bricscad.EditorInput.SelectionSet = selRes1.Value
-                tejp = New Teigha.DatabaseServices.ObjectIdCollection(selSet.GetObjectIds())
+                id_odabranih = New Teigha.DatabaseServices.ObjectIdCollection(selSet.GetObjectIds())
 
-                For Each obj In tejp
+                For Each obj In id_odabranih
 
                     Dim objLn As Teigha.DatabaseServices.Entity
                     ' Opened for write because its XData is replaced below even when it turns out
@@ -177,7 +177,7 @@ Partial Public Class Form1
 
                         Dim acLn As Teigha.DatabaseServices.Line = objLn
 
-                        Dim z As Integer = 0
+                        Dim brojac_xdata As Integer = 0
 
                         ' Get the XData for the application "ESScad"
 
@@ -195,103 +195,103 @@ Partial Public Class Form1
 
                         End If
 
-                        ' z starts at 0 on the 1001 application-name entry, so z matches the slot
+                        ' brojac_xdata starts at 0 on the 1001 application-name entry, so brojac_xdata matches the slot
                         ' index used when the buffer is rebuilt below. Slot 1 is the id, slot 2
                         ' the entity kind, and slots 3 to 30 the fields. Slots past 30 are
                         ' ignored.
                         For Each tval As TypedValue In resBuf
 
-                            If z = 1 Then
+                            If brojac_xdata = 1 Then
                                 id = tval.Value.ToString
                             End If
-                            If z = 2 Then
+                            If brojac_xdata = 2 Then
                                 A = tval.Value.ToString
                             End If
-                            If z = 3 Then
+                            If brojac_xdata = 3 Then
                                 udaljenost_od_vertikalne_koordinatne_osi = tval.Value.ToString
                             End If
-                            If z = 4 Then
+                            If brojac_xdata = 4 Then
                                 prosli_podatak_A = tval.Value.ToString
                             End If
-                            If z = 5 Then
+                            If brojac_xdata = 5 Then
                                 prosli_podatak_B = tval.Value.ToString
                             End If
-                            If z = 6 Then
+                            If brojac_xdata = 6 Then
                                 prosli_podatak_C = tval.Value.ToString
                             End If
-                            If z = 7 Then
+                            If brojac_xdata = 7 Then
                                 prosli_podatak_D = tval.Value.ToString
                             End If
-                            If z = 8 Then
+                            If brojac_xdata = 8 Then
                                 prosli_podatak_E = tval.Value.ToString
                             End If
-                            If z = 9 Then
+                            If brojac_xdata = 9 Then
                                 prosli_podatak_F = tval.Value.ToString
                             End If
-                            If z = 10 Then
+                            If brojac_xdata = 10 Then
                                 a_global1 = tval.Value.ToString
                             End If
-                            If z = 11 Then
+                            If brojac_xdata = 11 Then
                                 B = tval.Value.ToString
                             End If
-                            If z = 12 Then
+                            If brojac_xdata = 12 Then
                                 C = tval.Value.ToString
                             End If
-                            If z = 13 Then
+                            If brojac_xdata = 13 Then
                                 D = tval.Value.ToString
                             End If
-                            If z = 14 Then
+                            If brojac_xdata = 14 Then
                                 E1 = tval.Value.ToString
                             End If
-                            If z = 15 Then
+                            If brojac_xdata = 15 Then
                                 F = tval.Value.ToString
                             End If
-                            If z = 16 Then
+                            If brojac_xdata = 16 Then
                                 G = tval.Value.ToString
                             End If
-                            If z = 17 Then
+                            If brojac_xdata = 17 Then
                                 H = tval.Value.ToString
                             End If
-                            If z = 18 Then
+                            If brojac_xdata = 18 Then
                                 I = tval.Value.ToString
                             End If
-                            If z = 19 Then
+                            If brojac_xdata = 19 Then
                                 J = tval.Value.ToString
                             End If
-                            If z = 20 Then
+                            If brojac_xdata = 20 Then
                                 K = tval.Value.ToString
                             End If
-                            If z = 21 Then
+                            If brojac_xdata = 21 Then
                                 L = tval.Value.ToString
                             End If
-                            If z = 22 Then
+                            If brojac_xdata = 22 Then
                                 M = tval.Value.ToString
                             End If
-                            If z = 23 Then
+                            If brojac_xdata = 23 Then
                                 N = tval.Value.ToString
                             End If
-                            If z = 24 Then
+                            If brojac_xdata = 24 Then
                                 O = tval.Value.ToString
                             End If
-                            If z = 25 Then
+                            If brojac_xdata = 25 Then
                                 P = tval.Value.ToString
                             End If
-                            If z = 26 Then
+                            If brojac_xdata = 26 Then
                                 Q = tval.Value.ToString
                             End If
-                            If z = 27 Then
+                            If brojac_xdata = 27 Then
                                 R = tval.Value.ToString
                             End If
-                            If z = 28 Then
+                            If brojac_xdata = 28 Then
                                 S = tval.Value.ToString
                             End If
-                            If z = 29 Then
+                            If brojac_xdata = 29 Then
                                 T = tval.Value.ToString
                             End If
-                            If z = 30 Then
+                            If brojac_xdata = 30 Then
                                 U = tval.Value.ToString
                             End If
-                            z = z + 1
+                            brojac_xdata = brojac_xdata + 1
 
                         Next tval
 
@@ -587,7 +587,7 @@ Partial Public Class Form1
 
             End If
 
-            Dim tejp As New Teigha.DatabaseServices.ObjectIdCollection
+            Dim id_odabranih As New Teigha.DatabaseServices.ObjectIdCollection
             'define an array of type typedvalue
             Dim args_menu(5) As Teigha.DatabaseServices.TypedValue
             'define the different arguments from the ActiveX / LSP command
@@ -606,11 +606,11 @@ Partial Public Class Form1
             Dim selRes1 As Bricscad.EditorInput.PromptSelectionResult = acDocEd.SelectAll(selres)
             If selRes1.Status = Bricscad.EditorInput.PromptStatus.OK Then
                 Dim selSet As Bricscad.EditorInput.SelectionSet = selRes1.Value
-                tejp = New Teigha.DatabaseServices.ObjectIdCollection(selSet.GetObjectIds())
+                id_odabranih = New Teigha.DatabaseServices.ObjectIdCollection(selSet.GetObjectIds())
 
-                For Each obj In tejp
+                For Each obj In id_odabranih
 
-                    Dim z As Integer = 0
+                    Dim brojac_xdata As Integer = 0
 
                     Dim objLn As Teigha.DatabaseServices.Entity
                     objLn = acTransV1.GetObject(obj, Teigha.DatabaseServices.OpenMode.ForWrite)
@@ -635,97 +635,97 @@ Partial Public Class Form1
                     ' holding the previous entity's data, including id when slot 1 is missing.
                     For Each tval As TypedValue In resBuf
 
-                        If z = 1 Then
+                        If brojac_xdata = 1 Then
                             id = tval.Value.ToString
                         End If
-                        If z = 2 Then
+                        If brojac_xdata = 2 Then
                             A = tval.Value.ToString
                         End If
-                        If z = 3 Then
+                        If brojac_xdata = 3 Then
                             udaljenost_od_vertikalne_koordinatne_osi = tval.Value.ToString
                         End If
-                        If z = 4 Then
+                        If brojac_xdata = 4 Then
                             prosli_podatak_A = tval.Value.ToString
                         End If
-                        If z = 5 Then
+                        If brojac_xdata = 5 Then
                             prosli_podatak_B = tval.Value.ToString
                         End If
-                        If z = 6 Then
+                        If brojac_xdata = 6 Then
                             prosli_podatak_C = tval.Value.ToString
                         End If
-                        If z = 7 Then
+                        If brojac_xdata = 7 Then
                             prosli_podatak_D = tval.Value.ToString
                         End If
-                        If z = 8 Then
+                        If brojac_xdata = 8 Then
                             prosli_podatak_E = tval.Value.ToString
                         End If
-                        If z = 9 Then
+                        If brojac_xdata = 9 Then
                             prosli_podatak_F = tval.Value.ToString
                         End If
-                        If z = 10 Then
+                        If brojac_xdata = 10 Then
                             a_global1 = tval.Value.ToString
                         End If
-                        If z = 11 Then
+                        If brojac_xdata = 11 Then
                             B = tval.Value.ToString
                         End If
-                        If z = 12 Then
+                        If brojac_xdata = 12 Then
                             C = tval.Value.ToString
                         End If
-                        If z = 13 Then
+                        If brojac_xdata = 13 Then
                             D = tval.Value.ToString
                         End If
-                        If z = 14 Then
+                        If brojac_xdata = 14 Then
                             E1 = tval.Value.ToString
                         End If
-                        If z = 15 Then
+                        If brojac_xdata = 15 Then
                             F = tval.Value.ToString
                         End If
-                        If z = 16 Then
+                        If brojac_xdata = 16 Then
                             G = tval.Value.ToString
                         End If
-                        If z = 17 Then
+                        If brojac_xdata = 17 Then
                             H = tval.Value.ToString
                         End If
-                        If z = 18 Then
+                        If brojac_xdata = 18 Then
                             I = tval.Value.ToString
                         End If
-                        If z = 19 Then
+                        If brojac_xdata = 19 Then
                             J = tval.Value.ToString
                         End If
-                        If z = 20 Then
+                        If brojac_xdata = 20 Then
                             K = tval.Value.ToString
                         End If
-                        If z = 21 Then
+                        If brojac_xdata = 21 Then
                             L = tval.Value.ToString
                         End If
-                        If z = 22 Then
+                        If brojac_xdata = 22 Then
                             M = tval.Value.ToString
                         End If
-                        If z = 23 Then
+                        If brojac_xdata = 23 Then
                             N = tval.Value.ToString
                         End If
-                        If z = 24 Then
+                        If brojac_xdata = 24 Then
                             O = tval.Value.ToString
                         End If
-                        If z = 25 Then
+                        If brojac_xdata = 25 Then
                             P = tval.Value.ToString
                         End If
-                        If z = 26 Then
+                        If brojac_xdata = 26 Then
                             Q = tval.Value.ToString
                         End If
-                        If z = 27 Then
+                        If brojac_xdata = 27 Then
                             R = tval.Value.ToString
                         End If
-                        If z = 28 Then
+                        If brojac_xdata = 28 Then
                             S = tval.Value.ToString
                         End If
-                        If z = 29 Then
+                        If brojac_xdata = 29 Then
                             T = tval.Value.ToString
                         End If
-                        If z = 30 Then
+                        If brojac_xdata = 30 Then
                             U = tval.Value.ToString
                         End If
-                        z = z + 1
+                        brojac_xdata = brojac_xdata + 1
 
                     Next tval
 

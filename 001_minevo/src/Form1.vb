@@ -288,16 +288,16 @@ Partial Public Class Form1
 
     Private Sub ComboBox2_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ComboBox2.SelectedIndexChanged
         Dim i As Integer = ComboBox2.SelectedIndex
-        Dim o As Object = ComboBox2.SelectedItem
+        Dim odabrani_materijal As Object = ComboBox2.SelectedItem
 
         ' Each material has one catalogue per diameter basis. The RadioButton5 block holds the
         ' DN/OD lists and the RadioButton4 block holds the DN/ID lists. A material not named in a
         ' block falls to that block's Else list, with an empty manufacturer.
         If RadioButton5.Checked = True Then
             'PE korugirana-----------------------------------------------------------------------------------------------
-            If o.ToString = "PE-HD KOR" Or o.ToString = "PP" Or o.ToString = "PE" Or o.ToString = "PEHD" Then
+            If odabrani_materijal.ToString = "PE-HD KOR" Or odabrani_materijal.ToString = "PP" Or odabrani_materijal.ToString = "PE" Or odabrani_materijal.ToString = "PEHD" Then
 
-                If o.ToString = "PE-HD KOR" Then
+                If odabrani_materijal.ToString = "PE-HD KOR" Then
                     ComboBox1.Text = "VARGON"
 
                     ComboBox3.Items.Clear()
@@ -317,7 +317,7 @@ Partial Public Class Form1
 
                 End If
 
-                If o.ToString = "PP" Then
+                If odabrani_materijal.ToString = "PP" Then
                     ComboBox1.Text = "PIPELIFE"
 
                     ComboBox3.Items.Clear()
@@ -333,7 +333,7 @@ Partial Public Class Form1
 
                 End If
 
-                If o.ToString = "PE" Or o.ToString = "PEHD" Then
+                If odabrani_materijal.ToString = "PE" Or odabrani_materijal.ToString = "PEHD" Then
                     ComboBox1.Text = "HEPLAST"
 
                     ComboBox3.Items.Clear()
@@ -387,9 +387,9 @@ Partial Public Class Form1
 
         If RadioButton4.Checked = True Then
             'PE/PP korugirana-----------------------------------------------------------------------------------------------
-            If o.ToString = "PE-HD KOR" Or o.ToString = "PP KOR" Or o.ToString = "PE KOR" Or o.ToString = "PVC" Or o.ToString = "BC" Or o.ToString = "GRP" Then
+            If odabrani_materijal.ToString = "PE-HD KOR" Or odabrani_materijal.ToString = "PP KOR" Or odabrani_materijal.ToString = "PE KOR" Or odabrani_materijal.ToString = "PVC" Or odabrani_materijal.ToString = "BC" Or odabrani_materijal.ToString = "GRP" Then
 
-                If o.ToString = "GRP" Then
+                If odabrani_materijal.ToString = "GRP" Then
                     ComboBox1.Text = "HOBAS"
 
                     ComboBox3.Items.Clear()
@@ -435,7 +435,7 @@ Partial Public Class Form1
                     NumericUpDown3.Value = 6       'deb cijevi
                 End If
 
-                If o.ToString = "PE-HD KOR" Then
+                If odabrani_materijal.ToString = "PE-HD KOR" Then
                     ComboBox1.Text = "VARGON"
 
                     ComboBox3.Items.Clear()
@@ -447,7 +447,7 @@ Partial Public Class Form1
                     NumericUpDown3.Value = 19  'deb cijevi
                 End If
 
-                If o.ToString = "PP KOR" Or o.ToString = "PE KOR" Then
+                If odabrani_materijal.ToString = "PP KOR" Or odabrani_materijal.ToString = "PE KOR" Then
                     ComboBox1.Text = "HEPLAST"
 
                     ComboBox3.Items.Clear()
@@ -465,7 +465,7 @@ Partial Public Class Form1
 
                 End If
 
-                If o.ToString = "PVC" Then
+                If odabrani_materijal.ToString = "PVC" Then
                     ComboBox1.Text = "PIPELIFE"
 
                     ComboBox3.Items.Clear()
@@ -482,7 +482,7 @@ Partial Public Class Form1
                     NumericUpDown3.Value = 3.2D 'deb cijevi
                 End If
 
-                If o.ToString = "BC" Then
+                If odabrani_materijal.ToString = "BC" Then
                     ComboBox1.Text = "SAMOBORKA"
 
                     ComboBox3.Items.Clear()
@@ -520,7 +520,7 @@ Partial Public Class Form1
 
         ' Runs after both blocks, whatever radio button is checked: GRP sets NumericUpDown1 to 16
         ' and every other material to 8, replacing any value entered before.
-        If o.ToString = "GRP" Then
+        If odabrani_materijal.ToString = "GRP" Then
 
             NumericUpDown1.Value = 16
 

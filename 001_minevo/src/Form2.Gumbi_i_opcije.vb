@@ -244,7 +244,7 @@ Partial Public Class Form2
                             Dim d22 As Double = poravnaj_slovo_u_broj(TekstTemp1)
                             ' For text marks the elevation comes from the parsed text, not from
                             ' the text's own Z. Only the X and Y of the position are kept.
-                            T1 = New Point3d(T1.X, T1.Y, CDbl(d22))
+                            T1 = New Point3d(T1.X, T1.Y, d22)
                             Dim acBlkRef2 As DBText = Nothing
                             Do
                                 'druga visinska kota
@@ -298,7 +298,7 @@ Partial Public Class Form2
                                 TekstTemp2 = acBlkRef2.TextString.Replace(",", ".")
                             End If
                             Dim d23 As Double = poravnaj_slovo_u_broj(TekstTemp2)
-                            T2 = New Point3d(T2.X, T2.Y, CDbl(d23))
+                            T2 = New Point3d(T2.X, T2.Y, d23)
                             'treca visinska kota
                             Dim acBlkRef3 As DBText = Nothing
                             Do
@@ -353,7 +353,7 @@ Partial Public Class Form2
                                 TekstTemp3 = acBlkRef3.TextString.Replace(",", ".")
                             End If
                             Dim d24 As Double = poravnaj_slovo_u_broj(TekstTemp3)
-                            T3 = New Point3d(T3.X, T3.Y, CDbl(d24))
+                            T3 = New Point3d(T3.X, T3.Y, d24)
                             Dim A12t, B12t, C12t, A13t, B13t, C13t, A32t, B32t, C32t, A22t_prim, A23t_prim, B23t_prim As Double
                             A12t = 0
                             B12t = 0

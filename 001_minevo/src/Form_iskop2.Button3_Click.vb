@@ -7,22 +7,22 @@ Partial Class Form_iskop2
         ' of a list or the grid, is skipped and execution continues with the next one. The cells
         ' that statement would have set keep their previous values.
         On Error Resume Next
-        Dim ren As Integer = 1
+        Dim redak_dionice As Integer = 1
 
         ' There is one pass per ListBox5 entry. Section i sits on grid row 2i + 1, and the even
         ' rows around it take the shaft corrections.
         For i = 0 To ListBox5.Items.Count - 1
             If i = 0 Then
-                ren = 1
+                redak_dionice = 1
             Else
-                ren = ren + 2
+                redak_dionice = redak_dionice + 2
             End If
 
             ' The NumericUpDown1 value is added onto the depth already in the cell, so each click
             ' shifts it again.
-            DataGridView1.Rows(ren).Cells(2).Value = DataGridView1.Rows(ren).Cells(2).Value + NumericUpDown1.Value
+            DataGridView1.Rows(redak_dionice).Cells(2).Value = DataGridView1.Rows(redak_dionice).Cells(2).Value + NumericUpDown1.Value
 
-            Dim redak As Integer = ren
+            Dim redak As Integer = redak_dionice
 
             Dim broj7 As Double = 0.6
 

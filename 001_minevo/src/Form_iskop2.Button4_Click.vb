@@ -499,7 +499,7 @@ Partial Public Class Form_iskop2
             Dim volumen_odvoz_iskopanog_mat1 = 0.0, razupiranje_m1 = 0.0
             Dim volumen_iskopa_ukupno = 0.0
             Dim tt5 As String
-            Dim tt51r As Double
+            Dim probni_broj As Double
             ' Totals run over rows 0 to bkol, manhole rows included. They stop before the SUMA
             ' row at bkol + 2, so earlier totals never feed into new ones. They are recomputed
             ' after every section, and only the pass after the last section sees all rows
@@ -510,13 +510,13 @@ Partial Public Class Form_iskop2
                 If DataGridView1.Rows(ir).Cells(4).Value = "" Or DataGridView1.Rows(ir).Cells(4).Value = vbEmpty Then
                 Else
                     tt5 = DataGridView1.Rows(ir).Cells(4).Value
-                    tt51r = 0.6
+                    probni_broj = 0.6
                     ' Same culture check as above. The string is rewritten to the current
                     ' decimal separator before += converts it to Double.
-                    If Mid(tt51r.ToString, 2, 1) = "." Then
+                    If Mid(probni_broj.ToString, 2, 1) = "." Then
                         tt5 = tt5.Replace(",", ".")
                     End If
-                    If Mid(tt51r.ToString, 2, 1) = "," Then
+                    If Mid(probni_broj.ToString, 2, 1) = "," Then
                         tt5 = tt5.Replace(".", ",")
                     End If
                     ukupno_m3 += tt5
@@ -524,11 +524,11 @@ Partial Public Class Form_iskop2
                 If DataGridView1.Rows(ir).Cells(7).Value = "" Or DataGridView1.Rows(ir).Cells(7).Value = vbEmpty Then
                 Else
                     tt5 = DataGridView1.Rows(ir).Cells(7).Value
-                    tt51r = 0.6
-                    If Mid(tt51r.ToString, 2, 1) = "." Then
+                    probni_broj = 0.6
+                    If Mid(probni_broj.ToString, 2, 1) = "." Then
                         tt5 = tt5.Replace(",", ".")
                     End If
-                    If Mid(tt51r.ToString, 2, 1) = "," Then
+                    If Mid(probni_broj.ToString, 2, 1) = "," Then
                         tt5 = tt5.Replace(".", ",")
                     End If
                     ukupno_m21 += tt5
@@ -536,11 +536,11 @@ Partial Public Class Form_iskop2
                 If DataGridView1.Rows(ir).Cells(8).Value = "" Or DataGridView1.Rows(ir).Cells(8).Value = vbEmpty Then
                 Else
                     tt5 = DataGridView1.Rows(ir).Cells(8).Value
-                    tt51r = 0.6
-                    If Mid(tt51r.ToString, 2, 1) = "." Then
+                    probni_broj = 0.6
+                    If Mid(probni_broj.ToString, 2, 1) = "." Then
                         tt5 = tt5.Replace(",", ".")
                     End If
-                    If Mid(tt51r.ToString, 2, 1) = "," Then
+                    If Mid(probni_broj.ToString, 2, 1) = "," Then
                         tt5 = tt5.Replace(".", ",")
                     End If
                     ukupno_m22 += tt5
@@ -549,11 +549,11 @@ Partial Public Class Form_iskop2
                 If DataGridView1.Rows(ir).Cells(9).Value = "" Or DataGridView1.Rows(ir).Cells(9).Value = vbEmpty Then
                 Else
                     tt5 = DataGridView1.Rows(ir).Cells(9).Value
-                    tt51r = 0.6
-                    If Mid(tt51r.ToString, 2, 1) = "." Then
+                    probni_broj = 0.6
+                    If Mid(probni_broj.ToString, 2, 1) = "." Then
                         tt5 = tt5.Replace(",", ".")
                     End If
-                    If Mid(tt51r.ToString, 2, 1) = "," Then
+                    If Mid(probni_broj.ToString, 2, 1) = "," Then
                         tt5 = tt5.Replace(".", ",")
                     End If
                     ukupno_m31 += tt5
@@ -561,11 +561,11 @@ Partial Public Class Form_iskop2
                 If DataGridView1.Rows(ir).Cells(12).Value = "" Or DataGridView1.Rows(ir).Cells(12).Value = vbEmpty Then
                 Else
                     tt5 = DataGridView1.Rows(ir).Cells(12).Value
-                    tt51r = 0.6
-                    If Mid(tt51r.ToString, 2, 1) = "." Then
+                    probni_broj = 0.6
+                    If Mid(probni_broj.ToString, 2, 1) = "." Then
                         tt5 = tt5.Replace(",", ".")
                     End If
-                    If Mid(tt51r.ToString, 2, 1) = "," Then
+                    If Mid(probni_broj.ToString, 2, 1) = "," Then
                         tt5 = tt5.Replace(".", ",")
                     End If
                     ukupno_m32 += tt5
@@ -573,11 +573,11 @@ Partial Public Class Form_iskop2
                 If DataGridView1.Rows(ir).Cells(13).Value = "" Or DataGridView1.Rows(ir).Cells(13).Value = vbEmpty Then
                 Else
                     tt5 = DataGridView1.Rows(ir).Cells(13).Value
-                    tt51r = 0.6
-                    If Mid(tt51r.ToString, 2, 1) = "." Then
+                    probni_broj = 0.6
+                    If Mid(probni_broj.ToString, 2, 1) = "." Then
                         tt5 = tt5.Replace(",", ".")
                     End If
-                    If Mid(tt51r.ToString, 2, 1) = "," Then
+                    If Mid(probni_broj.ToString, 2, 1) = "," Then
                         tt5 = tt5.Replace(".", ",")
                     End If
                     volumen_tijela_iskopa_kutni_p22 += tt5
@@ -586,11 +586,11 @@ Partial Public Class Form_iskop2
                 If DataGridView1.Rows(ir).Cells(14).Value = "" Or DataGridView1.Rows(ir).Cells(14).Value = vbEmpty Then
                 Else
                     tt5 = DataGridView1.Rows(ir).Cells(14).Value
-                    tt51r = 0.6
-                    If Mid(tt51r.ToString, 2, 1) = "." Then
+                    probni_broj = 0.6
+                    If Mid(probni_broj.ToString, 2, 1) = "." Then
                         tt5 = tt5.Replace(",", ".")
                     End If
-                    If Mid(tt51r.ToString, 2, 1) = "," Then
+                    If Mid(probni_broj.ToString, 2, 1) = "," Then
                         tt5 = tt5.Replace(".", ",")
                     End If
                     volumen_odvoz_iskopanog_mat1 += tt5
@@ -598,11 +598,11 @@ Partial Public Class Form_iskop2
                 If DataGridView1.Rows(ir).Cells(15).Value = "" Or DataGridView1.Rows(ir).Cells(15).Value = vbEmpty Then
                 Else
                     tt5 = DataGridView1.Rows(ir).Cells(15).Value
-                    tt51r = 0.6
-                    If Mid(tt51r.ToString, 2, 1) = "." Then
+                    probni_broj = 0.6
+                    If Mid(probni_broj.ToString, 2, 1) = "." Then
                         tt5 = tt5.Replace(",", ".")
                     End If
-                    If Mid(tt51r.ToString, 2, 1) = "," Then
+                    If Mid(probni_broj.ToString, 2, 1) = "," Then
                         tt5 = tt5.Replace(".", ",")
                     End If
                     razupiranje_m1 += tt5
@@ -610,11 +610,11 @@ Partial Public Class Form_iskop2
                 If DataGridView1.Rows(ir).Cells(16).Value = "" Or DataGridView1.Rows(ir).Cells(16).Value = vbEmpty Then
                 Else
                     tt5 = DataGridView1.Rows(ir).Cells(16).Value
-                    tt51r = 0.6
-                    If Mid(tt51r.ToString, 2, 1) = "." Then
+                    probni_broj = 0.6
+                    If Mid(probni_broj.ToString, 2, 1) = "." Then
                         tt5 = tt5.Replace(",", ".")
                     End If
-                    If Mid(tt51r.ToString, 2, 1) = "," Then
+                    If Mid(probni_broj.ToString, 2, 1) = "," Then
                         tt5 = tt5.Replace(".", ",")
                     End If
                     volumen_iskopa_ukupno += tt5

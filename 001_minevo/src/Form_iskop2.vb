@@ -123,7 +123,7 @@ Partial Public Class Form_iskop2
 
             Dim v_tocka As Point3d
             Dim h_tocka As Point3d
-            Dim jjjj As Point3d
+            Dim donja_lijeva_tocka As Point3d
             Dim word1 As String
             Dim word2 As String
             Dim word3 As String
@@ -324,8 +324,8 @@ Partial Public Class Form_iskop2
                     tr.AddNewlyCreatedDBObject(linija, True)
 
                     'vertikalna drugog prozora
-                    jjjj = PolarPoint(pocetna_tocka, 4.712388980, 1.65)
-                    linija = New Line(pocetna_tocka, jjjj)
+                    donja_lijeva_tocka = PolarPoint(pocetna_tocka, 4.712388980, 1.65)
+                    linija = New Line(pocetna_tocka, donja_lijeva_tocka)
                     linija.SetDatabaseDefaults(db)
                     linija.Visible = True
                     tblrec.AppendEntity(linija)
@@ -340,7 +340,7 @@ Partial Public Class Form_iskop2
                     tr.AddNewlyCreatedDBObject(linija, True)
 
                     'donja desna strana drugog prozora
-                    linija = New Line(jjjj, h_tocka)
+                    linija = New Line(donja_lijeva_tocka, h_tocka)
                     linija.SetDatabaseDefaults(db)
                     linija.Visible = True
                     tblrec.AppendEntity(linija)
@@ -351,7 +351,7 @@ Partial Public Class Form_iskop2
                     Dim iskop_lijevo_4 As Point3d
                     iskop_lijevo_4 = New Point3d(h_tocka.X, h_tocka.Y, 0.0)
                     Dim iskop_lijevo_3 As Point3d
-                    iskop_lijevo_3 = New Point3d(jjjj.X, jjjj.Y, 0.0)
+                    iskop_lijevo_3 = New Point3d(donja_lijeva_tocka.X, donja_lijeva_tocka.Y, 0.0)
 
                     'kniga iskopa
                     'treba uneseni iskop
@@ -384,7 +384,7 @@ Partial Public Class Form_iskop2
                             linija.Visible = True
                             tblrec.AppendEntity(linija)
                             tr.AddNewlyCreatedDBObject(linija, True)
-                            linija = New Line(tocka_rowTS, jjjj)
+                            linija = New Line(tocka_rowTS, donja_lijeva_tocka)
                             linija.SetDatabaseDefaults(db)
                             linija.Visible = True
                             tblrec.AppendEntity(linija)

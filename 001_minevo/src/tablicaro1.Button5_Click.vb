@@ -22,27 +22,27 @@ Partial Public Class tablicaro1
         On Error Resume Next
 
         If (ListView1.Items.Count > 0) AndAlso (ListView1.SelectedItems.Count > 0) Then
-            Dim ab As Integer
-            ab = 0
+            Dim indeks_odabranog As Integer
+            indeks_odabranog = 0
             ' Only the first selected row is removed. Its index is read before Remove.
-            ab = ListView1.SelectedItems.Item(0).Index
-            ListView1.Items.Item(ab).Remove()
+            indeks_odabranog = ListView1.SelectedItems.Item(0).Index
+            ListView1.Items.Item(indeks_odabranog).Remove()
 
-            Me.ListBox1.Items.RemoveAt(ab)
+            Me.ListBox1.Items.RemoveAt(indeks_odabranog)
 
-            Me.ListBox2.Items.RemoveAt(ab)
+            Me.ListBox2.Items.RemoveAt(indeks_odabranog)
 
-            Me.ListBox3.Items.RemoveAt(ab)
+            Me.ListBox3.Items.RemoveAt(indeks_odabranog)
 
-            Me.ListBox4.Items.RemoveAt(ab)
+            Me.ListBox4.Items.RemoveAt(indeks_odabranog)
 
-            Me.ListBox5.Items.RemoveAt(ab)
+            Me.ListBox5.Items.RemoveAt(indeks_odabranog)
 
-            Me.ListBox6.Items.RemoveAt(ab)
+            Me.ListBox6.Items.RemoveAt(indeks_odabranog)
 
-            Me.ListBox7.Items.RemoveAt(ab)
+            Me.ListBox7.Items.RemoveAt(indeks_odabranog)
 
-            Me.ListBox8.Items.RemoveAt(ab)
+            Me.ListBox8.Items.RemoveAt(indeks_odabranog)
 
         End If
 
