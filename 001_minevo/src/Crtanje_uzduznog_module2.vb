@@ -924,6 +924,11 @@ Partial Module crtanje_uzduznog_module
                 Dim ZB8 As Double = 0
 
                 Dim j As Integer
+                ' A channel of one or two manholes adds fewer rows than the totals need, so rows
+                ' are added up to the SUMA row at trenutna_y + 2.
+                Do While Form_iskop2.DataGridView1.Rows.Count - 1 < trenutna_y + 3
+                    Form_iskop2.DataGridView1.Rows.Add()
+                Loop
                 ' Totals run over rows 0 to trenutna_y. Blank cells are skipped through the
                 ' labels, and cell text is brought to the current separator before CDbl, as with
                 ' the XData.

@@ -38,9 +38,11 @@ Partial Class Form_iskop2
 
             If Mid(broj7.ToString, 2, 1) = "." Then
                 DataGridView1.Rows(redak).Cells(3).Value = DataGridView1.Rows(redak).Cells(3).Value.Replace(",", ".")
+                DataGridView1.Rows(redak).Cells(6).Value = DataGridView1.Rows(redak).Cells(6).Value.Replace(",", ".")
             End If
             If Mid(broj7.ToString, 2, 1) = "," Then
                 DataGridView1.Rows(redak).Cells(3).Value = DataGridView1.Rows(redak).Cells(3).Value.Replace(".", ",")
+                DataGridView1.Rows(redak).Cells(6).Value = DataGridView1.Rows(redak).Cells(6).Value.Replace(".", ",")
             End If
 
             Dim obrub As Double = d_iskopa_za_iskop

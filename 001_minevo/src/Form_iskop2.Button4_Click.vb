@@ -36,9 +36,11 @@ Partial Public Class Form_iskop2
             End If
             If Mid(tt.ToString, 2, 1) = "." Then
                 DataGridView1.Rows(ik1).Cells(3).Value = DataGridView1.Rows(ik1).Cells(3).Value.Replace(",", ".")
+                DataGridView1.Rows(ik1).Cells(6).Value = DataGridView1.Rows(ik1).Cells(6).Value.Replace(",", ".")
             End If
             If Mid(tt.ToString, 2, 1) = "," Then
                 DataGridView1.Rows(ik1).Cells(3).Value = DataGridView1.Rows(ik1).Cells(3).Value.Replace(".", ",")
+                DataGridView1.Rows(ik1).Cells(6).Value = DataGridView1.Rows(ik1).Cells(6).Value.Replace(".", ",")
             End If
             '###############################################################################################################
             Dim iiskopa As Double = d_iskopa_za_iskop

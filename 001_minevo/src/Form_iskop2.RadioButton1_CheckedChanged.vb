@@ -34,9 +34,11 @@ Partial Class Form_iskop2
                     ' Works on the cell text itself, so the grid shows the culture's separator
                     ' afterwards.
                     DataGridView1.Rows(k).Cells(2).Value = DataGridView1.Rows(k).Cells(2).Value.Replace(",", ".")
+                    DataGridView1.Rows(k).Cells(6).Value = DataGridView1.Rows(k).Cells(6).Value.Replace(",", ".")
                 End If
                 If decimal0 = "," Then
                     DataGridView1.Rows(k).Cells(2).Value = DataGridView1.Rows(k).Cells(2).Value.Replace(".", ",")
+                    DataGridView1.Rows(k).Cells(6).Value = DataGridView1.Rows(k).Cells(6).Value.Replace(".", ",")
                 End If
                 ' s sets both the row whose segment also fills p + 1 (s - 2) and the totals row (s
                 ' + 2). b is the layer height used for cells 10, 13 and 14.
@@ -113,7 +115,7 @@ Partial Class Form_iskop2
                                     h_iskop1 = (ListBox3.Items(p + 1) / 100)
                                     Dim volumen_pravokutnika1 As Double
                                     Dim volumen_ploce1 As Double
-                                    volumen_pravokutnika1 = ((w_iskop + pro_okna_sirina) * (h_iskop + pro_okna_sirina) * duz)
+                                    volumen_pravokutnika1 = ((w_iskop1 + pro_okna_sirina) * (h_iskop1 + pro_okna_sirina) * duz)
                                     volumen_ploce1 = (C * C * duz)
                                     volumen_pravokutnika1 = Math.Round(((volumen_pravokutnika1) - volumen_ploce1), 2)
                                     If volumen_pravokutnika1 < 0 Then
@@ -171,7 +173,7 @@ Partial Class Form_iskop2
                                     h_iskop1 = (ListBox3.Items(p + 1) / 100)
                                     Dim volumen_pravokutnika1 As Double
                                     Dim volumen_ploce1 As Double
-                                    volumen_pravokutnika1 = ((w_iskop + pro_okna_sirina) * (h_iskop + pro_okna_sirina) * duz)
+                                    volumen_pravokutnika1 = ((w_iskop1 + pro_okna_sirina) * (h_iskop1 + pro_okna_sirina) * duz)
                                     volumen_ploce1 = (C * C * duz)
                                     volumen_pravokutnika1 = Math.Round(((volumen_pravokutnika1) - volumen_ploce1), 2)
                                     If volumen_pravokutnika1 < 0 Then
@@ -224,7 +226,7 @@ Partial Class Form_iskop2
                                     h_iskop1 = (ListBox3.Items(p + 1) / 100)
                                     Dim volumen_pravokutnika1 As Double
                                     Dim volumen_ploce1 As Double
-                                    volumen_pravokutnika1 = ((w_iskop + pro_okna_sirina) * (h_iskop + pro_okna_sirina) * 2)
+                                    volumen_pravokutnika1 = ((w_iskop1 + pro_okna_sirina) * (h_iskop1 + pro_okna_sirina) * 2)
                                     volumen_ploce1 = (C * C * 2)
                                     volumen_pravokutnika1 = Math.Round(((volumen_pravokutnika1) - volumen_ploce1), 2)
                                     If volumen_pravokutnika1 < 0 Then
@@ -260,7 +262,7 @@ Partial Class Form_iskop2
                                     h_iskop1 = (ListBox3.Items(p + 1) / 100)
                                     Dim volumen_pravokutnika1 As Double
                                     Dim volumen_ploce1 As Double
-                                    volumen_pravokutnika1 = ((w_iskop + pro_okna_sirina) * (h_iskop + pro_okna_sirina) * (duz - 2))
+                                    volumen_pravokutnika1 = ((w_iskop1 + pro_okna_sirina) * (h_iskop1 + pro_okna_sirina) * (duz - 2))
                                     volumen_ploce1 = (C * C * (duz - 2))
                                     volumen_pravokutnika1 = Math.Round(((volumen_pravokutnika1) - volumen_ploce1), 2)
                                     If volumen_pravokutnika1 < 0 Then
@@ -330,7 +332,7 @@ Partial Class Form_iskop2
                                     h_iskop1 = (ListBox3.Items(p + 1) / 100)
                                     Dim volumen_pravokutnika1 As Double
                                     Dim volumen_ploce1 As Double
-                                    volumen_pravokutnika1 = ((w_iskop + pro_okna_sirina) * (h_iskop + pro_okna_sirina) * 2)
+                                    volumen_pravokutnika1 = ((w_iskop1 + pro_okna_sirina) * (h_iskop1 + pro_okna_sirina) * 2)
                                     volumen_ploce1 = (C * C * 2)
                                     volumen_pravokutnika1 = Math.Round(((volumen_pravokutnika1) - volumen_ploce1), 2)
                                     If volumen_pravokutnika1 < 0 Then
@@ -364,7 +366,7 @@ Partial Class Form_iskop2
                                     h_iskop1 = (ListBox3.Items(p + 1) / 100)
                                     Dim volumen_pravokutnika1 As Double
                                     Dim volumen_ploce1 As Double
-                                    volumen_pravokutnika1 = ((w_iskop + pro_okna_sirina) * (h_iskop + pro_okna_sirina) * (duz - 2))
+                                    volumen_pravokutnika1 = ((w_iskop1 + pro_okna_sirina) * (h_iskop1 + pro_okna_sirina) * (duz - 2))
                                     volumen_ploce1 = (C * C * (duz - 2))
                                     volumen_pravokutnika1 = Math.Round(((volumen_pravokutnika1) - volumen_ploce1), 2)
                                     If volumen_pravokutnika1 < 0 Then

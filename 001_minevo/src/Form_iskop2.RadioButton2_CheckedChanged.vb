@@ -36,9 +36,11 @@ Partial Public Class Form_iskop2
                 ' the implicit conversion below parses it under the current culture.
                 If Mid(iiiii.ToString, 2, 1) = "." Then
                     DataGridView1.Rows(iii).Cells(2).Value = DataGridView1.Rows(iii).Cells(2).Value.Replace(",", ".")
+                    DataGridView1.Rows(iii).Cells(6).Value = DataGridView1.Rows(iii).Cells(6).Value.Replace(",", ".")
                 End If
                 If Mid(iiiii.ToString, 2, 1) = "," Then
                     DataGridView1.Rows(iii).Cells(2).Value = DataGridView1.Rows(iii).Cells(2).Value.Replace(".", ",")
+                    DataGridView1.Rows(iii).Cells(6).Value = DataGridView1.Rows(iii).Cells(6).Value.Replace(".", ",")
                 End If
                 ' Copied from form-level values on every pass, so changes there take effect on
                 ' the next station.

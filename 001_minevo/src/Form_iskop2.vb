@@ -68,18 +68,19 @@ Partial Public Class Form_iskop2
 
         x = 0
         brojac = 0
-        ' Up to index 20 the data fits on one page. Above that the page count is zadnji_i divided
-        ' by 20, rounded up. For example, 39 gives 39 \ 20 + 1 = 2 pages and 40 gives 2 pages.
+        ' Up to index 20 the data fits on one page. Above that the page count is the row count
+        ' zadnji_i + 1 divided by the 21 rows of a page, rounded up. For example, 39 gives 40 \ 21
+        ' + 1 = 2 pages and 41 gives 2 pages.
         If zadnji_i < 21 Then
             x = 1
         Else
-            brojac = zadnji_i Mod 20
+            brojac = (zadnji_i + 1) Mod 21
 
             If brojac = 0 Then
-                x = zadnji_i \ 20
+                x = (zadnji_i + 1) \ 21
 
             Else
-                x = ((zadnji_i \ 20) + 1)
+                x = (((zadnji_i + 1) \ 21) + 1)
             End If
 
         End If
@@ -366,9 +367,9 @@ Partial Public Class Form_iskop2
                     ' 21 rows of 0.7 make 14.7, plus the 1.65 header. The table bottom lands 19.7
                     ' below the page top, inside the inner border's bottom at 20.5.
                     For d_brojac = 0 To 20
-                        ' Page i takes grid rows from (i-1)*20 up to (i-1)*20+20, 21 rows in all.
-                        ' For example, page 1 shows rows 0 to 20 and page 2 shows rows 20 to 40.
-                        indeks = d_brojac + (i * 20) - 20
+                        ' Page i takes grid rows from (i-1)*21 up to (i-1)*21+20, 21 rows in all.
+                        ' For example, page 1 shows rows 0 to 20 and page 2 shows rows 21 to 41.
+                        indeks = d_brojac + (i * 21) - 21
                         ' Slots past zadnji_i draw nothing, so on the last page the columns stop
                         ' at the last data row.
                         If indeks <= zadnji_i Then

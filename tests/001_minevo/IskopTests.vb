@@ -6,19 +6,30 @@ Imports Xunit
 ' profile's pointer and izracun_iskopa shows the earthworks report (Form_iskop2), which
 ' "Ispisi na crtez" places in the drawing with ISkop_DrawJig.
 Public Class IskopTests
-    ' A new drawing with channel 1 (0,0)-(30,40)-(60,40) and its profile drawn at (0,-50); the
-    ' pointer's handle.
-    Private Shared Function Profil() As String
+    ' A new drawing with channel 1 (0,0)-(30,40)-(60,40), or through the points given, and its
+    ' profile drawn at (0,-50); the pointer's handle.
+    Private Shared Function Profil(ParamArray tocke As String()) As String
         HostProgram.Load(GetType(UserControl1).Assembly)
         HostProgram.NewDocument()
         HostProgram.Execute("ESScad")
-        Dim crtez = Kanali.Crtaj("Glavni", "0,0", "30,40", "60,40")
+        Dim crtez = Kanali.Crtaj("Glavni", If(tocke.Length > 0, tocke, {"0,0", "30,40", "60,40"}))
         Dim cijev = Kanali.Redovi(crtez, "1000=CIJEV").First(Function(l) l.Contains(" layer=ESS_KANAL_1 "))
         HostProgram.Input.Enqueue(cijev.Split(" "c)(0))
         HostProgram.Input.Enqueue("0,-50")
         HostProgram.Execute("CALL crtanje_uzduznog_module.crtaj_uzduzni")
         Return Kanali.Redovi(HostProgram.DumpText(), "block=ESSO_POINTER").Single().Split(" "c)(0)
     End Function
+
+    ' Writes the value into the given fields of manhole RO<okno>'s record.
+    Private Shared Sub UpisiOknu(okno As Integer, vrijednost As String, ParamArray polja As Integer())
+        Dim oib = Module2.nadi_objekt_kanala(Kanali.Redovi(HostProgram.DumpText(), "1000=RO" & okno & " ").First().Split({"1000="}, StringSplitOptions.None)(1).Trim())
+        Using tr = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction()
+            For Each polje In polja
+                Module2.upisi_podatak(tr.GetObject(oib, Teigha.DatabaseServices.OpenMode.ForWrite), "ESScad", polje, vrijednost)
+            Next
+            tr.Commit()
+        End Using
+    End Sub
 
     ' The command's lines after the check: Form_iskop1 answered by opcije, then (unless it was
     ' cancelled) iskop on the pointer. Returns the report's rows, read before izvjestaj acts on
@@ -59,14 +70,14 @@ Public Class IskopTests
     End Sub
 
     ' The report with walls at kut degrees and pits widened, and again after each of its
-    ' recomputations: from the other depths (RadioButton2), and Dodaj with nothing added to the
-    ' depths (Button3) or to the heights (Button4). Each starts from a grid whose results (cells 8
+    ' recomputations: from the other depths (RadioButton2), from the first ones (RadioButton1),
+    ' and Dodaj with nothing added to the depths (Button3) or to the heights (Button4). Each starts from a grid whose results (cells 8
     ' to 16) were cleared, so a row that it misses shows.
     Private Shared Function IskopIPonovo(pointer As String, kut As Integer) As String()()()
         Dim ponovo As New List(Of String()())
         Dim redovi = Iskop(pointer, Sub(f) Postavke(f, kut, True),
             Sub(f)
-                For Each preracunaj As Action In {Sub() f.RadioButton2.Checked = True, Sub() f.Button3.PerformClick(), Sub() f.Button4.PerformClick()}
+                For Each preracunaj As Action In {Sub() f.RadioButton2.Checked = True, Sub() f.RadioButton1.Checked = True, Sub() f.Button3.PerformClick(), Sub() f.Button4.PerformClick()}
                     For Each red As Windows.Forms.DataGridViewRow In f.DataGridView1.Rows
                         For c = 8 To 16
                             red.Cells(c).Value = ""
@@ -114,13 +125,7 @@ Public Class IskopTests
     <Fact>
     Public Sub TrenchExactly2mDeepIsDug()
         Dim pointer = Profil()
-        Dim okno = Module2.nadi_objekt_kanala(Kanali.Redovi(HostProgram.DumpText(), "1000=RO1 ").First().Split({"1000="}, StringSplitOptions.None)(1).Trim())
-        Using tr = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction()
-            For Each polje In {6, 7}
-                Module2.upisi_podatak(tr.GetObject(okno, Teigha.DatabaseServices.OpenMode.ForWrite), "ESScad", polje, "100.3")
-            Next
-            tr.Commit()
-        End Using
+        UpisiOknu(1, "100.3", 6, 7)
         For Each r In IskopIPonovo(pointer, 90)
             Assert.Equal({"2", "90", "60.75", "29.25"}, {r(1)(2), r(1)(8), r(1)(14), r(1)(16)})
             Assert.Equal({"6.38", "6.38"}, {r(0)(8), r(0)(16)})
@@ -155,26 +160,65 @@ Public Class IskopTests
         Next
     End Sub
 
+    ' RO3's pit (fields 11 and 12, in cm) larger than RO2's: RO3's row, below the last section,
+    ' keeps RO3's own pit in each of the report's recomputations.
+    <Fact>
+    Public Sub LastManholesPitTakesItsOwnSize()
+        Dim pointer = Profil()
+        UpisiOknu(3, "200", 11, 12)
+        Dim oba = IskopIPonovo(pointer, 90)
+        Assert.NotEqual(oba(0)(2)(16), oba(0)(4)(16))
+        For Each r In oba
+            Assert.Equal(oba(0)(4)(16), r(4)(16))
+        Next
+    End Sub
+
+    ' A channel of two manholes: its report ends with the SUMA row, as longer ones do.
+    <Fact>
+    Public Sub ReportOfTwoManholesHasItsTotals()
+        Dim redovi = Iskop(Profil("0,0", "30,40"), Sub(f) Postavke(f, 90, False), Sub(f) f.Close())
+        Assert.Equal({"SUMA", "50"}, {redovi(5)(0), redovi(5)(4)})
+    End Sub
+
+    ' Under a culture with a decimal comma, a trench width typed with a point (cell 6, "0.9") is
+    ' read as 0.9 in each recomputation: area 0.9 x 50 = 45.
+    <Fact>
+    Public Sub WidthTypedWithAPointUnderADecimalComma()
+        Dim pointer = Profil()
+        Dim kultura = Threading.Thread.CurrentThread.CurrentCulture
+        Dim povrsine As New List(Of String)
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("hr-HR")
+        Try
+            Iskop(pointer, Sub(f) Postavke(f, 90, False),
+                Sub(f)
+                    For Each preracunaj As Action In {Sub() f.RadioButton2.Checked = True, Sub() f.RadioButton1.Checked = True, Sub() f.Button3.PerformClick(), Sub() f.Button4.PerformClick()}
+                        f.DataGridView1.Rows(1).Cells(6).Value = "0.9"
+                        preracunaj()
+                        povrsine.Add(f.DataGridView1.Rows(1).Cells(7).Value)
+                    Next
+                    f.Close()
+                End Sub)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = kultura
+        End Try
+        Assert.Equal({"45", "45", "45", "45"}, povrsine)
+    End Sub
+
     ' A channel of 19 manholes: its report ends with the SUMA row at index 39 and is placed on
-    ' two pages of 20 rows (rows 0 to 20 and 20 to 40), with no third page.
+    ' two pages of 21 rows (rows 0 to 20 and 21 to 39), with no third page and no row twice.
     <Fact>
     Public Sub ReportOf39RowsTakesTwoPages()
-        HostProgram.Load(GetType(UserControl1).Assembly)
-        HostProgram.NewDocument()
-        HostProgram.Execute("ESScad")
-        Dim crtez = Kanali.Crtaj("Dugi", Enumerable.Range(0, 19).Select(Function(i) (i * 10) & ",0").ToArray())
-        HostProgram.Input.Enqueue(Kanali.Rucka(crtez, "1000=CIJEV"))
-        HostProgram.Input.Enqueue("0,-50")
-        HostProgram.Execute("CALL crtanje_uzduznog_module.crtaj_uzduzni")
-        Dim pointer = Kanali.Redovi(HostProgram.DumpText(), "block=ESSO_POINTER").Single().Split(" "c)(0)
+        Dim pointer = Profil(Enumerable.Range(0, 19).Select(Function(i) (i * 10) & ",0").ToArray())
+        Dim prije = Kanali.Redovi(HostProgram.DumpText(), "text=RO11 ").Length
         Dim redovi = Iskop(pointer, Sub(f) Postavke(f, 90, False),
             Sub(f)
                 HostProgram.Input.Enqueue("0,-80")
                 f.Button2.PerformClick()
             End Sub)
-        Assert.Equal("SUMA", redovi(39)(0))
+        Assert.Equal({"SUMA", "RO11"}, {redovi(39)(0), redovi(20)(0)})
         Dim stranice = Kanali.Redovi(HostProgram.DumpText(), "text=""Stranica ")
         Assert.Equal(2, stranice.Length)
         Assert.Single(stranice, Function(l) l.Contains("text=""Stranica 2 / 2"""))
+        Assert.Equal(prije + 1, Kanali.Redovi(HostProgram.DumpText(), "text=RO11 ").Length)
     End Sub
 End Class
