@@ -722,9 +722,8 @@ Partial Module Module1
 
                             End If
 
-                            ' These common checks run for both a single pipe and a bend. TDI has
-                            ' no check anywhere in this branch, so TDI labels keep their
-                            ' visibility and xdata for every channel in the list.
+                            ' These common checks run for both a single pipe and a bend, TDI
+                            ' included, as in the single-channel branch.
                             If podatak_jedan = oib_p And podatak_dva = "KU" Then
                                 ent.Visible = True
                                 Dim vrijednosti_xdata(6) As TypedValue
@@ -780,6 +779,19 @@ Partial Module Module1
                                 Dim nova_xdata As New ResultBuffer(vrijednosti_xdata)
                                 ent.XData = nova_xdata
                             End If
+                            If podatak_jedan = oib_p And podatak_dva = "TDI" Then
+                                ent.Visible = True
+                                Dim vrijednosti_xdata(6) As TypedValue
+                                vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & niz(brojac) & "_P"), 0)
+                                vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
+                                vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "TDI"), 2)
+                                vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 3)
+                                vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
+                                vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
+                                vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
+                                Dim nova_xdata As New ResultBuffer(vrijednosti_xdata)
+                                ent.XData = nova_xdata
+                            End If
 
 
                             If tip_objekta = "KOLJENO" Then
@@ -797,7 +809,7 @@ Partial Module Module1
                                         End If
                                     Next
                                     ' This is the same first-position rule as in the
-                                    ' single-channel branch, without a TDI check.
+                                    ' single-channel branch.
                                     If daliimajos = 0 Then 'ako nema
                                         If podatak_jedan = oib_p And podatak_dva = "KT" Then
 
@@ -885,10 +897,24 @@ Partial Module Module1
                                             Dim nova_xdata As New ResultBuffer(vrijednosti_xdata)
                                             ent.XData = nova_xdata
                                         End If
+                                        If podatak_jedan = oib_p And podatak_dva = "TDI" Then
+                                            ent.Visible = False
+
+                                            Dim vrijednosti_xdata(6) As TypedValue
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & niz(brojac) & "_P"), 0)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "TDI"), 2)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDFIRST"), 3)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
+                                            Dim nova_xdata As New ResultBuffer(vrijednosti_xdata)
+                                            ent.XData = nova_xdata
+                                        End If
                                     End If
 
                                     ' This is the same last-position rule as in the single-channel
-                                    ' branch, without a TDI check.
+                                    ' branch.
                                     If daliimajos = UBound(niz2, 1) Then
                                         If podatak_jedan = oib_p And podatak_dva = "KT" Then
 
@@ -973,11 +999,24 @@ Partial Module Module1
                                             Dim nova_xdata As New ResultBuffer(vrijednosti_xdata)
                                             ent.XData = nova_xdata
                                         End If
+                                        If podatak_jedan = oib_p And podatak_dva = "TDI" Then
+                                            ent.Visible = False
+                                            Dim vrijednosti_xdata(6) As TypedValue
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ESS_KANAL_" & niz(brojac) & "_P"), 0)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, oib_p), 1)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "TDI"), 2)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "FIXEDLAST"), 3)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 4) ' broj crteza = 4
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 5)
+                                            vrijednosti_xdata.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, ""), 6)
+                                            Dim nova_xdata As New ResultBuffer(vrijednosti_xdata)
+                                            ent.XData = nova_xdata
+                                        End If
 
 
                                     End If
                                     ' At the middle position only visibility changes here: there
-                                    ' is no xdata rewrite and no TDI check.
+                                    ' is no xdata rewrite.
                                     If daliimajos <> UBound(niz2, 1) Then
                                         If daliimajos <> 0 Then
 
@@ -997,6 +1036,9 @@ Partial Module Module1
                                                 ent.Visible = False
                                             End If
                                             If podatak_jedan = oib_p And podatak_dva = "DLS" Then
+                                                ent.Visible = False
+                                            End If
+                                            If podatak_jedan = oib_p And podatak_dva = "TDI" Then
                                                 ent.Visible = False
                                             End If
                                         End If

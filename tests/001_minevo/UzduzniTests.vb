@@ -187,6 +187,20 @@ Public Class UzduzniTests
         Assert.Single(Kanali.Redovi(crtez, "text=0+065.00 "))
     End Sub
 
+    ' RO2, where the branch starts, made a bend (a ';' in its field 30): its depth label (TDI) is
+    ' hidden in both profiles, tagged FIXEDFIRST in the branch's, where RO2 comes first.
+    <Fact>
+    Public Sub BendAtTheJunctionHidesItsDepthLabelInBothProfiles()
+        Dim crtez = Kanal1()
+        Profil(Kanali.Rucka(crtez, "1000=CIJEV", "layer=ESS_KANAL_2 "), "0,-80")
+        Dim oib = Kanali.Redovi(crtez, "1000=RO2 ").First().Split({"1000="}, StringSplitOptions.None)(1).Trim()
+        Module1.promjena_vidljivosti_kota_u_svim_uzduznima(oib, "1;2", "KOLJENO;")
+        Dim tdi = Kanali.Redovi(HostProgram.DumpText(), "1000=" & oib & " 1000=TDI ")
+        Assert.Equal(2, tdi.Length)
+        Assert.All(tdi, Sub(l) Assert.Contains(" visible=0 ", l))
+        Assert.Single(tdi, Function(l) l.Contains("layer=ESS_KANAL_2 ") AndAlso l.Contains("1000=TDI 1000=FIXEDFIRST "))
+    End Sub
+
     ' A third channel crossing channel 1 at (45,40): each pipe is drawn into the other's profile.
     <Fact>
     Public Sub ESSinstu2DrawsTwoCrossingPipesIntoEachOthersProfile()
