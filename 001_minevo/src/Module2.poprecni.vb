@@ -1792,7 +1792,8 @@ KOTA_RJESENJA_NIVELETE:
                                             Dim pokusno_pres As Polyline
                                             ' The clone gets Elevation 0 so it lies in the plane
                                             ' of the section line. It is used only for the
-                                            ' intersection and is never added to the database.
+                                            ' intersection and is never added to the database,
+                                            ' so it is disposed once the crossing is taken.
                                             pokusno_pres = linija_ce.Clone
 
                                             pokusno_pres.Elevation = 0
@@ -1820,7 +1821,7 @@ KOTA_RJESENJA_NIVELETE:
                                                     If Zd_pt1 < Zd_pt Then tocka_okna_ro = dCollection1(indeks)
                                                 Next
                                             End If
-                                            linija_osi.Erase()
+                                            pokusno_pres.Dispose()
 
                                             Dim df, dy1, dy, dy_lijeva As Double
                                             df = Math.Pow(tocka_okna_ro.X - tocka_presjeka_1.X, 2)
