@@ -1007,7 +1007,8 @@ meta_meta7:
 meta_meta8:
                 Next
 
-                ' The totals go in row trenutna_y + 2, one of the spare rows the grid loop adds.
+                ' The totals go in row trenutna_y + 2, a spare row of the grid loop or of the loop
+                ' above.
                 Form_iskop2.DataGridView1.Rows(trenutna_y + 2).Cells(0).Value = ("SUMA")
                 Form_iskop2.DataGridView1.Rows(trenutna_y + 2).Cells(4).Value = ZB.ToString
                 Form_iskop2.DataGridView1.Rows(trenutna_y + 2).Cells(7).Value = ZB1.ToString
