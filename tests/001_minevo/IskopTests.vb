@@ -69,15 +69,21 @@ Public Class IskopTests
         f.Button1.PerformClick()
     End Sub
 
+    ' The report's recomputations: from the other depths (RadioButton2), from the first ones
+    ' (RadioButton1), and Dodaj with nothing added to the depths (Button3) or to the heights
+    ' (Button4).
+    Private Shared Function Preracunavanja(f As Form_iskop2) As Action()
+        Return {Sub() f.RadioButton2.Checked = True, Sub() f.RadioButton1.Checked = True, Sub() f.Button3.PerformClick(), Sub() f.Button4.PerformClick()}
+    End Function
+
     ' The report with walls at kut degrees and pits widened, and again after each of its
-    ' recomputations: from the other depths (RadioButton2), from the first ones (RadioButton1),
-    ' and Dodaj with nothing added to the depths (Button3) or to the heights (Button4). Each starts from a grid whose results (cells 8
-    ' to 16) were cleared, so a row that it misses shows.
+    ' recomputations. Each starts from a grid whose results (cells 8 to 16) were cleared, so a
+    ' row that it misses shows.
     Private Shared Function IskopIPonovo(pointer As String, kut As Integer) As String()()()
         Dim ponovo As New List(Of String()())
         Dim redovi = Iskop(pointer, Sub(f) Postavke(f, kut, True),
             Sub(f)
-                For Each preracunaj As Action In {Sub() f.RadioButton2.Checked = True, Sub() f.RadioButton1.Checked = True, Sub() f.Button3.PerformClick(), Sub() f.Button4.PerformClick()}
+                For Each preracunaj In Preracunavanja(f)
                     For Each red As Windows.Forms.DataGridViewRow In f.DataGridView1.Rows
                         For c = 8 To 16
                             red.Cells(c).Value = ""
@@ -191,7 +197,7 @@ Public Class IskopTests
         Try
             Iskop(pointer, Sub(f) Postavke(f, 90, False),
                 Sub(f)
-                    For Each preracunaj As Action In {Sub() f.RadioButton2.Checked = True, Sub() f.RadioButton1.Checked = True, Sub() f.Button3.PerformClick(), Sub() f.Button4.PerformClick()}
+                    For Each preracunaj In Preracunavanja(f)
                         f.DataGridView1.Rows(1).Cells(6).Value = "0.9"
                         preracunaj()
                         povrsine.Add(f.DataGridView1.Rows(1).Cells(7).Value)
